@@ -1,0 +1,86 @@
+Partial Class CMethodInstallationSetup
+    Inherits JALDETO.GUI.CJaldetoAuxGUIMethod
+
+    'Die Komponente überschreibt den Löschvorgang, um die Komponentenliste zu bereinigen.
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Wird vom Windows Form-Designer benötigt.
+    Private components As System.ComponentModel.IContainer
+
+    Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
+    Friend WithEvents SepPanel As System.Windows.Forms.Panel
+    Friend WithEvents ctlInfoPage As PrFunc_ha45d001.CSetupInfo
+
+    'Hinweis: Die folgende Prozedur ist für den Windows Form-Designer erforderlich.
+    'Das Bearbeiten ist mit dem Windows Form-Designer möglich.  
+    'Das Bearbeiten mit dem Code-Editor ist nicht möglich.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.PictureBox1 = New System.Windows.Forms.PictureBox
+        Me.SepPanel = New System.Windows.Forms.Panel
+        Me.ctlInfoPage = New PrFunc_ha45d001.CSetupInfo
+        Me.SuspendLayout()
+        '
+        'CJaldetoProgressBar1
+        '
+        Me.CJaldetoProgressBar1.Location = New System.Drawing.Point(0, 312)
+        Me.CJaldetoProgressBar1.Name = "CJaldetoProgressBar1"
+        Me.CJaldetoProgressBar1.Size = New System.Drawing.Size(656, 50)
+        Me.CJaldetoProgressBar1.Steps = 7
+        '
+        'PictureBox1
+        '
+        Me.PictureBox1.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+                    Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.PictureBox1.Location = New System.Drawing.Point(495, 32)
+        Me.PictureBox1.Name = "PictureBox1"
+        Me.PictureBox1.Size = New System.Drawing.Size(160, 280)
+        Me.PictureBox1.SizeMode = System.Windows.Forms.PictureBoxSizeMode.CenterImage
+        Me.PictureBox1.TabIndex = 16
+        Me.PictureBox1.TabStop = False
+        '
+        'SepPanel
+        '
+        Me.SepPanel.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+                    Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.SepPanel.BackColor = System.Drawing.Color.SkyBlue
+        Me.SepPanel.Location = New System.Drawing.Point(464, 32)
+        Me.SepPanel.Name = "SepPanel"
+        Me.SepPanel.Size = New System.Drawing.Size(5, 280)
+        Me.SepPanel.TabIndex = 17
+        '
+        'ctlInfoPage
+        '
+        Me.ctlInfoPage.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+                    Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.ctlInfoPage.Location = New System.Drawing.Point(0, 32)
+        Me.ctlInfoPage.Name = "ctlInfoPage"
+        Me.ctlInfoPage.Size = New System.Drawing.Size(520, 272)
+        Me.ctlInfoPage.TabIndex = 18
+        Me.ctlInfoPage.TextOnly = False
+        '
+        'CMethodInstallationSetup
+        '
+        Me.Caption = "Ctrl_InstallationSetup"
+        Me.Controls.Add(Me.SepPanel)
+        Me.Controls.Add(Me.ctlInfoPage)
+        Me.Controls.Add(Me.PictureBox1)
+        Me.Name = "CMethodInstallationSetup"
+        Me.ShowErrorDlg = False
+        Me.Size = New System.Drawing.Size(656, 384)
+        Me.Steps = 7
+        Me.TranslatorKey = "Ctrl_InstallationSetup"
+        Me.Controls.SetChildIndex(Me.CJaldetoProgressBar1, 0)
+        Me.Controls.SetChildIndex(Me.PictureBox1, 0)
+        Me.Controls.SetChildIndex(Me.ctlInfoPage, 0)
+        Me.Controls.SetChildIndex(Me.SepPanel, 0)
+        Me.ResumeLayout(False)
+
+    End Sub
+
+End Class
