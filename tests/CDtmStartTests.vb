@@ -1,0 +1,62 @@
+Imports System.IO
+Imports IKS.DTM.FDT.Runtime
+Imports Frame
+
+''' <summary>J01-J03: the DTM's start from the frame.</summary>
+Public Class CDtmStartTests
+
+    Private Shared Function StartFrame() As CFrame
+        CFrame.RegisterAssembly(GetType(ha45d001_1_00.CDtmMain).Assembly, True)
+        Dim frame As New CFrame(Nothing)
+        frame.Show()
+        CUserDriver.Pump(100)
+        Return frame
+    End Function
+
+    <Fact>
+    Public Sub J01_AboutShowsVersionOnlyWithRuntimeContext()
+        Using frame As CFrame = StartFrame(), driver As New CUserDriver()
+            frame.Dtm.AboutDialog()
+            frame.Dtm.RTContext = Nothing
+            frame.Dtm.AboutDialog()
+            Assert.Equal(New String() {"IKS DTM Version: 1.0.0.0", "IKS DTM Version: "}, driver.Messages.ToArray())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J02_FrameFindsTheDtmOnlyWhileRegistered()
+        Dim dtmAssembly = GetType(ha45d001_1_00.CDtmMain).Assembly
+        CFrame.RegisterAssembly(dtmAssembly, True)
+        Assert.Contains(GetType(ha45d001_1_00.CDtmGUIControl), CRTRegisterServices.GetRegisteredTypes(CRTRegisterServices.RTCommProtocolId.HART))
+        CFrame.RegisterAssembly(dtmAssembly, False)
+        Assert.Empty(CRTRegisterServices.GetRegisteredTypes(CRTRegisterServices.RTCommProtocolId.HART))
+        Assert.Throws(Of InvalidOperationException)(Function() New CFrame(Nothing))
+    End Sub
+
+    <Fact>
+    Public Sub J03_WindowLayoutAndNavigationWidth()
+        Using frame As CFrame = StartFrame()
+            Dim gui = frame.DtmGUI
+            Assert.Equal(90, gui.IdentificationArea.Height)
+            Assert.True(gui.NavigationArea.Right <= gui.Splitter.Left AndAlso gui.Splitter.Right <= gui.ApplicationArea.Left)
+            Assert.True(gui.StatusBar.Top >= gui.ApplicationArea.Bottom)
+            ' automatic width: the minimum of DTMCommon.xml once the tree is used
+            gui.NavigationArea.TreeView.SelectedNode = Nothing
+            gui.NavigationArea.TreeView.SelectedNode = gui.NavigationArea.TreeView.Nodes(0)
+            CUserDriver.Pump(100)
+            Assert.Equal(150, gui.Splitter.SplitPosition)
+        End Using
+        ' automatic width off: the stored initial width
+        Dim common As String = Path.Combine(DtmMainLib.Tools.CXML.InstallPath, "XMLData", "DTMCommon.xml")
+        Dim original As String = File.ReadAllText(common)
+        Try
+            File.WriteAllText(common, original.Replace("CALCULATION</Key><Value>true", "CALCULATION</Key><Value>false"))
+            Using frame As CFrame = StartFrame()
+                Assert.Equal(220, frame.DtmGUI.Splitter.SplitPosition)
+            End Using
+        Finally
+            File.WriteAllText(common, original)
+        End Try
+    End Sub
+
+End Class
