@@ -5,9 +5,10 @@ Imports Frame
 ''' <summary>J01-J03: the DTM's start from the frame.</summary>
 Public Class CDtmStartTests
 
-    Private Shared Function StartFrame() As CFrame
+    ''' <summary>The frame as the start makes it: the DTM registered, on the simulated device (or without one).</summary>
+    Public Shared Function StartFrame(Optional ByVal a_Device As HartDevice.CHartDevice = Nothing) As CFrame
         CFrame.RegisterAssembly(GetType(ha45d001_1_00.CDtmMain).Assembly, True)
-        Dim frame As New CFrame(Nothing)
+        Dim frame As New CFrame(a_Device)
         frame.Show()
         CUserDriver.Pump(100)
         Return frame
@@ -40,11 +41,11 @@ Public Class CDtmStartTests
             Assert.Equal(90, gui.IdentificationArea.Height)
             Assert.True(gui.NavigationArea.Right <= gui.Splitter.Left AndAlso gui.Splitter.Right <= gui.ApplicationArea.Left)
             Assert.True(gui.StatusBar.Top >= gui.ApplicationArea.Bottom)
-            ' automatic width: the minimum of DTMCommon.xml once the tree is used
+            ' automatic width: the tree's width, at least the minimum and at most a third of the window (DTMCommon.xml)
             gui.NavigationArea.TreeView.SelectedNode = Nothing
             gui.NavigationArea.TreeView.SelectedNode = gui.NavigationArea.TreeView.Nodes(0)
             CUserDriver.Pump(100)
-            Assert.Equal(150, gui.Splitter.SplitPosition)
+            Assert.InRange(gui.Splitter.SplitPosition, 150, gui.Width \ 3)
         End Using
         ' automatic width off: the stored initial width
         Dim common As String = Path.Combine(DtmMainLib.Tools.CXML.InstallPath, "XMLData", "DTMCommon.xml")

@@ -222,7 +222,7 @@ Friend Class CMethodCurrentOutputSetup
     Private Sub LoadImage(ByVal a_FileName As String)
         Try
             Dim ImagePath As String = AppEnvironment.AppPath & "\Resources\PrivateImages\"
-            PictureBox1.Image = Image.FromFile((ImagePath & a_FileName).Replace("\", "\\"))
+            PictureBox1.Image = Image.FromFile((ImagePath & a_FileName).Replace("\", IO.Path.DirectorySeparatorChar))
             PictureBox1.Visible = True
         Catch ex As Exception
             ' A missing or unreadable image hides the picture box instead of failing the page.

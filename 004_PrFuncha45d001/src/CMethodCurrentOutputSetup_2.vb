@@ -257,7 +257,7 @@ Friend Class CMethodCurrentOutputSetup_2
     Private Sub LoadImage(ByVal a_FileName As String)
         Try
             Dim s As String = AppEnvironment.AppPath & "\Resources\PrivateImages\"
-            PictureBox1.Image = System.Drawing.Image.FromFile((s & a_FileName).Replace("\", "\\"))
+            PictureBox1.Image = System.Drawing.Image.FromFile((s & a_FileName).Replace("\", IO.Path.DirectorySeparatorChar))
             PictureBox1.Visible = True
         Catch ex As Exception
             PictureBox1.Visible = False

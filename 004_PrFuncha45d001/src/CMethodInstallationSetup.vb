@@ -186,7 +186,7 @@ Friend Class CMethodInstallationSetup
         Try
             Dim strImagePath As String
             strImagePath = Me.AppEnvironment.AppPath + "\Resources\PrivateImages\"
-            PictureBox1.Image = System.Drawing.Image.FromFile((strImagePath + a_FileName).Replace("\", "\\"))
+            PictureBox1.Image = System.Drawing.Image.FromFile((strImagePath + a_FileName).Replace("\", IO.Path.DirectorySeparatorChar))
             PictureBox1.Visible = True
         Catch ex As Exception
             ' A missing or unreadable image hides the picture instead of failing the page.

@@ -53,7 +53,7 @@ Friend Class CShowPrmBitMap
         End If
         'Load Image
         FileName = AppEnvironment.AppPath & "\Resources\PrivateImages\" & FileName
-        FileName = FileName.Replace("\", "\\")
+        FileName = FileName.Replace("\", IO.Path.DirectorySeparatorChar)
         With PictureBox1
             Try
                 .Image = System.Drawing.Image.FromFile(FileName)

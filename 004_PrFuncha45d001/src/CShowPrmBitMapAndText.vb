@@ -55,7 +55,7 @@ Friend Class CShowPrmBitMapAndText
                 .Visible = False
                 If FileName <> "" Then
                     FileName = AppEnvironment.AppPath & "\Resources\PrivateImages\" & FileName
-                    FileName = FileName.Replace("\", "\\")
+                    FileName = FileName.Replace("\", IO.Path.DirectorySeparatorChar)
                     .Image = System.Drawing.Image.FromFile(FileName)
                     .Visible = True
                 End If

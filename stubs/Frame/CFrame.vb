@@ -19,6 +19,10 @@ Namespace Global.Frame
         Private m_DtmGUI As CDtmActiveXInterface
         Private m_Channel As IHartChannel
         Private WithEvents m_MenuAbout As New ToolStripMenuItem("About")
+        Private WithEvents m_MenuOnline As New ToolStripMenuItem("Connect")
+        Private WithEvents m_MenuOffline As New ToolStripMenuItem("Disconnect")
+        Private WithEvents m_MenuRead As New ToolStripMenuItem("Read from device")
+        Private WithEvents m_MenuWrite As New ToolStripMenuItem("Write to device")
 
 #End Region
 
@@ -28,7 +32,7 @@ Namespace Global.Frame
         Public Shared Sub Main(ByVal a_Args() As String)
             Application.EnableVisualStyles()
             RegisterAssembly(GetType(ha45d001_1_00.CDtmMain).Assembly, True)
-            Application.Run(New CFrame(Nothing))
+            Application.Run(New CFrame(New HartDevice.CHartDevice()))
         End Sub
 
         ''' <summary>Registers the DTM assembly's classes as regasm would: through their ComRegisterFunction.</summary>
@@ -61,6 +65,9 @@ Namespace Global.Frame
             m_DtmGUI.Dock = DockStyle.Fill
             Controls.Add(m_DtmGUI)
             Dim menu As New MenuStrip()
+            Dim deviceMenu As New ToolStripMenuItem("Device")
+            deviceMenu.DropDownItems.AddRange(New ToolStripItem() {m_MenuOnline, m_MenuOffline, m_MenuRead, m_MenuWrite})
+            menu.Items.Add(deviceMenu)
             menu.Items.Add(m_MenuAbout)
             Controls.Add(menu)
             MainMenuStrip = menu
@@ -85,6 +92,27 @@ Namespace Global.Frame
 #End Region
 
 #Region "Menu"
+
+        ''' <summary>Connects the DTM to the device's channel (online) or to none (offline).</summary>
+        Public Sub SetOnline(ByVal a_Online As Boolean)
+            m_Dtm.RTContext = New CRTContext(If(a_Online, m_Channel, Nothing))
+        End Sub
+
+        Private Sub m_MenuOnline_Click(ByVal sender As Object, ByVal e As EventArgs) Handles m_MenuOnline.Click
+            SetOnline(True)
+        End Sub
+
+        Private Sub m_MenuOffline_Click(ByVal sender As Object, ByVal e As EventArgs) Handles m_MenuOffline.Click
+            SetOnline(False)
+        End Sub
+
+        Private Sub m_MenuRead_Click(ByVal sender As Object, ByVal e As EventArgs) Handles m_MenuRead.Click
+            m_Dtm.ReadFromDevice()
+        End Sub
+
+        Private Sub m_MenuWrite_Click(ByVal sender As Object, ByVal e As EventArgs) Handles m_MenuWrite.Click
+            m_Dtm.WriteToDevice()
+        End Sub
 
         Private Sub m_MenuAbout_Click(ByVal sender As Object, ByVal e As EventArgs) Handles m_MenuAbout.Click
             m_Dtm.AboutDialog()

@@ -1,32 +1,91 @@
+Imports System.Data
 Imports System.IO
+Imports System.Reflection
 Imports System.Windows.Forms
 Imports IKS.DTM.FDT.Runtime
 Imports MIDETRA.DTM.GUI.Controls
+Imports MIDETRA.DTM.PrivateFunctions
 
 Namespace Global.DtmMainLib.DtmMain
 
     ''' <summary>
-    ''' The DTM object of a HART device: installation path, runtime context, and the window it
-    ''' drives (identification and function tree).
+    ''' The DTM object of a HART device. It loads its data model (XMLData/DTMDataModel.xml): the
+    ''' parameter set, the function tree and the module functions with the moment each is called
+    ''' at; it hands functions their arguments (the parameters themselves) and environment, shows
+    ''' the panel of the chosen tree node, and owns the communication over the frame's HART channel.
     ''' </summary>
     Public Class CDtmMainPrototypeHART
         Inherits CRTInterfaceWrapper
 
 #Region "Members"
 
+        ' moments at which the data model's module functions are called (column Call)
+        Public Const CALL_TREE As String = "Tree"
+        Public Const CALL_BEFORE_WRITE As String = "BeforeWrite"
+        Public Const CALL_AFTER_READ As String = "AfterRead"
+        Public Const CALL_CHANGE As String = "Change"
+        Public Const CALL_RANGE As String = "Range"
+        Public Const CALL_DEFAULT As String = "Default"
+        Public Const CALL_OPEN As String = "Open"
+        Public Const CALL_CLOSE As String = "Close"
+
         Private m_InstallPath As String
-        Private m_IsLocked As Boolean
+        Private m_Locked As Boolean
+        Private m_Env As CAppEnvironment
+        Private m_DataModel As New DataSet()
+        Private m_Parameters As New Dictionary(Of String, CFunctionArgument)
+        Private m_Communication As CCommunication
+        Private m_PendingReads As New HashSet(Of String)
         Private m_GUI As CDtmActiveXInterface
+        Private WithEvents m_Tree As TreeView
+        Private m_Panel As IExternGUIControl
+        Private m_PanelArgs() As IFunctionArgument
+        Private m_PanelFunction As String
+        Private m_FillingTree As Boolean
 
 #End Region
 
 #Region "Constructor"
 
-        Public Sub New(ByVal a_InstallPath As String, ByVal a_IsLocked As Boolean)
+        Public Sub New(ByVal a_InstallPath As String, ByVal a_Locked As Boolean)
             m_InstallPath = a_InstallPath
             If Not m_InstallPath.EndsWith(Path.DirectorySeparatorChar) Then m_InstallPath &= Path.DirectorySeparatorChar
-            m_IsLocked = a_IsLocked
+            m_Locked = a_Locked
+            m_Env = New CAppEnvironment(m_InstallPath)
+            m_Env.SetUserLevel(1)
+            LoadDataModel()
+            RefreshRules()
         End Sub
+
+        Private Sub LoadDataModel()
+            Dim folder As String = Path.Combine(m_InstallPath, "XMLData")
+            m_DataModel.ReadXml(Path.Combine(folder, "DTMDataModel.xml"))
+            Dim texts As New DataSet()
+            Dim textFile As String = Path.Combine(folder, "DTMDataModel_" & m_Env.Language & ".xml")
+            texts.ReadXml(If(File.Exists(textFile), textFile, Path.Combine(folder, "DTMDataModel_eng.xml")))
+            Dim translations As New Dictionary(Of String, String)
+            For Each row As DataRow In texts.Tables(0).Rows
+                translations(Convert.ToString(row(0))) = Convert.ToString(row("Name"))
+            Next
+            For Each table As DataTable In New DataTable() {m_DataModel.Tables("Parameter"), m_DataModel.Tables("Function")}
+                For Each row As DataRow In table.Rows
+                    For Each column As String In New String() {"Name", "Default"}
+                        Dim text As String = Field(row, column)
+                        If text.StartsWith("$") AndAlso translations.ContainsKey(text.Substring(1)) Then row(column) = translations(text.Substring(1))
+                    Next
+                Next
+            Next
+            For Each row As DataRow In m_DataModel.Tables("Parameter").Rows
+                Dim flags As Integer = 0
+                Integer.TryParse(Field(row, "Flags"), flags)
+                m_Parameters(Field(row, "Id")) = New CFunctionArgument(Field(row, "Id"), Field(row, "Name"), Field(row, "Default"), Field(row, "Range"), Field(row, "Unit"), Field(row, "Item"), CType(flags, TTreeItemFlags), Field(row, "Comment"))
+            Next
+        End Sub
+
+        Private Shared Function Field(ByVal a_Row As DataRow, ByVal a_Column As String) As String
+            If Not a_Row.Table.Columns.Contains(a_Column) Then Return ""
+            Return Convert.ToString(a_Row(a_Column)).Trim()
+        End Function
 
 #End Region
 
@@ -39,6 +98,58 @@ Namespace Global.DtmMainLib.DtmMain
             End Get
         End Property
 
+        Public ReadOnly Property Environment() As CAppEnvironment
+            Get
+                Return m_Env
+            End Get
+        End Property
+
+        ''' <summary>A parameter of the DTM's parameter set.</summary>
+        Public ReadOnly Property Parameter(ByVal a_Id As String) As CFunctionArgument
+            Get
+                Return m_Parameters(a_Id)
+            End Get
+        End Property
+
+        ''' <summary>The panel shown in the application area, or Nothing.</summary>
+        Public ReadOnly Property OpenPanel() As IExternGUIControl
+            Get
+                Return m_Panel
+            End Get
+        End Property
+
+        ''' <summary>Connects the DTM to the frame's HART channel (none = offline).</summary>
+        Public Overrides Property RTContext() As CRTContext
+            Get
+                Return MyBase.RTContext
+            End Get
+            Set(ByVal value As CRTContext)
+                MyBase.RTContext = value
+                If m_Communication IsNot Nothing Then RemoveHandler m_Communication.ReadAsyncEvent, AddressOf StoreReadValue
+                m_Communication = Nothing
+                If value IsNot Nothing AndAlso value.Channel IsNot Nothing Then
+                    m_Communication = New CCommunication(AddressOf value.Channel.Transfer, AddressOf CheckWrite, AddressOf DeviceItems)
+                    AddHandler m_Communication.ReadAsyncEvent, AddressOf StoreReadValue
+                End If
+                m_Env.SetCommunication(m_Communication)
+                For Each prm As CFunctionArgument In m_Parameters.Values
+                    prm.Connected = m_Communication IsNot Nothing
+                Next
+                If m_Panel IsNot Nothing Then m_Panel.UpdateDataToExternalControl(m_PanelArgs, m_Env)
+                ShowIdentification()
+            End Set
+        End Property
+
+        Public Property UserLevel() As Integer
+            Get
+                Return m_Env.UserLevel
+            End Get
+            Set(ByVal value As Integer)
+                m_Env.SetUserLevel(value)
+                RefreshRules()
+            End Set
+        End Property
+
 #End Region
 
 #Region "Frame functions"
@@ -49,9 +160,258 @@ Namespace Global.DtmMainLib.DtmMain
         ''' <summary>Joins the DTM's window to the DTM: fills its identification and function tree.</summary>
         Public Overridable Sub AttachGUI(ByVal a_GUI As CDtmActiveXInterface)
             m_GUI = a_GUI
-            Dim tree As TreeView = a_GUI.NavigationArea.TreeView
-            tree.Nodes.Clear()
-            tree.Nodes.Add(New TreeNode(GetType(CDtmMainPrototypeHART).Name))
+            m_Tree = a_GUI.NavigationArea.TreeView
+            FillTree()
+            ShowIdentification()
+        End Sub
+
+        ''' <summary>Reads every parameter that has a communication item from the device.</summary>
+        Public Sub ReadFromDevice()
+            If m_Communication Is Nothing Then Return
+            Dim items() As String = DeviceItems()
+            m_PendingReads.UnionWith(items)
+            m_Communication.readAsyncGroup(items)
+        End Sub
+
+        ''' <summary>Writes the parameters changed since the last read or write to the device.</summary>
+        Public Sub WriteToDevice()
+            If m_Communication Is Nothing Then Return
+            Dim items As New List(Of String)
+            Dim values As New List(Of String)
+            For Each prm As CFunctionArgument In m_Parameters.Values
+                If prm.CommunicationItem <> "" AndAlso (prm.ParameterFlags And TParameterFlags.Modified) <> 0 Then
+                    items.Add(prm.CommunicationItem)
+                    values.Add(prm.Value)
+                End If
+            Next
+            If items.Count > 0 Then m_Communication.writeAsyncGroup(items.ToArray(), values.ToArray())
+        End Sub
+
+#End Region
+
+#Region "Module functions"
+
+        ''' <summary>The arguments of a function of the data model: its parameters, in the order it names them.</summary>
+        Public Function Arguments(ByVal a_Function As DataRow) As IFunctionArgument()
+            Dim ids() As String = Field(a_Function, "Args").Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
+            Dim args(ids.Length - 1) As IFunctionArgument
+            For i As Integer = 0 To ids.Length - 1
+                args(i) = m_Parameters(ids(i).Trim())
+            Next
+            Return args
+        End Function
+
+        ''' <summary>Calls a function of the data model: its shared method, or without one its (args, env) constructor.</summary>
+        Public Function CallFunction(ByVal a_Function As DataRow, ByVal a_Args() As IFunctionArgument) As Object
+            Dim t As Type = Type.GetType(Field(a_Function, "Class"), True)
+            Dim callArgs() As Object = {a_Args, m_Env}
+            Try
+                If Field(a_Function, "Method") = "" Then
+                    Return Activator.CreateInstance(t, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic, Nothing, callArgs, Nothing)
+                End If
+                Return t.GetMethod(Field(a_Function, "Method"), BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic).Invoke(Nothing, callArgs)
+            Catch ex As TargetInvocationException
+                Throw ex.InnerException
+            End Try
+        End Function
+
+        ''' <summary>
+        ''' Calls the module functions declared for a moment (and trigger). A String result becomes
+        ''' the range, default or value of the function's target parameter; the result is False when
+        ''' a Boolean function refused.
+        ''' </summary>
+        Public Function RunCalls(ByVal a_Call As String, Optional ByVal a_Trigger As String = "") As Boolean
+            Dim result As Boolean = True
+            For Each fct As DataRow In m_DataModel.Tables("Function").Rows
+                If Field(fct, "Call") <> a_Call OrElse (a_Trigger <> "" AndAlso Field(fct, "Trigger") <> a_Trigger) Then Continue For
+                Dim answer As Object = CallFunction(fct, Arguments(fct))
+                If TypeOf answer Is Boolean Then
+                    result = result And CBool(answer)
+                ElseIf TypeOf answer Is String AndAlso Field(fct, "Target") <> "" Then
+                    Dim target As CFunctionArgument = m_Parameters(Field(fct, "Target"))
+                    Select Case a_Call
+                        Case CALL_RANGE : target.SetRange(CStr(answer))
+                        Case CALL_DEFAULT : target.SetDefaultValue(CStr(answer))
+                        Case Else : target.Value = CStr(answer)
+                    End Select
+                End If
+            Next
+            Return result
+        End Function
+
+        ''' <summary>Ranges, defaults and the tree's access rules, after the parameter set changed.</summary>
+        Private Sub RefreshRules()
+            RunCalls(CALL_RANGE)
+            RunCalls(CALL_DEFAULT)
+            RunCalls(CALL_TREE)
+            If m_Tree IsNot Nothing Then FillTree()
+        End Sub
+
+        ''' <summary>The write checks, run before each write to the device.</summary>
+        Private Function CheckWrite(ByVal a_Items() As String) As Boolean
+            m_Env.SetCurrentAction(TCurrentAction.Write_Device)
+            Try
+                Return RunCalls(CALL_BEFORE_WRITE)
+            Finally
+                m_Env.SetCurrentAction(TCurrentAction.None)
+            End Try
+        End Function
+
+        Private Function DeviceItems() As String()
+            Dim items As New List(Of String)
+            For Each prm As CFunctionArgument In m_Parameters.Values
+                If prm.DeviceItem <> "" AndAlso Not items.Contains(prm.DeviceItem) Then items.Add(prm.DeviceItem)
+            Next
+            Return items.ToArray()
+        End Function
+
+        ''' <summary>Every value read from the device goes into the parameter set.</summary>
+        Private Sub StoreReadValue(ByVal a_args As IReadItemEventArgs)
+            If a_args.ResponseCodeClass = TResponseCodeClass.tiSuccess Then
+                For Each prm As CFunctionArgument In m_Parameters.Values
+                    If prm.DeviceItem = a_args.Item Then
+                        prm.Value = a_args.Value
+                        prm.ParameterFlags = prm.ParameterFlags And Not TParameterFlags.Modified
+                    End If
+                Next
+            End If
+            If m_PendingReads.Remove(a_args.Item) AndAlso m_PendingReads.Count = 0 Then
+                m_Env.SetCurrentAction(TCurrentAction.Read_Device)
+                RunCalls(CALL_AFTER_READ)
+                m_Env.SetCurrentAction(TCurrentAction.None)
+                RefreshRules()
+                ShowIdentification()
+            End If
+        End Sub
+
+#End Region
+
+#Region "Window"
+
+        ''' <summary>The identification lines of the data model, with {Id} replaced by the parameter's value.</summary>
+        Private Sub ShowIdentification()
+            If m_GUI Is Nothing OrElse m_DataModel.Tables("Identification") Is Nothing Then Return
+            For Each row As DataRow In m_DataModel.Tables("Identification").Rows
+                m_GUI.SetIdentification(CInt(Field(row, "Line")), Expand(Field(row, "Left")), Expand(Field(row, "Right")))
+            Next
+            m_GUI.StatusText = If(m_Communication Is Nothing, "Offline", "Online")
+        End Sub
+
+        Private Function Expand(ByVal a_Text As String) As String
+            For Each prm As CFunctionArgument In m_Parameters.Values
+                a_Text = a_Text.Replace("{" & prm.Id & "}", prm.Value)
+            Next
+            Return a_Text
+        End Function
+
+        ''' <summary>The tree of the functions with no Call column; a node's Enable parameter decides by its flags whether it is enabled or hidden.</summary>
+        Private Sub FillTree()
+            Dim selected As String = If(m_Tree.SelectedNode Is Nothing, "", CStr(m_Tree.SelectedNode.Tag))
+            Dim expanded As New List(Of String)
+            Dim nodes As New Dictionary(Of String, TreeNode)
+            For Each fct As DataRow In m_DataModel.Tables("Function").Rows
+                Dim found() As TreeNode = m_Tree.Nodes.Find(Field(fct, "Id"), True)
+                If found.Length > 0 AndAlso found(0).IsExpanded Then expanded.Add(Field(fct, "Id"))
+            Next
+            m_FillingTree = True
+            m_Tree.BeginUpdate()
+            m_Tree.Nodes.Clear()
+            For Each fct As DataRow In m_DataModel.Tables("Function").Rows
+                If Field(fct, "Call") <> "" Then Continue For
+                Dim flags As TTreeItemFlags = TTreeItemFlags.TIF_ENABLED
+                If Field(fct, "Enable") <> "" Then flags = m_Parameters(Field(fct, "Enable")).TreeItemFlags
+                If (flags And TTreeItemFlags.TIF_FIRMWARE_DISABLED) <> 0 Then Continue For
+                Dim node As New TreeNode(Field(fct, "Name")) With {.Tag = Field(fct, "Id"), .Name = Field(fct, "Id")}
+                If (flags And TTreeItemFlags.TIF_ENABLED) = 0 Then node.ForeColor = SystemColors.GrayText
+                Dim parent As String = Field(fct, "Parent")
+                If nodes.ContainsKey(parent) Then nodes(parent).Nodes.Add(node) Else m_Tree.Nodes.Add(node)
+                nodes(Field(fct, "Id")) = node
+            Next
+            For Each id As String In expanded
+                If nodes.ContainsKey(id) Then nodes(id).Expand()
+            Next
+            If m_Tree.Nodes.Count > 0 Then m_Tree.Nodes(0).Expand()
+            If nodes.ContainsKey(selected) Then m_Tree.SelectedNode = nodes(selected)
+            m_Tree.EndUpdate()
+            m_FillingTree = False
+        End Sub
+
+        Private Function FindFunction(ByVal a_Id As String) As DataRow
+            For Each fct As DataRow In m_DataModel.Tables("Function").Rows
+                If Field(fct, "Id") = a_Id Then Return fct
+            Next
+            Return Nothing
+        End Function
+
+        ''' <summary>Opens the function of a tree node (by its Id) in the application area.</summary>
+        Public Sub OpenFunction(ByVal a_Id As String)
+            Dim fct As DataRow = FindFunction(a_Id)
+            If Not ClosePanel() OrElse fct Is Nothing OrElse Field(fct, "Class") = "" Then Return
+            RunCalls(CALL_OPEN, a_Id)
+            m_PanelArgs = Arguments(fct)
+            m_Panel = TryCast(CallFunction(fct, m_PanelArgs), IExternGUIControl)
+            If m_Panel Is Nothing Then Return
+            m_PanelFunction = a_Id
+            m_Panel.Locked = m_Locked
+            Dim ctrl As Control = m_Panel.ExternControl
+            ctrl.Dock = DockStyle.Fill
+            m_GUI.ApplicationArea.Controls.Add(ctrl)
+            ctrl.BringToFront()
+            m_Panel.UpdateDataToExternalControl(m_PanelArgs, m_Env)
+            AddHandler m_Panel.updateDataEvent, AddressOf PanelUpdateData
+        End Sub
+
+        ''' <summary>Asks the open panel to close; it stays when its Close returns False.</summary>
+        Public Function ClosePanel() As Boolean
+            If m_Panel Is Nothing Then Return True
+            Dim close As MethodInfo = m_Panel.GetType().GetMethod("Close", BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic, Nothing, Type.EmptyTypes, Nothing)
+            If close IsNot Nothing AndAlso close.ReturnType Is GetType(Boolean) AndAlso Not CBool(close.Invoke(m_Panel, Nothing)) Then Return False
+            RemoveHandler m_Panel.updateDataEvent, AddressOf PanelUpdateData
+            m_GUI.ApplicationArea.Controls.Remove(m_Panel.ExternControl)
+            m_Panel.ExternControl.Dispose()
+            m_Panel = Nothing
+            RunCalls(CALL_CLOSE, m_PanelFunction)
+            Return True
+        End Function
+
+        ''' <summary>The panel's data changed: take it over at once, run the rules, and hand it back.</summary>
+        Private Sub PanelUpdateData(ByVal sender As Object, ByVal e As EventArgs)
+            Dim panel As IExternGUIControl = m_Panel
+            Dim args() As IFunctionArgument = m_PanelArgs
+            Dim before(args.Length - 1) As String
+            For i As Integer = 0 To args.Length - 1
+                before(i) = args(i).Value
+            Next
+            panel.UpdateDataFromExternalControl(args, m_Env)
+            Dim ids As New List(Of String)
+            Dim own() As IFunctionArgument = Arguments(FindFunction(m_PanelFunction))
+            For i As Integer = 0 To args.Length - 1
+                Dim prm As CFunctionArgument = CType(own(i), CFunctionArgument)
+                If args(i) IsNot prm Then
+                    prm.CopyFrom(args(i))
+                    args(i) = prm
+                End If
+                If prm.Value <> before(i) Then
+                    prm.ParameterFlags = prm.ParameterFlags Or TParameterFlags.Modified
+                    ids.Add(prm.Id)
+                End If
+            Next
+            For Each id As String In ids
+                RunCalls(CALL_CHANGE, id)
+            Next
+            If ids.Count > 0 Then
+                RefreshRules()
+                ShowIdentification()
+            End If
+        End Sub
+
+        Private Sub m_Tree_BeforeSelect(ByVal sender As Object, ByVal e As TreeViewCancelEventArgs) Handles m_Tree.BeforeSelect
+            If m_FillingTree Then Return
+            If e.Node.ForeColor = SystemColors.GrayText OrElse Not ClosePanel() Then e.Cancel = True
+        End Sub
+
+        Private Sub m_Tree_AfterSelect(ByVal sender As Object, ByVal e As TreeViewEventArgs) Handles m_Tree.AfterSelect
+            If Not m_FillingTree Then OpenFunction(CStr(e.Node.Tag))
         End Sub
 
 #End Region

@@ -425,7 +425,7 @@ Namespace Functions
                 Dim l_variable As Double
                 Dim l_calcul As Double
                 Try
-                    l_variable = Convert.ToDouble(a_args(1))
+                    l_variable = a_args(1).DoubleValue
                     l_calcul = l_variable
                     l_variable = l_variable / 86400
                     ' For example, 90061 seconds gives 1 day (86400), 1 hour (3600 of the

@@ -1,0 +1,209 @@
+Namespace Global.MIDETRA.DTM.PrivateFunctions
+
+    ''' <summary>Sends one item over the HART channel (a_WriteValue Nothing = read); returns {response code, device status}, Nothing when no answer came.</summary>
+    Public Delegate Function HartItemTransfer(ByVal a_Item As String, ByVal a_WriteValue As String, ByRef a_Value As String) As Byte()
+
+    ''' <summary>The answer to one communication item.</summary>
+    Public Class CItemEventArgs
+        Implements IReadItemEventArgs
+
+        Private m_Item As String
+        Private m_Value As String
+        Private m_ResponseCode As Byte()
+
+        Public Sub New(ByVal a_Item As String, ByVal a_Value As String, ByVal a_ResponseCode As Byte())
+            m_Item = a_Item
+            m_Value = If(a_Value, "")
+            m_ResponseCode = If(a_ResponseCode, New Byte() {})
+        End Sub
+
+        Public ReadOnly Property Item() As String Implements ICommunicationItemEventArgs.Item
+            Get
+                Return m_Item
+            End Get
+        End Property
+
+        Public ReadOnly Property ResponseCode() As Byte() Implements ICommunicationItemEventArgs.ResponseCode
+            Get
+                Return m_ResponseCode
+            End Get
+        End Property
+
+        Public ReadOnly Property ResponseCodeClass() As TResponseCodeClass Implements ICommunicationItemEventArgs.ResponseCodeClass
+            Get
+                If m_ResponseCode.Length = 0 Then Return TResponseCodeClass.tiLocalError
+                Return If(m_ResponseCode(0) = 0, TResponseCodeClass.tiSuccess, TResponseCodeClass.tiDeviceError)
+            End Get
+        End Property
+
+        Public ReadOnly Property ResponseCodeText() As String Implements ICommunicationItemEventArgs.ResponseCodeText
+            Get
+                If m_ResponseCode.Length = 0 Then Return "No answer from the device"
+                Dim text As String
+                Select Case m_ResponseCode(0)
+                    Case 0 : text = "Success"
+                    Case 2 : text = "Invalid selection"
+                    Case 3 : text = "Passed parameter too large"
+                    Case 4 : text = "Passed parameter too small"
+                    Case 5 : text = "Too few data bytes received"
+                    Case 6 : text = "Device-specific command error"
+                    Case 7 : text = "In write protect mode"
+                    Case 8 : text = "Update in progress"
+                    Case 10 : text = "Port must be reset"
+                    Case 16 : text = "Access restricted"
+                    Case 23 : text = "No command specific error"
+                    Case 31 : text = "Wrong password"
+                    Case 32 : text = "Device is busy"
+                    Case 64 : text = "Command not implemented"
+                    Case Else : text = "Device error"
+                End Select
+                Return m_ResponseCode(0).ToString() & " - " & text
+            End Get
+        End Property
+
+        Public ReadOnly Property Value() As String Implements IReadItemEventArgs.Value
+            Get
+                Return m_Value
+            End Get
+        End Property
+
+        Public ReadOnly Property IntValue() As Integer Implements IReadItemEventArgs.IntValue
+            Get
+                Dim d As Double
+                If Double.TryParse(m_Value, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, d) Then Return CInt(Math.Truncate(d))
+                Return 0
+            End Get
+        End Property
+
+    End Class
+
+    ''' <summary>
+    ''' The DTM's communication over its HART channel. Each call sends its items at once and
+    ''' raises one event per answered item later, on the UI thread; abortAllAsync drops the events
+    ''' still pending.
+    ''' </summary>
+    Public Class CCommunication
+        Implements ICommunication
+
+#Region "Members"
+
+        Public Delegate Function WriteCheck(ByVal a_Items() As String) As Boolean
+
+        Private m_Transfer As HartItemTransfer
+        Private m_WriteCheck As WriteCheck
+        Private m_DeviceItems As Func(Of String())
+        Private m_Marshal As New Control()
+        Private m_InvokeControl As Control
+        Private m_Generation As Integer
+
+        Public Event ReadAsyncEvent(ByVal a_args As IReadItemEventArgs) Implements ICommunication.ReadAsyncEvent
+        Public Event WriteAsyncEvent(ByVal a_args As ICommunicationItemEventArgs) Implements ICommunication.WriteAsyncEvent
+        Public Event ErrorAsyncEvent(ByVal a_args As ICommunicationItemEventArgs) Implements ICommunication.ErrorAsyncEvent
+
+#End Region
+
+        ''' <summary>Made on the UI thread. a_WriteCheck runs the DTM's write checks before every write; a_DeviceItems lists every item of a complete upload.</summary>
+        Public Sub New(ByVal a_Transfer As HartItemTransfer, ByVal a_WriteCheck As WriteCheck, ByVal a_DeviceItems As Func(Of String()))
+            m_Transfer = a_Transfer
+            m_WriteCheck = a_WriteCheck
+            m_DeviceItems = a_DeviceItems
+            ' the handle lets the events reach the UI thread through BeginInvoke
+            Dim handle As IntPtr = m_Marshal.Handle
+        End Sub
+
+#Region "ICommunication"
+
+        Public Property invokeControl() As Control Implements ICommunication.invokeControl
+            Get
+                Return m_InvokeControl
+            End Get
+            Set(ByVal value As Control)
+                m_InvokeControl = value
+            End Set
+        End Property
+
+        Public Sub openConnection(Optional ByVal a_Validate As TValidateType = TValidateType.VALIDATE_TYPE_ONLY_ONE) Implements ICommunication.openConnection
+        End Sub
+
+        Public Sub closeConnection() Implements ICommunication.closeConnection
+        End Sub
+
+        Public Sub abortAllAsync() Implements ICommunication.abortAllAsync
+            m_Generation += 1
+        End Sub
+
+        Public Sub readAsyncGroup(ByVal a_Items() As String) Implements ICommunication.readAsyncGroup
+            For Each item As String In a_Items
+                Dim value As String = Nothing
+                Dim code As Byte() = m_Transfer(item, Nothing, value)
+                Post(item, value, code, False)
+            Next
+        End Sub
+
+        Public Sub readAsyncGroup(ByVal a_ReqItems() As String, ByVal a_ReqValues() As String, ByVal a_ResItems() As String) Implements ICommunication.readAsyncGroup
+            Dim code As Byte() = Nothing
+            For i As Integer = 0 To a_ReqItems.Length - 1
+                code = m_Transfer(a_ReqItems(i), a_ReqValues(i), Nothing)
+            Next
+            For Each item As String In a_ResItems
+                Dim value As String = Nothing
+                If code IsNot Nothing AndAlso code.Length > 0 Then code = m_Transfer(item, Nothing, value)
+                Post(item, value, code, False)
+            Next
+        End Sub
+
+        Public Sub writeAsyncGroup(ByVal a_Items() As String, ByVal a_Values() As String) Implements ICommunication.writeAsyncGroup
+            If Not m_WriteCheck(a_Items) Then
+                ' refused by the DTM's write checks: nothing is sent
+                For Each item As String In a_Items
+                    Post(item, Nothing, Nothing, True)
+                Next
+                Return
+            End If
+            For i As Integer = 0 To a_Items.Length - 1
+                Dim value As String = Nothing
+                Dim code As Byte() = m_Transfer(a_Items(i), Convert.ToString(a_Values(i)), value)
+                Post(a_Items(i), a_Values(i), code, True)
+            Next
+        End Sub
+
+        Public Sub readCompleteDeviceAsync(ByVal a_Callback As ReadCompleteDeviceCallback) Implements ICommunication.readCompleteDeviceAsync
+            Dim items() As String = m_DeviceItems()
+            For i As Integer = 0 To items.Length - 1
+                Dim value As String = Nothing
+                Dim code As Byte() = m_Transfer(items(i), Nothing, value)
+                Post(items(i), value, code, False)
+                Dim percent As Integer = CInt((i + 1) * 100 / items.Length)
+                Dim errorText As String = If(code Is Nothing, New CItemEventArgs(items(i), Nothing, Nothing).ResponseCodeText, "")
+                ' progress goes on after an abort, as the upload itself does
+                m_Marshal.BeginInvoke(New MethodInvoker(Sub() a_Callback(percent, errorText)))
+                If code Is Nothing Then Exit For
+            Next
+        End Sub
+
+#End Region
+
+#Region "Events"
+
+        ''' <summary>Raises the item's event on the UI thread once the caller has returned, unless aborted by then.</summary>
+        Private Sub Post(ByVal a_Item As String, ByVal a_Value As String, ByVal a_Code As Byte(), ByVal a_Write As Boolean)
+            Dim generation As Integer = m_Generation
+            Dim args As New CItemEventArgs(a_Item, a_Value, a_Code)
+            Dim target As Control = If(m_InvokeControl IsNot Nothing AndAlso m_InvokeControl.IsHandleCreated, m_InvokeControl, m_Marshal)
+            target.BeginInvoke(New MethodInvoker(Sub()
+                                                     If generation <> m_Generation Then Return
+                                                     If args.ResponseCodeClass = TResponseCodeClass.tiLocalError Then
+                                                         RaiseEvent ErrorAsyncEvent(args)
+                                                     ElseIf a_Write Then
+                                                         RaiseEvent WriteAsyncEvent(args)
+                                                     Else
+                                                         RaiseEvent ReadAsyncEvent(args)
+                                                     End If
+                                                 End Sub))
+        End Sub
+
+#End Region
+
+    End Class
+
+End Namespace

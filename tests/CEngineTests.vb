@@ -1,0 +1,137 @@
+Imports MIDETRA.DTM.PrivateFunctions
+Imports HartDevice
+Imports Frame
+
+''' <summary>The function engine, the data model's module functions and the communication (J05-J09).</summary>
+Public Class CEngineTests
+
+    Private m_Device As New CHartDevice()
+
+    Private Function StartOnline() As CFrame
+        Dim frame As CFrame = CDtmStartTests.StartFrame(m_Device)
+        frame.Dtm.ReadFromDevice()
+        CUserDriver.PumpUntil(Function() frame.Dtm.Parameter("DEVICE_READ_DONE").Value <> "")
+        Return frame
+    End Function
+
+    Private Shared Function TreeNode(ByVal a_Frame As CFrame, ByVal a_Id As String) As TreeNode
+        Dim found As TreeNode = Nothing
+        Dim search As Action(Of TreeNodeCollection) = Sub(nodes)
+                                                          For Each node As TreeNode In nodes
+                                                              If CStr(node.Tag) = a_Id Then found = node
+                                                              search(node.Nodes)
+                                                          Next
+                                                      End Sub
+        search(a_Frame.DtmGUI.NavigationArea.TreeView.Nodes)
+        Return found
+    End Function
+
+    <Fact>
+    Public Sub ReadsTheDeviceAndWritesAChangedParameterBackOnline()
+        Using frame As CFrame = StartOnline()
+            Assert.Equal("TANK-7", frame.Dtm.Parameter("TAG").Value)
+            Assert.Equal("TANK-7", frame.DtmGUI.IdentificationArea.Controls(0).Controls(0).Controls(0).Controls(2).Controls(1).Text)
+            frame.Dtm.Parameter("TANK_HEIGHT").Value = "14"
+            frame.Dtm.Parameter("TANK_HEIGHT").ParameterFlags = TParameterFlags.Modified
+            frame.Dtm.WriteToDevice()
+            CUserDriver.PumpUntil(Function() m_Device.Value("TANK_HEIGHT") = "14")
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OfflineValuesStayInTheParameterSet()
+        Using frame As CFrame = CDtmStartTests.StartFrame(m_Device)
+            frame.SetOnline(False)
+            Assert.Equal("", frame.Dtm.Parameter("TAG").CommunicationItem)
+            frame.Dtm.Parameter("TAG").Value = "OFFLINE"
+            frame.Dtm.ReadFromDevice()
+            frame.Dtm.WriteToDevice()
+            CUserDriver.Pump(200)
+            Assert.Equal("OFFLINE", frame.Dtm.Parameter("TAG").Value)
+            Assert.Equal("TANK-7", m_Device.Value("TAG"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J05_HartDateOutsideItsRangeIsRefused()
+        Using frame As CFrame = CDtmStartTests.StartFrame()
+            Dim dateArg As CFunctionArgument = frame.Dtm.Parameter("DEVICE_DATE")
+            dateArg.Value = "Thu, 01 Jan 2156 00:00:00 GMT"
+            frame.Dtm.RunCalls("Change", "DEVICE_DATE")
+            Assert.Equal(TParameterFlags.Invalid, dateArg.ParameterFlags And TParameterFlags.Invalid)
+            Assert.NotEqual("", dateArg.ErrorMessage)
+            dateArg.Value = "Tue, 01 Jan 2030 00:00:00 GMT"
+            frame.Dtm.RunCalls("Change", "DEVICE_DATE")
+            Assert.Equal(TParameterFlags.None, dateArg.ParameterFlags And TParameterFlags.Invalid)
+            Assert.Equal("", dateArg.ErrorMessage)
+        End Using
+    End Sub
+
+    <Theory>
+    <InlineData("WRITE_PROTECTION", "", "write protect")>
+    <InlineData("LOCAL_CONTROL", "", "local")>
+    <InlineData("", "GLOBAL_RW_ACTIVE", "access level")>
+    Public Sub J06_RefusedWriteShowsItsMessageAndDoesNotWrite(ByVal a_DeviceItem As String, ByVal a_Parameter As String, ByVal a_Message As String)
+        If a_DeviceItem <> "" Then m_Device.Value(a_DeviceItem) = "1"
+        Using frame As CFrame = StartOnline(), driver As New CUserDriver()
+            If a_Parameter <> "" Then frame.Dtm.Parameter(a_Parameter).Value = "1"
+            frame.Dtm.Parameter("TANK_HEIGHT").Value = "3"
+            frame.Dtm.Parameter("TANK_HEIGHT").ParameterFlags = TParameterFlags.Modified
+            frame.Dtm.WriteToDevice()
+            CUserDriver.PumpUntil(Function() driver.Messages.Count > 0)
+            CUserDriver.Pump(200)
+            Assert.Contains(a_Message, driver.Messages(0).ToLower())
+            Assert.Equal("12.5", m_Device.Value("TANK_HEIGHT"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J07_TreeItemsFollowTheAccessRules()
+        m_Device.Value("APPLICATION_MODE") = "0"
+        Using frame As CFrame = StartOnline()
+            Assert.Equal(SystemColors.GrayText, TreeNode(frame, "Conversion").ForeColor)
+            Assert.NotEqual(SystemColors.GrayText, TreeNode(frame, "Dielectric").ForeColor)
+            Assert.Equal(SystemColors.GrayText, TreeNode(frame, "LocalOperator").ForeColor)
+        End Using
+        ' a WHG device: product configuration, conversion and user alarms off, local operator on
+        m_Device.Value("APPLICATION_MODE") = "1"
+        m_Device.Value("DEVICE_ID") = "RLT-45D00WHG-4711"
+        Using frame As CFrame = StartOnline()
+            Assert.Equal(SystemColors.GrayText, TreeNode(frame, "Conversion").ForeColor)
+            Assert.NotEqual(SystemColors.GrayText, TreeNode(frame, "LocalOperator").ForeColor)
+            Assert.Equal(TTreeItemFlags.TIF_ENABLED Or CType(FTreeItemFlags.ReadOnly, TTreeItemFlags), frame.Dtm.Parameter("TI_CONFIGURATION").TreeItemFlags)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J08_RangesDefaultsAndOptionLists()
+        Using frame As CFrame = StartOnline()
+            Assert.Equal("0.3..12.5", frame.Dtm.Parameter("BLOCK_DISTANCE").Range)
+            Assert.Equal("1..5", frame.Dtm.Parameter("OUTPUT_FUNCTION").Range)
+            ' below the antenna extension the block distance is set to it, with a warning
+            Using driver As New CUserDriver()
+                frame.Dtm.Parameter("BLOCK_DISTANCE").Value = "0.05"
+                frame.Dtm.RunCalls("Change", "BLOCK_DISTANCE")
+                Assert.Equal(0.1, frame.Dtm.Parameter("BLOCK_DISTANCE").DoubleValue)
+                Assert.Single(driver.Messages)
+            End Using
+        End Using
+        m_Device.Value("DEVICE_ID") = "RLT-45D00WHG-4711"
+        Using frame As CFrame = StartOnline()
+            Assert.Equal("1,2", frame.Dtm.Parameter("OUTPUT_FUNCTION").Range)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J09_UnitSynchronisationAndUtilities()
+        Using frame As CFrame = StartOnline()
+            Assert.Equal("1D  1H  1'  1'' ", frame.Dtm.Parameter("OPERATING_TIME_TEXT").Value)
+            Assert.Equal("7", frame.Dtm.Parameter("NAMUR_STATUS").Value)
+            Assert.Equal("TANK-7", frame.Dtm.Parameter("TAG").Value)
+            frame.Dtm.Parameter("LENGTH_UNIT").Value = "49"
+            frame.Dtm.RunCalls("Change", "LENGTH_UNIT")
+            Assert.Equal(12500, frame.Dtm.Parameter("TANK_HEIGHT").DoubleValue, 3)
+        End Using
+    End Sub
+
+End Class
