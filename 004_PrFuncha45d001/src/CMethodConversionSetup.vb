@@ -523,6 +523,7 @@ Partial Friend Class CMethodConversionSetup
                 unitConvArgs(30) = Me.FunctionArguments(118)
 
                 JALDETO.Conversion.CUnitConversion.DoUnitConversion(unitConvArgs, Me.AppEnvironment)
+                Me.FunctionArguments(freeUnitTableID).IntValue = iUnitTableIndex
             End If
 
             If (a_unit = eConversionTableHeader.LengthUnit) Then
@@ -790,7 +791,7 @@ Partial Friend Class CMethodConversionSetup
     Private Sub LoadImage(ByVal a_FileName As String)
         Try
             Dim imagePath As String = Me.AppEnvironment.AppPath & "\Resources\PrivateImages\"
-            Me.PictureBox1.Image = Image.FromFile((imagePath & a_FileName).Replace("\", "\\"))
+            Me.PictureBox1.Image = Image.FromFile((imagePath & a_FileName).Replace("\", IO.Path.DirectorySeparatorChar))
             Me.PictureBox1.Visible = True
         Catch exc As Exception
             Me.PictureBox1.Visible = False
@@ -1108,6 +1109,7 @@ Partial Friend Class CMethodConversionSetup
                     ' replaces the cells written during calculation.
                     m_DisplayLevelFormat = Me.FunctionArguments(3).Value
                     m_DisplayVolumeFormat = Me.FunctionArguments(7).Value
+                    m_ActualTable.IncreasingType = m_ActualTable.Y(0) < m_ActualTable.Y(1)
 
                     Me.UpdateFlexGrid()
                     Me.UpdateChart()

@@ -163,6 +163,11 @@ Namespace Global.C1.Win.C1Chart
       MyBase.OnFontChanged(e)
       StateChanged()
     End Sub
+
+    ''' <summary>A chart that fills its parent takes the parent's size, also where the parent's own scaling is held by its maximum size.</summary>
+    Protected Overrides Sub ScaleControl(a_Factor As SizeF, a_Specified As BoundsSpecified)
+      If Dock <> DockStyle.Fill Then MyBase.ScaleControl(a_Factor, a_Specified)
+    End Sub
 #End Region
 
 #Region "Layout and coordinates"

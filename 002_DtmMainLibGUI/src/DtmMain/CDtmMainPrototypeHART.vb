@@ -35,7 +35,10 @@ Namespace Global.DtmMainLib.DtmMain
         Private m_DataModel As New DataSet()
         Private m_Parameters As New Dictionary(Of String, CFunctionArgument)
         Private m_Communication As CCommunication
+        Private m_CommandItems As New HashSet(Of String)
         Private m_PendingReads As New HashSet(Of String)
+        Private m_PendingWrites As New HashSet(Of String)
+        Private m_FailedItems As New List(Of String)
         Private m_GUI As CDtmActiveXInterface
         Private WithEvents m_Tree As TreeView
         Private m_Panel As IExternGUIControl
@@ -78,6 +81,7 @@ Namespace Global.DtmMainLib.DtmMain
             For Each row As DataRow In m_DataModel.Tables("Parameter").Rows
                 Dim flags As Integer = 0
                 Integer.TryParse(Field(row, "Flags"), flags)
+                If Field(row, "Read") = "0" Then m_CommandItems.Add(Field(row, "Item"))
                 m_Parameters(Field(row, "Id")) = New CFunctionArgument(Field(row, "Id"), Field(row, "Name"), Field(row, "Default"), Field(row, "Range"), Field(row, "Unit"), Field(row, "Item"), CType(flags, TTreeItemFlags), Field(row, "Comment"))
             Next
         End Sub
@@ -125,11 +129,17 @@ Namespace Global.DtmMainLib.DtmMain
             End Get
             Set(ByVal value As CRTContext)
                 MyBase.RTContext = value
-                If m_Communication IsNot Nothing Then RemoveHandler m_Communication.ReadAsyncEvent, AddressOf StoreReadValue
+                If m_Communication IsNot Nothing Then
+                    RemoveHandler m_Communication.ReadAsyncEvent, AddressOf StoreReadValue
+                    RemoveHandler m_Communication.WriteAsyncEvent, AddressOf DeviceAnswered
+                    RemoveHandler m_Communication.ErrorAsyncEvent, AddressOf DeviceAnswered
+                End If
                 m_Communication = Nothing
                 If value IsNot Nothing AndAlso value.Channel IsNot Nothing Then
                     m_Communication = New CCommunication(AddressOf value.Channel.Transfer, AddressOf CheckWrite, AddressOf DeviceItems)
                     AddHandler m_Communication.ReadAsyncEvent, AddressOf StoreReadValue
+                    AddHandler m_Communication.WriteAsyncEvent, AddressOf DeviceAnswered
+                    AddHandler m_Communication.ErrorAsyncEvent, AddressOf DeviceAnswered
                 End If
                 m_Env.SetCommunication(m_Communication)
                 For Each prm As CFunctionArgument In m_Parameters.Values
@@ -184,6 +194,7 @@ Namespace Global.DtmMainLib.DtmMain
                     values.Add(prm.Value)
                 End If
             Next
+            m_PendingWrites.UnionWith(items)
             If items.Count > 0 Then m_Communication.writeAsyncGroup(items.ToArray(), values.ToArray())
         End Sub
 
@@ -247,20 +258,19 @@ Namespace Global.DtmMainLib.DtmMain
             If m_Tree IsNot Nothing Then FillTree()
         End Sub
 
-        ''' <summary>The write checks, run before each write to the device.</summary>
+        ''' <summary>The write checks, run before each write to the device; a refused write has said why.</summary>
         Private Function CheckWrite(ByVal a_Items() As String) As Boolean
             m_Env.SetCurrentAction(TCurrentAction.Write_Device)
-            Try
-                Return RunCalls(CALL_BEFORE_WRITE)
-            Finally
-                m_Env.SetCurrentAction(TCurrentAction.None)
-            End Try
+            Dim allowed As Boolean = RunCalls(CALL_BEFORE_WRITE)
+            m_Env.SetCurrentAction(TCurrentAction.None)
+            If Not allowed Then m_PendingWrites.ExceptWith(a_Items)
+            Return allowed
         End Function
 
         Private Function DeviceItems() As String()
             Dim items As New List(Of String)
             For Each prm As CFunctionArgument In m_Parameters.Values
-                If prm.DeviceItem <> "" AndAlso Not items.Contains(prm.DeviceItem) Then items.Add(prm.DeviceItem)
+                If prm.DeviceItem <> "" AndAlso Not m_CommandItems.Contains(prm.DeviceItem) AndAlso Not items.Contains(prm.DeviceItem) Then items.Add(prm.DeviceItem)
             Next
             Return items.ToArray()
         End Function
@@ -269,13 +279,40 @@ Namespace Global.DtmMainLib.DtmMain
         Private Sub StoreReadValue(ByVal a_args As IReadItemEventArgs)
             If a_args.ResponseCodeClass = TResponseCodeClass.tiSuccess Then
                 For Each prm As CFunctionArgument In m_Parameters.Values
-                    If prm.DeviceItem = a_args.Item Then
-                        prm.Value = a_args.Value
-                        prm.ParameterFlags = prm.ParameterFlags And Not TParameterFlags.Modified
-                    End If
+                    If prm.DeviceItem = a_args.Item Then prm.Value = a_args.Value
                 Next
             End If
-            If m_PendingReads.Remove(a_args.Item) AndAlso m_PendingReads.Count = 0 Then
+            DeviceAnswered(a_args)
+        End Sub
+
+        ''' <summary>
+        ''' An answer to an item of the DTM's own read or write: the parameter is no longer
+        ''' modified, or on failure gets the response text as its error message. With all answers
+        ''' in, the failures are shown (unless frame messages are suppressed), and after a read the
+        ''' post-read rules run.
+        ''' </summary>
+        Private Sub DeviceAnswered(ByVal a_args As ICommunicationItemEventArgs)
+            Dim own As Boolean = m_PendingReads.Contains(a_args.Item) OrElse m_PendingWrites.Contains(a_args.Item)
+            For Each prm As CFunctionArgument In m_Parameters.Values
+                If prm.DeviceItem <> a_args.Item Then Continue For
+                If a_args.ResponseCodeClass = TResponseCodeClass.tiSuccess Then
+                    prm.ParameterFlags = prm.ParameterFlags And Not TParameterFlags.Modified
+                    prm.ErrorMessage = ""
+                ElseIf own Then
+                    prm.ErrorMessage = a_args.ResponseCodeText
+                    m_FailedItems.Add(prm.Name & ": " & a_args.ResponseCodeText)
+                End If
+            Next
+            If Not own Then Return
+            Dim readDone As Boolean = m_PendingReads.Remove(a_args.Item) AndAlso m_PendingReads.Count = 0
+            Dim writeDone As Boolean = m_PendingWrites.Remove(a_args.Item) AndAlso m_PendingWrites.Count = 0
+            If (readDone OrElse writeDone) AndAlso m_FailedItems.Count > 0 Then
+                If m_Parameters("SUPPRESS_FRAME_MESSAGES").Value <> "1" Then
+                    m_Env.ShowMessage(String.Join(ControlChars.CrLf, m_FailedItems.ToArray()), "Device communication", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
+                End If
+                m_FailedItems.Clear()
+            End If
+            If readDone Then
                 m_Env.SetCurrentAction(TCurrentAction.Read_Device)
                 RunCalls(CALL_AFTER_READ)
                 m_Env.SetCurrentAction(TCurrentAction.None)
@@ -402,6 +439,24 @@ Namespace Global.DtmMainLib.DtmMain
             If ids.Count > 0 Then
                 RefreshRules()
                 ShowIdentification()
+            End If
+            For Each prm As CFunctionArgument In own
+                CheckRange(prm)
+            Next
+            If m_Panel Is panel Then panel.UpdateDataToExternalControl(args, m_Env)
+        End Sub
+
+        ''' <summary>A number outside the parameter's range "min..max" marks it invalid.</summary>
+        Private Shared Sub CheckRange(ByVal a_Prm As CFunctionArgument)
+            Dim bounds() As String = a_Prm.Range.Split(New String() {".."}, StringSplitOptions.None)
+            Dim value, low, high As Double
+            Dim style As Globalization.NumberStyles = Globalization.NumberStyles.Float
+            Dim inv As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
+            If bounds.Length <> 2 OrElse Not Double.TryParse(a_Prm.Value, style, inv, value) OrElse Not Double.TryParse(bounds(0), style, inv, low) OrElse Not Double.TryParse(bounds(1), style, inv, high) Then Return
+            If value < low OrElse value > high Then
+                a_Prm.ParameterFlags = a_Prm.ParameterFlags Or TParameterFlags.Invalid
+            Else
+                a_Prm.ParameterFlags = a_Prm.ParameterFlags And Not TParameterFlags.Invalid
             End If
         End Sub
 

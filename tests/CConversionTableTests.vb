@@ -1,0 +1,193 @@
+Imports System.IO
+Imports System.Reflection
+Imports C1.Win.C1Chart
+Imports C1.Win.C1FlexGrid
+Imports Frame
+
+''' <summary>J15-J16: the conversion (linearisation) table, its setup wizard and its editor, driven as a user would.</summary>
+Public Class CConversionTableTests
+
+    ''' <summary>Answers a panel's file dialog (Mono's) with a file name, as a user types it and presses the button.</summary>
+    Private Class CFileDialogAnswer
+        Implements IDisposable
+
+        Private WithEvents m_Timer As New Windows.Forms.Timer() With {.Interval = 50}
+        Private m_Dialog As FileDialog
+        Private m_FileName As String
+
+        Public Sub New(ByVal a_Dialog As FileDialog, ByVal a_FileName As String)
+            m_Dialog = a_Dialog
+            m_FileName = a_FileName
+            m_Timer.Start()
+        End Sub
+
+        Private Function Field(ByVal a_Type As Type, ByVal a_Name As String) As Object
+            Return a_Type.GetField(a_Name, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(m_Dialog)
+        End Function
+
+        Private Sub m_Timer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles m_Timer.Tick
+            Dim form As Form = CType(Field(GetType(CommonDialog), "form"), Form)
+            If form Is Nothing OrElse Not form.Visible Then Return
+            m_Timer.Stop()
+            CType(Field(GetType(FileDialog), "fileNameComboBox"), ComboBox).Text = m_FileName
+            CType(Field(GetType(FileDialog), "openSaveButton"), Button).PerformClick()
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            m_Timer.Dispose()
+        End Sub
+
+    End Class
+
+    Private Shared Function FileDialogOf(ByVal a_Panel As Control, ByVal a_Name As String) As FileDialog
+        Return CType(a_Panel.GetType().GetProperty(a_Name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(a_Panel, Nothing), FileDialog)
+    End Function
+
+    ''' <summary>The shown pick list that offers a text (a unit parameter of the wizard).</summary>
+    Private Shared Function Combo(ByVal a_Panel As Control, ByVal a_Item As String, Optional ByVal a_NotItem As String = "-") As ComboBox
+        For Each ctrl As Control In a_Panel.Controls.Find("ComboBox1", True)
+            Dim items As ComboBox.ObjectCollection = CType(ctrl, ComboBox).Items
+            If ctrl.Visible AndAlso ctrl.Parent.Visible AndAlso items.Contains(a_Item) AndAlso Not items.Contains(a_NotItem) Then Return CType(ctrl, ComboBox)
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>Types a value into a cell of the grid and presses Enter.</summary>
+    Private Shared Sub EditCell(ByVal a_Grid As C1FlexGrid, ByVal a_Row As Integer, ByVal a_Col As Integer, ByVal a_Text As String)
+        a_Grid.Select(a_Row, a_Col)
+        CCurrentOutputTests.Raise(a_Grid, "KeyPress", New KeyPressEventArgs(a_Text(0)))
+        a_Grid.Editor.Text = a_Text
+        CCurrentOutputTests.Raise(a_Grid.Editor, "KeyDown", New KeyEventArgs(Keys.Enter))
+    End Sub
+
+    Private Shared Function Cell(ByVal a_Grid As C1FlexGrid, ByVal a_Row As Integer, ByVal a_Col As Integer) As Double
+        Return CDbl(a_Grid(a_Row, a_Col))
+    End Function
+
+    <Fact>
+    Public Sub J15_ConversionSetupComputesChecksExportsAndStoresTheTable()
+        Dim csv As String = Path.Combine(Path.GetTempPath(), "J15_conversion.csv")
+        File.Delete(csv)
+        Using frame As CFrame = CDtmStartTests.StartFrame(), driver As New CUserDriver()
+            Dim panel As Control = CCurrentOutputTests.Open(frame, "ConversionSetup")
+            Dim nextButton As Button = CCurrentOutputTests.WizardButton(panel, "Next")
+            Dim grid As C1FlexGrid = CCurrentOutputTests.Find(Of C1FlexGrid)(panel, "fgTable")
+            ' a length unit goes straight to the table, a flow unit to the flumes
+            nextButton.PerformClick()
+            Combo(panel, "m³").SelectedItem = "cm"
+            nextButton.PerformClick()
+            Assert.True(grid.Visible)
+            CCurrentOutputTests.WizardButton(panel, "Cancel").PerformClick()
+            nextButton.PerformClick()
+            Combo(panel, "m³").SelectedItem = "m³/h"
+            nextButton.PerformClick()
+            Assert.Equal(5, CCurrentOutputTests.Find(Of ComboBox)(panel, "FlumeType").SelectedIndex)
+            nextButton.PerformClick()
+            Assert.True(Cell(grid, 30, 2) > Cell(grid, 2, 2) AndAlso Cell(grid, 2, 2) > 0)
+            CCurrentOutputTests.WizardButton(panel, "Cancel").PerformClick()
+            ' a volume unit: the tank shapes, with their pictures, chosen with the arrows
+            nextButton.PerformClick()
+            Combo(panel, "m³").SelectedItem = "m³"
+            nextButton.PerformClick()
+            Dim shape As ComboBox = CCurrentOutputTests.Find(Of ComboBox)(panel, "TankShape")
+            Assert.Equal(1, shape.SelectedIndex)
+            CCurrentOutputTests.Find(Of Button)(panel, "TankShapeSelectorNext").PerformClick()
+            CCurrentOutputTests.Find(Of Button)(panel, "TankShapeSelectorNext").PerformClick()
+            CCurrentOutputTests.Find(Of Button)(panel, "TankShapeSelectorBack").PerformClick()
+            CCurrentOutputTests.Find(Of Button)(panel, "TankShapeSelectorNext").PerformClick()
+            Assert.Equal(3, shape.SelectedIndex)
+            Dim picture As PictureBox = CCurrentOutputTests.Find(Of PictureBox)(panel, "PictureBox1")
+            Assert.True(picture.Visible AndAlso picture.Image IsNot Nothing)
+            ' a vertical cylinder, 2 m high and 2 m wide: 30 points up to 2 pi m³
+            nextButton.PerformClick()
+            Assert.Equal(0, Cell(grid, 1, 2))
+            Assert.Equal(2, Cell(grid, 30, 1))
+            Assert.Equal(6.28, Cell(grid, 30, 2))
+            Dim chart As C1Chart = CCurrentOutputTests.Find(Of C1Chart)(panel, "C1Chart1")
+            Assert.True(chart.Visible)
+            Assert.Equal(30, chart.ChartGroups(0).ChartData.SeriesList(0).Y.Length)
+            ' refused entries keep the cell
+            EditCell(grid, 5, 2, "-1")
+            EditCell(grid, 5, 2, "100")
+            Assert.Equal(2, driver.Messages.Count)
+            Assert.Contains("less than zero", driver.Messages(0))
+            Assert.EndsWith(Cell(grid, 6, 2).ToString(), driver.Messages(1))
+            Assert.Equal(Cell(grid, 5, 2), 4 * 6.28 / 29, 2)
+            Using answer As New CFileDialogAnswer(FileDialogOf(panel, "SaveFileDialog1"), csv)
+                CCurrentOutputTests.Find(Of Button)(panel, "Export").PerformClick()
+            End Using
+            Dim lines() As String = File.ReadAllLines(csv)
+            Assert.Equal(31, lines.Length)
+            Assert.Equal("Level;Conversion", lines(0))
+            ' Finish stores the table in the DTM's parameters
+            nextButton.PerformClick()
+            Assert.Equal("30", frame.Dtm.Parameter("CONV_TABLE_SIZE").Value)
+            Assert.Equal(2 * Math.PI, frame.Dtm.Parameter("CONV_VOLUME_30").DoubleValue, 5)
+            Assert.True(frame.Dtm.ClosePanel())
+            ' changing a unit converts the stored table
+            panel = CCurrentOutputTests.Open(frame, "ConversionSetup")
+            CCurrentOutputTests.WizardButton(panel, "Next").PerformClick()
+            Combo(panel, "m³").SelectedItem = "l"
+            Assert.Equal(2000 * Math.PI, frame.Dtm.Parameter("CONV_VOLUME_30").DoubleValue, 2)
+            Combo(panel, "cm", "m³").SelectedItem = "cm"
+            Assert.Equal(200, frame.Dtm.Parameter("CONV_LEVEL_30").DoubleValue, 5)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J16_TableEditorEditsImportsAndStoresTheTable()
+        Dim csv As String = Path.Combine(Path.GetTempPath(), "J16_import.csv")
+        Using frame As CFrame = CDtmStartTests.StartFrame(), driver As New CUserDriver()
+            frame.Dtm.Parameter("CONV_TABLE_SIZE").Value = "3"
+            For i As Integer = 1 To 3
+                frame.Dtm.Parameter("CONV_LEVEL_" & i).Value = CStr(i)
+                frame.Dtm.Parameter("CONV_VOLUME_" & i).Value = CStr(10 * i)
+            Next
+            Dim panel As Control = CCurrentOutputTests.Open(frame, "ConversionTable")
+            Dim grid As C1FlexGrid = CCurrentOutputTests.Find(Of C1FlexGrid)(panel, "fgTable")
+            Dim accept As Button = CCurrentOutputTests.Find(Of Button)(panel, "btnAccept")
+            Assert.Equal(30, Cell(grid, 3, 2))
+            Assert.False(accept.Enabled)
+            ' a click on the chart selects the point's row
+            Dim chart As C1Chart = CCurrentOutputTests.Find(Of C1Chart)(panel, "C1Chart1")
+            Dim x, y As Integer
+            chart.ChartGroups(0).DataCoordToCoord(2, 20, x, y)
+            CCurrentOutputTests.Raise(chart, "MouseDown", New MouseEventArgs(MouseButtons.Left, 1, x, y, 0))
+            Assert.Equal(2, grid.Row)
+            ' insert a point before row 2, fill it, accept
+            CCurrentOutputTests.Find(Of Button)(panel, "btnInsert").PerformClick()
+            EditCell(grid, 2, 1, "1.5")
+            EditCell(grid, 2, 2, "15")
+            accept.PerformClick()
+            Assert.Equal("4", frame.Dtm.Parameter("CONV_TABLE_SIZE").Value)
+            Assert.Equal(15, frame.Dtm.Parameter("CONV_VOLUME_2").DoubleValue)
+            Assert.Equal(30, frame.Dtm.Parameter("CONV_VOLUME_4").DoubleValue)
+            ' delete row 1; closing with the table not stored asks
+            grid.Select(1, 1)
+            CCurrentOutputTests.Find(Of Button)(panel, "btnDelete").PerformClick()
+            Assert.Equal(1.5, Cell(grid, 1, 1))
+            driver.Answer(DialogResult.No)
+            Assert.False(frame.Dtm.ClosePanel())
+            Assert.Equal("The conversion table has not been stored.", driver.Messages.Last())
+            accept.PerformClick()
+            Assert.Equal("3", frame.Dtm.Parameter("CONV_TABLE_SIZE").Value)
+            ' import: the first line is skipped, rows up to the first one that is not monotonic
+            File.WriteAllLines(csv, New String() {"Level;Volume", "0;0", "1;100", "2;250", "3;200", "4;300"})
+            Using answer As New CFileDialogAnswer(FileDialogOf(panel, "OpenFileDialog1"), csv)
+                CCurrentOutputTests.Find(Of Button)(panel, "ButtonImport").PerformClick()
+            End Using
+            Assert.Equal(250, Cell(grid, 3, 2))
+            Assert.Null(grid(4, 2))
+            accept.PerformClick()
+            Assert.Equal(250, frame.Dtm.Parameter("CONV_VOLUME_3").DoubleValue)
+            ' deleting the table of a volume output warns and sets the output function to level
+            frame.Dtm.Parameter("OUTPUT_FUNCTION").Value = "3"
+            CCurrentOutputTests.Find(Of Button)(panel, "btn_DeleteTable").PerformClick()
+            Assert.Contains("current output function", driver.Messages.Last())
+            Assert.Equal("1", frame.Dtm.Parameter("OUTPUT_FUNCTION").Value)
+            Assert.Equal("0", frame.Dtm.Parameter("CONV_TABLE_SIZE").Value)
+            Assert.True(frame.Dtm.ClosePanel())
+        End Using
+    End Sub
+
+End Class
