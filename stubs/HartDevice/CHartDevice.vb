@@ -26,6 +26,8 @@ Namespace Global.HartDevice
         Private m_Handlers As New Dictionary(Of String, ItemHandler)
         Private m_Connected As Boolean = True
         Private m_Status As Byte
+        ''' <summary>The answer given last. The items of one command share its answer, so a handler may complete the answer of the item before it.</summary>
+        Protected LastAnswer As Byte()
 
 #End Region
 
@@ -118,7 +120,8 @@ Namespace Global.HartDevice
                 a_Value = a_WriteValue
                 code = RC_SUCCESS
             End If
-            Return New Byte() {code, m_Status}
+            LastAnswer = New Byte() {code, m_Status}
+            Return LastAnswer
         End Function
 
 #End Region

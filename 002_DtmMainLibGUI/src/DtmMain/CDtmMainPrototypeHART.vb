@@ -277,7 +277,7 @@ Namespace Global.DtmMainLib.DtmMain
 
         ''' <summary>Every value read from the device goes into the parameter set.</summary>
         Private Sub StoreReadValue(ByVal a_args As IReadItemEventArgs)
-            If a_args.ResponseCodeClass = TResponseCodeClass.tiSuccess Then
+            If a_args.ResponseCodeClass <= TResponseCodeClass.tiWarning Then
                 For Each prm As CFunctionArgument In m_Parameters.Values
                     If prm.DeviceItem = a_args.Item Then prm.Value = a_args.Value
                 Next
@@ -295,7 +295,7 @@ Namespace Global.DtmMainLib.DtmMain
             Dim own As Boolean = m_PendingReads.Contains(a_args.Item) OrElse m_PendingWrites.Contains(a_args.Item)
             For Each prm As CFunctionArgument In m_Parameters.Values
                 If prm.DeviceItem <> a_args.Item Then Continue For
-                If a_args.ResponseCodeClass = TResponseCodeClass.tiSuccess Then
+                If a_args.ResponseCodeClass <= TResponseCodeClass.tiWarning Then
                     prm.ParameterFlags = prm.ParameterFlags And Not TParameterFlags.Modified
                     prm.ErrorMessage = ""
                 ElseIf own Then

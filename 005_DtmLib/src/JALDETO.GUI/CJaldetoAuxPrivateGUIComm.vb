@@ -144,7 +144,7 @@ Namespace Global.JALDETO.GUI
             If a_args Is Nothing Then Return
             Dim i As Integer = m_Pending.FindIndex(Function(p) p.Key = a_args.Item)
             If i < 0 Then Return
-            If a_args.ResponseCodeClass <> TResponseCodeClass.tiSuccess Then
+            If a_args.ResponseCodeClass <> TResponseCodeClass.tiSuccess AndAlso a_args.ResponseCodeClass <> TResponseCodeClass.tiWarning Then
                 m_Pending.Clear()
                 Finish(a_args, False)
                 Return

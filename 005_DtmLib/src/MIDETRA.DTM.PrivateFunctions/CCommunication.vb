@@ -32,7 +32,11 @@ Namespace Global.MIDETRA.DTM.PrivateFunctions
         Public ReadOnly Property ResponseCodeClass() As TResponseCodeClass Implements ICommunicationItemEventArgs.ResponseCodeClass
             Get
                 If m_ResponseCode.Length = 0 Then Return TResponseCodeClass.tiLocalError
-                Return If(m_ResponseCode(0) = 0, TResponseCodeClass.tiSuccess, TResponseCodeClass.tiDeviceError)
+                Select Case m_ResponseCode(0)
+                    Case 0 : Return TResponseCodeClass.tiSuccess
+                    Case 8 : Return TResponseCodeClass.tiWarning
+                    Case Else : Return TResponseCodeClass.tiDeviceError
+                End Select
             End Get
         End Property
 

@@ -123,6 +123,7 @@ Namespace Global.MIDETRA.DTM.PrivateFunctions
 
     Public Enum TResponseCodeClass
         tiSuccess
+        tiWarning
         tiDeviceError
         tiLocalError
         CommError = tiLocalError
