@@ -82,6 +82,13 @@ Public Class CCurrentOutputTests
             Assert.Equal("12", m_Device.Value("LOOP_CURRENT"))
             Assert.True(frame.Dtm.ClosePanel())
         End Using
+        ' offline: the device is not connected, the panel is disabled and closes
+        Using frame As CFrame = CDtmStartTests.StartFrame(), driver As New CUserDriver()
+            Dim panel As Control = Open(frame, "CurrentSimulation")
+            Assert.Equal("The device is not connected.", driver.Messages.Single())
+            Assert.False(panel.Enabled)
+            Assert.True(frame.Dtm.ClosePanel())
+        End Using
     End Sub
 
     <Fact>
@@ -117,6 +124,32 @@ Public Class CCurrentOutputTests
             CUserDriver.PumpUntil(Function() driver.Messages.Contains("Unable to enter the simulation mode.") AndAlso start.Enabled)
             Assert.Contains("In write protect mode", String.Join("|", driver.Messages))
             Assert.Equal("Simulation inactive", Find(Of Label)(panel, "lbl_State").Text)
+            Assert.True(frame.Dtm.ClosePanel())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J18_CalibrationPointStoresAValidMeasuredValue()
+        Using frame As CFrame = StartOnline(m_Device), driver As New CUserDriver()
+            Dim panel As Control = Open(frame, "CalibrationPoint4")
+            Find(Of Button)(panel, "btnSetCalMode").PerformClick()
+            CUserDriver.PumpUntil(Function() Find(Of Button)(panel, "btnStoreValue").Enabled)
+            Assert.True(Fixed())
+            Assert.Equal("4", m_Device.Value("LOOP_CURRENT"))
+            Dim measured As TextBox = Find(Of TextBox)(panel, "TextBox1")
+            Assert.True(measured.Visible)
+            measured.Text = "9"
+            Find(Of Button)(panel, "btnStoreValue").PerformClick()
+            CUserDriver.PumpUntil(Function() driver.Messages.Count = 1)
+            Assert.Equal("The parameter is invalid.", driver.Messages(0))
+            measured.Text = "4.02"
+            Find(Of Button)(panel, "btnStoreValue").PerformClick()
+            CUserDriver.PumpUntil(Function() m_Device.Value("CAL_MEASURED_LOW") = "4.02")
+            CUserDriver.PumpUntil(Function() Find(Of Button)(panel, "btnExitCal").Enabled)
+            Find(Of Button)(panel, "btnExitCal").PerformClick()
+            CUserDriver.PumpUntil(Function() driver.Messages.Count = 2)
+            Assert.Equal("The calibration mode is off.", driver.Messages(1))
+            Assert.False(Fixed())
             Assert.True(frame.Dtm.ClosePanel())
         End Using
     End Sub

@@ -177,7 +177,7 @@ Partial Public Class CCurrentSimulation
         ' The timer is stopped and pending transfers aborted before disposing, so no tick or
         ' reply reaches the disposed controls.
         Timer1.Enabled = False
-        ICommunication.abortAllAsync()
+        If ICommunication IsNot Nothing Then ICommunication.abortAllAsync()
         Me.Dispose(True)
         Return MyBase.Close()
 

@@ -94,7 +94,7 @@ Partial Class CMethodCurrentOutputSetup_2
         Me.Name = "CMethodCurrentOutputSetup_2"
         Me.ShowErrorDlg = False
         Me.Size = New System.Drawing.Size(672, 384)
-        Me.Steps = 5
+        Me.Steps = 6
         Me.TranslatorKey = "Ctrl_CurrentOutputSetup"
         Me.Controls.SetChildIndex(Me.CJaldetoProgressBar1, 0)
         Me.Controls.SetChildIndex(Me.PictureBox1, 0)

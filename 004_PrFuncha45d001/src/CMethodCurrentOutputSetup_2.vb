@@ -417,7 +417,7 @@ Friend Class CMethodCurrentOutputSetup_2
 
                 ' The picture follows the first control of the shown pair.
                 LoadImage(stcInfo.Prm(rowToUpdate).ImageFile)
-            Case STATE_OUTPUT_RANGE
+            Case STATE_OUTPUT_RANGE, STATE_OUTPUT_ERROR
                 stcInfo.Prm(0).Visible = True
             Case STATE_SUMMARY_INFO
                 ' Rebuilt on each visit, so the summary reflects the latest values.

@@ -591,6 +591,8 @@ Namespace Global.C1.Win.C1Chart
           If l_D.PointIndex < 0 OrElse l_D.PointIndex >= l_S.Count Then Continue For
           Dim l_Y As Double = If(l_L.AttachMethod = AttachMethodEnum.DataIndexY, l_D.Y, l_S.Y(l_D.PointIndex))
           If Not DataToPixel(m_Groups(l_D.GroupIndex), l_S.X(l_D.PointIndex), l_Y, l_A) Then Continue For
+          ' a point moved off the plot area (a hidden series) takes its label with it
+          If l_L.AttachMethod = AttachMethodEnum.DataIndex AndAlso Not Rectangle.Inflate(m_Area.PlotArea.m_Rect, 1, 1).Contains(Point.Round(l_A)) Then Continue For
         End If
         Dim l_Font As Font = If(l_L.Style.m_Font, Font)
         Dim l_Sz As SizeF = a_G.MeasureString(If(l_L.Text = "", " ", l_L.Text), l_Font)

@@ -24,7 +24,7 @@ Namespace Global.HartDevice
         Private m_BtCode As Byte
         Private m_WrittenES As String
 
-        ''' <summary>Reads the content of a read port when its first 112 request arrives (port 131 is added by another file).</summary>
+        ''' <summary>Reads the content of a read port (from the extra data of its first 112 request).</summary>
         Private m_PortReaders As New Dictionary(Of Byte, Func(Of String, Byte()))
 
 #End Region
@@ -48,6 +48,7 @@ Namespace Global.HartDevice
             Register("ES_STORE", AddressOf StoreEmptySpectrum)
             m_PortReaders(128) = Function(extra) HexToBytes(Value("EMPTY_SPECTRUM"))
             m_PortReaders(130) = Function(extra) MakeAnalysisData()
+            RegisterErrorProtocol()
         End Sub
 
 #Region "Commands"

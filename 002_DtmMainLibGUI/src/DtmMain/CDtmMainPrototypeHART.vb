@@ -44,6 +44,8 @@ Namespace Global.DtmMainLib.DtmMain
         Private m_Panel As IExternGUIControl
         Private m_PanelArgs() As IFunctionArgument
         Private m_PanelFunction As String
+        ' the panel's argument values as the DTM last had them: a panel changes its arguments before it raises its update
+        Private m_PanelValues() As String
         Private m_FillingTree As Boolean
 
 #End Region
@@ -279,7 +281,12 @@ Namespace Global.DtmMainLib.DtmMain
         Private Sub StoreReadValue(ByVal a_args As IReadItemEventArgs)
             If a_args.ResponseCodeClass <= TResponseCodeClass.tiWarning Then
                 For Each prm As CFunctionArgument In m_Parameters.Values
-                    If prm.DeviceItem = a_args.Item Then prm.Value = a_args.Value
+                    If prm.DeviceItem <> a_args.Item Then Continue For
+                    prm.Value = a_args.Value
+                    ' a value read while a panel is open is no change made by the panel
+                    For i As Integer = 0 To If(m_Panel Is Nothing, -1, m_PanelArgs.Length - 1)
+                        If m_PanelArgs(i) Is prm Then m_PanelValues(i) = prm.Value
+                    Next
                 Next
             End If
             DeviceAnswered(a_args)
@@ -386,6 +393,7 @@ Namespace Global.DtmMainLib.DtmMain
             If Not ClosePanel() OrElse fct Is Nothing OrElse Field(fct, "Class") = "" Then Return
             RunCalls(CALL_OPEN, a_Id)
             m_PanelArgs = Arguments(fct)
+            m_PanelValues = Array.ConvertAll(m_PanelArgs, Function(a) a.Value)
             m_Panel = TryCast(CallFunction(fct, m_PanelArgs), IExternGUIControl)
             If m_Panel Is Nothing Then Return
             m_PanelFunction = a_Id
@@ -415,10 +423,6 @@ Namespace Global.DtmMainLib.DtmMain
         Private Sub PanelUpdateData(ByVal sender As Object, ByVal e As EventArgs)
             Dim panel As IExternGUIControl = m_Panel
             Dim args() As IFunctionArgument = m_PanelArgs
-            Dim before(args.Length - 1) As String
-            For i As Integer = 0 To args.Length - 1
-                before(i) = args(i).Value
-            Next
             panel.UpdateDataFromExternalControl(args, m_Env)
             Dim ids As New List(Of String)
             Dim own() As IFunctionArgument = Arguments(FindFunction(m_PanelFunction))
@@ -428,7 +432,7 @@ Namespace Global.DtmMainLib.DtmMain
                     prm.CopyFrom(args(i))
                     args(i) = prm
                 End If
-                If prm.Value <> before(i) Then
+                If prm.Value <> m_PanelValues(i) Then
                     prm.ParameterFlags = prm.ParameterFlags Or TParameterFlags.Modified
                     ids.Add(prm.Id)
                 End If
@@ -443,6 +447,7 @@ Namespace Global.DtmMainLib.DtmMain
             For Each prm As CFunctionArgument In own
                 CheckRange(prm)
             Next
+            m_PanelValues = Array.ConvertAll(args, Function(a) a.Value)
             If m_Panel Is panel Then panel.UpdateDataToExternalControl(args, m_Env)
         End Sub
 

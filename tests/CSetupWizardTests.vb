@@ -1,0 +1,221 @@
+Imports HartDevice
+Imports Frame
+Imports JALDETO.GUI.Controls
+
+''' <summary>The setup wizards (J11-J14).</summary>
+Public Class CSetupWizardTests
+
+    Private m_Device As New CHartDevice()
+
+    Private Function StartOnline() As CFrame
+        For Each item As String In New String() {"SCALE_MIN", "SCALE_MIN_DIST", "SCALE_MIN_VOL", "SCALE_MIN_MASS", "SCALE_MIN_FLOW", "ERROR_OUTPUT"}
+            m_Device.Value(item) = "0"
+        Next
+        For Each item As String In New String() {"SCALE_MAX", "SCALE_MAX_DIST", "SCALE_MAX_VOL", "SCALE_MAX_MASS", "SCALE_MAX_FLOW"}
+            m_Device.Value(item) = "10"
+        Next
+        Dim frame As CFrame = CDtmStartTests.StartFrame(m_Device)
+        frame.Dtm.ReadFromDevice()
+        CUserDriver.PumpUntil(Function() frame.Dtm.Parameter("DEVICE_READ_DONE").Value <> "")
+        Return frame
+    End Function
+
+    Private Shared Function Open(ByVal a_Frame As CFrame, ByVal a_Id As String) As Control
+        a_Frame.Dtm.OpenFunction(a_Id)
+        CUserDriver.Pump(50)
+        Return a_Frame.Dtm.OpenPanel.ExternControl
+    End Function
+
+    ''' <summary>Presses Next, Back or Cancel of the wizard's progress bar.</summary>
+    Private Shared Sub Press(ByVal a_Panel As Control, ByVal a_Button As String)
+        Click(a_Panel, a_Button)
+        CUserDriver.Pump(50)
+    End Sub
+
+    Private Shared Sub Click(ByVal a_Ctrl As Control, ByVal a_Button As String)
+        For Each child As Control In a_Ctrl.Controls
+            If Not TypeOf child Is CJaldetoProgressBar Then
+                Click(child, a_Button)
+            ElseIf child.Visible Then
+                For Each btn As Control In child.Controls
+                    If CStr(btn.Tag) = a_Button Then CType(btn, Button).PerformClick()
+                Next
+            End If
+        Next
+    End Sub
+
+    Private Shared Function Prm(ByVal a_Panel As Control, ByVal a_Name As String) As PrFunc_ha45d001.CParameter
+        Return CPanelTests.Prm(a_Panel, a_Name)
+    End Function
+
+    Private Shared Sub Type(ByVal a_Prm As PrFunc_ha45d001.CParameter, ByVal a_Text As String)
+        Dim box As TextBox = CPanelTests.Find(Of TextBox)(a_Prm, "TextBox1")
+        box.SelectAll()
+        Dim wndProc As Reflection.MethodInfo = GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        For Each c As Char In a_Text
+            wndProc.Invoke(box, New Object() {Message.Create(box.Handle, &H102, New IntPtr(AscW(c)), IntPtr.Zero)})
+        Next
+        CUserDriver.Pump(20)
+    End Sub
+
+    Private Shared Sub Choose(ByVal a_Prm As PrFunc_ha45d001.CParameter, ByVal a_Text As String)
+        Dim combo As ComboBox = CPanelTests.Find(Of ComboBox)(a_Prm, "ComboBox1")
+        combo.SelectedIndex = combo.Items.IndexOf(a_Text)
+        CUserDriver.Pump(20)
+    End Sub
+
+    ''' <summary>The rows of the summary page of a wizard.</summary>
+    Private Shared Function Summary(ByVal a_Panel As Control) As List(Of String)
+        Dim rows As New List(Of String)
+        For Each list As ListView In a_Panel.Controls.Find("ListView1", True)
+            If list.Visible Then
+                For i As Integer = 0 To list.Items.Count - 1
+                    rows.Add(String.Join("|", CPanelTests.Row(list, i), 1, 3))
+                Next
+            End If
+        Next
+        Return rows
+    End Function
+
+    <Fact>
+    Public Sub J11_InstallationSetupStepsToTheSummaryAndWritesTheDevice()
+        Using frame As CFrame = StartOnline(), driver As New CUserDriver()
+            Dim panel As Control = Open(frame, "InstallationSetup")
+            Press(panel, "Next")
+            Dim height As PrFunc_ha45d001.CParameter = Prm(panel, "Tank height")
+            Assert.True(height.Visible)
+            Assert.False(frame.Dtm.ClosePanel())
+            Assert.Equal(CPanelTests.Translated(frame, "msg_MethodInProgress"), driver.Messages(0))
+            Type(height, "50")
+            Press(panel, "Next")
+            Assert.Equal(CPanelTests.Translated(frame, "msg_InvalidParameter"), driver.Messages(1))
+            Assert.True(height.Visible)
+            Type(height, "14")
+            Press(panel, "Next")
+            Choose(Prm(panel, "Output function"), "Distance")
+            Press(panel, "Next")
+            Assert.True(Prm(panel, "Output range").Visible)
+            Press(panel, "Next")
+            Type(Prm(panel, "Level at 4 mA"), "1")
+            Type(Prm(panel, "Level at 20 mA"), "9")
+            Press(panel, "Next")
+            Choose(Prm(panel, "Error output"), "22 mA")
+            Press(panel, "Next")
+            Type(Prm(panel, "Tag"), "tank-new-1")
+            Press(panel, "Next")
+            Dim rows As List(Of String) = Summary(panel)
+            Assert.Equal(7, rows.Count)
+            For Each row As String In New String() {"Tank height|14|m", "Output function|Distance|", "Level at 4 mA|1|m", "Level at 20 mA|9|m", "Error output|22 mA|", "Tag|TANK-NEW|"}
+                Assert.Contains(row, rows)
+            Next
+            driver.Answer(DialogResult.Yes)
+            Press(panel, "Next")
+            Assert.Equal(CPanelTests.Translated(frame, "msg_WouldYouLikeStore"), driver.Messages(2))
+            CUserDriver.PumpUntil(Function() m_Device.Value("TAG") = "TANK-NEW")
+            Assert.Equal("14", m_Device.Value("TANK_HEIGHT"))
+            Assert.Equal("2", m_Device.Value("OUTPUT_FUNCTION"))
+            Assert.Equal("9", m_Device.Value("SCALE_MAX"))
+            Assert.Equal("1", m_Device.Value("ERROR_OUTPUT"))
+            Assert.True(frame.Dtm.ClosePanel())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J11_CancelRestoresTheStartValues()
+        Using frame As CFrame = StartOnline()
+            Dim panel As Control = Open(frame, "InstallationSetup")
+            Press(panel, "Next")
+            Type(Prm(panel, "Tank height"), "20")
+            Assert.Equal("20", frame.Dtm.Parameter("TANK_HEIGHT").Value)
+            Press(panel, "Cancel")
+            Assert.Equal("12.5", frame.Dtm.Parameter("TANK_HEIGHT").Value)
+            Assert.True(frame.Dtm.ClosePanel())
+        End Using
+    End Sub
+
+    ''' <summary>Steps a current output setup from its output function page to its summary.</summary>
+    Private Shared Sub StepThroughOutputSetup(ByVal a_Panel As Control)
+        Choose(Prm(a_Panel, "Output function"), "Volume")
+        Press(a_Panel, "Next")
+        Assert.True(Prm(a_Panel, "Volume at 20 mA").Visible)
+        Assert.False(Prm(a_Panel, "Level at 20 mA").Visible)
+        Type(Prm(a_Panel, "Volume at 4 mA"), "5")
+        Type(Prm(a_Panel, "Volume at 20 mA"), "50")
+        Press(a_Panel, "Next")
+        Assert.True(Prm(a_Panel, "Output range").Visible)
+        Press(a_Panel, "Next")
+        Choose(Prm(a_Panel, "Error output"), "Hold last value")
+        Assert.True(Prm(a_Panel, "Error output").Visible)
+        Press(a_Panel, "Next")
+    End Sub
+
+    <Fact>
+    Public Sub J12_CurrentOutputSetupWritesTheChosenRangePair()
+        Using frame As CFrame = StartOnline(), driver As New CUserDriver()
+            Dim panel As Control = Open(frame, "CurrentOutputSetup")
+            Press(panel, "Next")
+            StepThroughOutputSetup(panel)
+            Assert.Contains("Output function|Volume|", Summary(panel))
+            Assert.Contains("Error output|Hold last value|", Summary(panel))
+            Assert.StartsWith("Output function:Volume: ;Volume at 4 mA:5.00:m3;Volume at 20 mA:50:m3;", frame.Dtm.Parameter("OUTPUT_SUMMARY").Value)
+            driver.Answer(DialogResult.Yes)
+            Press(panel, "Next")
+            CUserDriver.PumpUntil(Function() m_Device.Value("SCALE_MAX_VOL") = "50")
+            Assert.Equal("3", m_Device.Value("OUTPUT_FUNCTION"))
+            Assert.Equal("5", m_Device.Value("SCALE_MIN_VOL"))
+            Assert.Equal("2", m_Device.Value("ERROR_OUTPUT"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J12b_UploadThenTheSameStepsAndAWriteProtectedDeviceRefuses()
+        Using frame As CFrame = StartOnline(), driver As New CUserDriver()
+            Dim panel As Control = Open(frame, "CurrentOutputSetup2")
+            m_Device.Value("TANK_HEIGHT") = "13"
+            Press(panel, "Next")
+            Dim upload As PrFunc_ha45d001.CProgressBar = CPanelTests.Find(Of PrFunc_ha45d001.CProgressBar)(panel, "UploadProgressBar")
+            Assert.True(upload.Visible)
+            CUserDriver.PumpUntil(Function() upload.Value = 100)
+            Assert.Equal("13", frame.Dtm.Parameter("TANK_HEIGHT").Value)
+            Press(panel, "Next")
+            StepThroughOutputSetup(panel)
+            Assert.Contains("Output function|Volume|", Summary(panel))
+            m_Device.Value("WRITE_PROTECTION") = "1"
+            driver.Answer(DialogResult.Yes)
+            Press(panel, "Next")
+            CUserDriver.PumpUntil(Function() driver.Messages.Count = 2)
+            Assert.Equal(CPanelTests.Translated(frame, "msg_WriteProtectModeSupervisor"), driver.Messages(1))
+            Assert.Equal("10", m_Device.Value("SCALE_MAX_VOL"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J14_CompleteSetupRunsBothWizardsAndEndsWithBothSummaries()
+        Using frame As CFrame = StartOnline(), driver As New CUserDriver()
+            Dim panel As Control = Open(frame, "CompleteSetup")
+            Press(panel, "Next")
+            Type(Prm(panel, "Tank height"), "15")
+            For i As Integer = 1 To 6
+                Press(panel, "Next")
+            Next
+            Assert.Contains("Tank height|15|m", Summary(panel))
+            driver.Answer(DialogResult.Yes)
+            Press(panel, "Next")
+            CUserDriver.PumpUntil(Function() m_Device.Value("TANK_HEIGHT") = "15" AndAlso Prm(panel, "Output function") IsNot Nothing)
+            Press(panel, "Next")
+            StepThroughOutputSetup(panel)
+            driver.Answer(DialogResult.Yes)
+            Press(panel, "Next")
+            CUserDriver.PumpUntil(Function() m_Device.Value("SCALE_MAX_VOL") = "50" AndAlso panel.Controls.Find("lblHeader", True).Length = 2)
+            Dim headers As New List(Of String)
+            For Each header As Control In panel.Controls.Find("lblHeader", True)
+                headers.Add(header.Text.Trim())
+            Next
+            Assert.Contains(CPanelTests.Translated(frame, "InstallationSetupSummary"), headers)
+            Assert.Contains(CPanelTests.Translated(frame, "OutputSetupSummary"), headers)
+            Assert.Equal(12, Summary(panel).Count)
+            Assert.True(frame.Dtm.ClosePanel())
+        End Using
+    End Sub
+
+End Class
