@@ -198,7 +198,7 @@ Public Class CTrendContainer
     ''' <summary>
     ''' Returns Nothing when the records file reports failure.
     ''' </summary>
-    Public ReadOnly Property Configuration() As CDeviceTrendStructures.SConfiguration()
+    Public ReadOnly Property Configuration() As CDeviceTrendStructures.SConfiguration() Implements IDeviceTrendContainer.Configuration
         Get
             Dim configs() As CDeviceTrendStructures.SConfiguration = New CDeviceTrendStructures.SConfiguration() {}
 
@@ -210,19 +210,19 @@ Public Class CTrendContainer
         End Get
     End Property
 
-    Public ReadOnly Property Count() As Integer
+    Public ReadOnly Property Count() As Integer Implements IDeviceTrendContainer.Count
         Get
             Return m_ActualStep
         End Get
     End Property
 
-    Public ReadOnly Property EmptySpectrum() As CDeviceTrendStructures.SEmptySpectrum
+    Public ReadOnly Property EmptySpectrum() As CDeviceTrendStructures.SEmptySpectrum Implements IDeviceTrendContainer.EmptySpectrum
         Get
             Return m_RecordsFile.EmptySpectrum
         End Get
     End Property
 
-    Public ReadOnly Property Conversion() As CDeviceTrendStructures.SConversion
+    Public ReadOnly Property Conversion() As CDeviceTrendStructures.SConversion Implements IDeviceTrendContainer.Conversion
         Get
             Return m_RecordsFile.Conversion
         End Get
@@ -285,7 +285,7 @@ Public Class CTrendContainer
 
     End Sub
 
-    Public Property XAxisSettings() As CDeviceTrendStructures.SXAxisConfigData
+    Public Property XAxisSettings() As CDeviceTrendStructures.SXAxisConfigData Implements IDeviceTrendContainer.XAxisSettings
         Get
             Return m_XAxisSettings
         End Get

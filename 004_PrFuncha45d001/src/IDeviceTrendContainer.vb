@@ -49,4 +49,12 @@ Public Interface IDeviceTrendContainer
 
    Function GetApplicationPath() As String
 
+   ''' <returns>configurations of the records (Nothing when there is none)</returns>
+   ReadOnly Property Configuration() As CDeviceTrendStructures.SConfiguration()
+   ''' <returns>the current block number (1-based, 0 = none)</returns>
+   ReadOnly Property Count() As Integer
+   ReadOnly Property EmptySpectrum() As CDeviceTrendStructures.SEmptySpectrum
+   ReadOnly Property Conversion() As CDeviceTrendStructures.SConversion
+   Property XAxisSettings() As CDeviceTrendStructures.SXAxisConfigData
+
 End Interface

@@ -262,7 +262,7 @@ Public Class TankDgmPixBox
             ' loading and keep the previous bitmap. Nothing is redrawn here; UpdateTank or ReDraw
             ' must follow.
             If Value <> String.Empty And Value <> "" And Value <> Nothing Then
-                m_bmp = New Bitmap(Value)
+                m_bmp = New Bitmap(Value.Replace("\", IO.Path.DirectorySeparatorChar))
                 ' The top-left pixel's colour is taken as the image background and made
                 ' transparent throughout. A file that is not an image makes the Bitmap constructor
                 ' throw.
