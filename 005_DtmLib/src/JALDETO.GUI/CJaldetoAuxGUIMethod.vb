@@ -41,6 +41,7 @@ Namespace Global.JALDETO.GUI
             m_Title.Font = New Font(Font, FontStyle.Bold)
             CJaldetoProgressBar1 = New CJaldetoProgressBar()
             CJaldetoProgressBar1.SetBounds(0, 312, 656, 50)
+            CJaldetoProgressBar1.Dock = DockStyle.Bottom
             Controls.Add(m_Title)
             Controls.Add(CJaldetoProgressBar1)
         End Sub
