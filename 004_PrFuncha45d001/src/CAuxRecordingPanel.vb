@@ -128,6 +128,7 @@ Public Class CAuxRecordingPanel
         chk.ForeColor = a_Color
         chk.Appearance = Appearance.Button
         chk.TextAlign = ContentAlignment.MiddleCenter
+        chk.BackColor = SystemColors.Control
         Return chk
     End Function
 
@@ -135,7 +136,7 @@ Public Class CAuxRecordingPanel
         Dim btn As New Button()
         btn.Name = a_Name
         btn.Text = a_Text
-        btn.UseVisualStyleBackColor = True
+        btn.BackColor = SystemColors.Control
         Return btn
     End Function
 #End Region

@@ -103,7 +103,7 @@ Namespace Global.HartDevice
                     m_PortData(offset + i) = req(7 + i)
                 Next
                 If fct = 3 Then m_WrittenES = BytesToHex(m_PortData.ToArray())
-            ElseIf req(2) > 0 Then
+            ElseIf req(2) > 0 OrElse m_PortData.Count = 0 Then
                 m_PortData.Clear()
                 m_PortData.AddRange(m_PortReaders(port)(a_WriteValue.Substring(14)))
                 fct = 0
@@ -169,7 +169,12 @@ Namespace Global.HartDevice
             Dim height As Double = DoubleOf("TANK_HEIGHT")
             BitConverter.GetBytes(CShort(SIZE_ANALYSIS_DATA)).CopyTo(data, 0)
             BitConverter.GetBytes(UShort.MaxValue).CopyTo(data, 2)
-            BitConverter.GetBytes(UShort.MaxValue).CopyTo(data, 4)
+            ' the spectrum (512 lines, its scale in length per line at 6 + 128) at 144, its peak at the level's distance
+            BitConverter.GetBytes(CUShort(144)).CopyTo(data, 4)
+            BitConverter.GetBytes(CSng(height / 512)).CopyTo(data, 6 + 128)
+            For i As Integer = 0 To 511
+                BitConverter.GetBytes(CUShort(If(Math.Abs(i - CInt((height - level) / height * 512)) < 4, 4000, 200))).CopyTo(data, 144 + i * 2)
+            Next
             Dim values() As Double = {level, height - level, 80, 0, 0, 4 + 16 * level / height, 100 * level / height}
             For i As Integer = 0 To values.Length - 1
                 BitConverter.GetBytes(CSng(values(i))).CopyTo(data, 6 + i * 4)
