@@ -78,7 +78,7 @@ Public Class CEmptySpectrumTests
             m_Device.Value("LEVEL") = "0.4"
             driver.Answer(DialogResult.Yes)
             ClickAndWait(frame, "btnRecord", driver, 2, "btnRecord")
-            Assert.Equal(New String() {"Present level: 0.400" & vbCrLf & "The vessel must be empty. Record the empty spectrum now?", "The empty spectrum was recorded and stored."}, driver.Messages.ToArray())
+            Assert.Equal(New String() {"Present level: 0.400 m" & vbCrLf & "The vessel must be empty. Record the empty spectrum now?", "The empty spectrum was recorded and stored."}, driver.Messages.ToArray())
             Assert.NotEqual(old, m_Device.Value("EMPTY_SPECTRUM"))
             Assert.Equal(m_Device.Value("EMPTY_SPECTRUM"), frame.Dtm.Parameter("ES_DATA").Value)
             Assert.True(Ctrl(frame, "ctlSpectrumDisplay").Visible)

@@ -171,7 +171,7 @@ Imports MIDETRA.DTM.PrivateFunctions
             If Not l_Block.GetBlockData(l_ND) Then
                 ShowError("msg_ES_UploadedBad")
             Else
-                lblInfo.Text = Translator.GetEntry("txt_ESS_Level").Replace("{LEVEL}", l_ND.valLevel.ToString("0.000"))
+                lblInfo.Text = Translator.GetEntry("txt_ESS_Level").Replace("{LEVEL}", (l_ND.valLevel / 1000).ToString("0.000"))
                 If AppEnvironment.ShowMessage(lblInfo.Text & vbCrLf & Translator.GetEntry("msg_ESS_Record"), lblHeader.Text, MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = DialogResult.Yes Then
                     m_ActualState = eState.Store_ES
                     WriteToDevice(FunctionArguments(C_StoreEmptySpectrum))

@@ -162,7 +162,7 @@ Namespace Global.HartDevice
             Return BytesToHex(es.ToArray())
         End Function
 
-        ''' <summary>Analysis data: size, no signal, then level, distance, reflection, volume, ullage, current and percentage from the device's values and a time stamp.</summary>
+        ''' <summary>Analysis data: size, no signal, then level, distance (mm), reflection, volume, ullage, current and percentage from the device's values and a time stamp.</summary>
         Private Function MakeAnalysisData() As Byte()
             Dim data(SIZE_ANALYSIS_DATA - 1) As Byte
             Dim level As Double = DoubleOf("LEVEL")
@@ -171,11 +171,12 @@ Namespace Global.HartDevice
             BitConverter.GetBytes(UShort.MaxValue).CopyTo(data, 2)
             ' the spectrum (512 lines, its scale in length per line at 6 + 128) at 144, its peak at the level's distance
             BitConverter.GetBytes(CUShort(144)).CopyTo(data, 4)
-            BitConverter.GetBytes(CSng(height / 512)).CopyTo(data, 6 + 128)
+            BitConverter.GetBytes(CSng(height * 1000 / 512)).CopyTo(data, 6 + 128)
             For i As Integer = 0 To 511
                 BitConverter.GetBytes(CUShort(If(Math.Abs(i - CInt((height - level) / height * 512)) < 4, 4000, 200))).CopyTo(data, 144 + i * 2)
             Next
-            Dim values() As Double = {level, height - level, 80, 0, 0, 4 + 16 * level / height, 100 * level / height}
+            ' lengths in mm, as the views read them
+            Dim values() As Double = {level * 1000, (height - level) * 1000, 80, 0, 0, 4 + 16 * level / height, 100 * level / height}
             For i As Integer = 0 To values.Length - 1
                 BitConverter.GetBytes(CSng(values(i))).CopyTo(data, 6 + i * 4)
             Next
