@@ -7,14 +7,6 @@ Public Class CCurrentOutputTests
 
     Private m_Device As New CHartDevice()
 
-    ''' <summary>The frame on the device, after a complete read (writes need it).</summary>
-    Friend Shared Function StartOnline(ByVal a_Device As CHartDevice) As CFrame
-        Dim frame As CFrame = CDtmStartTests.StartFrame(a_Device)
-        frame.Dtm.ReadFromDevice()
-        CUserDriver.PumpUntil(Function() frame.Dtm.Parameter("DEVICE_READ_DONE").Value <> "")
-        Return frame
-    End Function
-
     ''' <summary>Opens a function's panel on the simulated device .</summary>
     Friend Shared Function Open(ByVal a_Frame As CFrame, ByVal a_Id As String) As Control
         a_Frame.Dtm.OpenFunction(a_Id)
@@ -47,7 +39,7 @@ Public Class CCurrentOutputTests
 
     <Fact>
     Public Sub J17_CurrentSimulationFixesTheCurrentAndLeavesIt()
-        Using frame As CFrame = StartOnline(m_Device), driver As New CUserDriver()
+        Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
             Dim panel As Control = Open(frame, "CurrentSimulation")
             Dim slider As TrackBar = Find(Of TrackBar)(panel, "TrackBar1")
             Dim current As TextBox = Find(Of TextBox)(panel, "tbxCurrentVal")
@@ -93,7 +85,7 @@ Public Class CCurrentOutputTests
 
     <Fact>
     Public Sub J17b_HartCurrentSimulationWithErrorCurrentAndRefusal()
-        Using frame As CFrame = StartOnline(m_Device), driver As New CUserDriver()
+        Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
             Dim panel As Control = Open(frame, "HartCurrentSimulation")
             Dim start As Button = Find(Of Button)(panel, "btn_StartStopSimulation")
             Dim slider As TrackBar = Find(Of TrackBar)(panel, "tbr_CurrentValue")
@@ -130,7 +122,7 @@ Public Class CCurrentOutputTests
 
     <Fact>
     Public Sub J18_CalibrationPointStoresAValidMeasuredValue()
-        Using frame As CFrame = StartOnline(m_Device), driver As New CUserDriver()
+        Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
             Dim panel As Control = Open(frame, "CalibrationPoint4")
             Find(Of Button)(panel, "btnSetCalMode").PerformClick()
             CUserDriver.PumpUntil(Function() Find(Of Button)(panel, "btnStoreValue").Enabled)
@@ -156,7 +148,7 @@ Public Class CCurrentOutputTests
 
     <Fact>
     Public Sub J18b_CurrentCalibrationWizardTakesBothPoints()
-        Using frame As CFrame = StartOnline(m_Device), driver As New CUserDriver()
+        Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
             Dim panel As Control = Open(frame, "CurrentCalibration")
             Dim nextButton As Button = WizardButton(panel, "Next")
             Dim entry As TextBox = Find(Of TextBox)(panel, "TextBox1")

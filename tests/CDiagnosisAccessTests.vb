@@ -8,16 +8,6 @@ Public Class CDiagnosisAccessTests
 
     Private m_Device As New CHartDevice()
 
-    Private Function StartOnline() As CFrame
-        Dim frame As CFrame = CDtmStartTests.StartFrame(m_Device)
-        ' boxes about items the device does not answer are accepted
-        Using driver As New CUserDriver()
-            frame.Dtm.ReadFromDevice()
-            CUserDriver.PumpUntil(Function() frame.Dtm.Parameter("DEVICE_READ_DONE").Value <> "")
-        End Using
-        Return frame
-    End Function
-
     Private Shared Function Find(Of T As Control)(ByVal a_Frame As CFrame, ByVal a_Name As String) As T
         Return CType(a_Frame.Dtm.OpenPanel.ExternControl.Controls.Find(a_Name, True)(0), T)
     End Function
@@ -62,7 +52,7 @@ Public Class CDiagnosisAccessTests
     <Fact>
     Public Sub J25_DiagnosisTreeOfActiveStatusesWithDetails()
         m_Device.Value("STATUS_FAILURE") = "4"
-        Using frame As CFrame = StartOnline()
+        Using frame As CFrame = CDtmStartTests.StartOnline(m_Device)
             frame.Dtm.OpenFunction("HartDiagnosis")
             Dim tree As TreeView = Find(Of TreeView)(frame, "tvw_ActiveDiagnosisValues")
             CUserDriver.PumpUntil(Function() tree.Nodes.Count = 2)
@@ -93,7 +83,7 @@ Public Class CDiagnosisAccessTests
     <Fact>
     Public Sub J24_SelfTestRunsWithProgressAndShowsTheMemoryResult()
         m_Device.MemoryFaults = &H4
-        Using frame As CFrame = StartOnline(), driver As New CUserDriver()
+        Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
             frame.Dtm.OpenFunction("InternalTest")
             Find(Of Button)(frame, "btnStartTest").PerformClick()
             Dim ram As CheckBox = Find(Of CheckBox)(frame, "cbxRamErr")
@@ -113,7 +103,7 @@ Public Class CDiagnosisAccessTests
 
     <Fact>
     Public Sub J26b_ChangeAndDeactivateThePassword()
-        Using frame As CFrame = StartOnline(), driver As New CUserDriver()
+        Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
             ' two different new codes are refused
             ChangePassword(frame, "000000", "231102", "231103")
             Assert.Contains(Text(frame, "msg_PasswordsAreNotSame"), driver.Messages)
@@ -136,7 +126,7 @@ Public Class CDiagnosisAccessTests
 
     <Fact>
     Public Sub J26a_LogInAndOutWithTheDeviceCode()
-        Using frame As CFrame = StartOnline(), driver As New CUserDriver()
+        Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
             ChangePassword(frame, "000000", "231102", "231102")
             CUserDriver.PumpUntil(Function() driver.Messages.Contains(Text(frame, "msg_NewPasswordAccepted")))
             frame.Dtm.OpenFunction("LogInOut")

@@ -14,6 +14,14 @@ Public Class CDtmStartTests
         Return frame
     End Function
 
+    ''' <summary>The frame on the simulated device, after the DTM has read the device (its writes need that).</summary>
+    Public Shared Function StartOnline(ByVal a_Device As HartDevice.CHartDevice) As CFrame
+        Dim frame As CFrame = StartFrame(a_Device)
+        frame.Dtm.ReadFromDevice()
+        CUserDriver.PumpUntil(Function() frame.Dtm.Parameter("DEVICE_READ_DONE").Value <> "")
+        Return frame
+    End Function
+
     <Fact>
     Public Sub J01_AboutShowsVersionOnlyWithRuntimeContext()
         Using frame As CFrame = StartFrame(), driver As New CUserDriver()

@@ -7,13 +7,6 @@ Public Class CEngineTests
 
     Private m_Device As New CHartDevice()
 
-    Private Function StartOnline() As CFrame
-        Dim frame As CFrame = CDtmStartTests.StartFrame(m_Device)
-        frame.Dtm.ReadFromDevice()
-        CUserDriver.PumpUntil(Function() frame.Dtm.Parameter("DEVICE_READ_DONE").Value <> "")
-        Return frame
-    End Function
-
     Private Shared Function TreeNode(ByVal a_Frame As CFrame, ByVal a_Id As String) As TreeNode
         Dim found As TreeNode = Nothing
         Dim search As Action(Of TreeNodeCollection) = Sub(nodes)
@@ -28,7 +21,7 @@ Public Class CEngineTests
 
     <Fact>
     Public Sub ReadsTheDeviceAndWritesAChangedParameterBackOnline()
-        Using frame As CFrame = StartOnline()
+        Using frame As CFrame = CDtmStartTests.StartOnline(m_Device)
             Assert.Equal("TANK-7", frame.Dtm.Parameter("TAG").Value)
             Assert.Equal("TANK-7", frame.DtmGUI.IdentificationArea.Controls(0).Controls(0).Controls(0).Controls(2).Controls(1).Text)
             frame.Dtm.Parameter("TANK_HEIGHT").Value = "14"
@@ -73,7 +66,7 @@ Public Class CEngineTests
     <InlineData("", "GLOBAL_RW_ACTIVE", "access level")>
     Public Sub J06_RefusedWriteShowsItsMessageAndDoesNotWrite(ByVal a_DeviceItem As String, ByVal a_Parameter As String, ByVal a_Message As String)
         If a_DeviceItem <> "" Then m_Device.Value(a_DeviceItem) = "1"
-        Using frame As CFrame = StartOnline(), driver As New CUserDriver()
+        Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
             If a_Parameter <> "" Then frame.Dtm.Parameter(a_Parameter).Value = "1"
             frame.Dtm.Parameter("TANK_HEIGHT").Value = "3"
             frame.Dtm.Parameter("TANK_HEIGHT").ParameterFlags = TParameterFlags.Modified
@@ -88,7 +81,7 @@ Public Class CEngineTests
     <Fact>
     Public Sub J07_TreeItemsFollowTheAccessRules()
         m_Device.Value("APPLICATION_MODE") = "0"
-        Using frame As CFrame = StartOnline()
+        Using frame As CFrame = CDtmStartTests.StartOnline(m_Device)
             Assert.Equal(SystemColors.GrayText, TreeNode(frame, "Conversion").ForeColor)
             Assert.NotEqual(SystemColors.GrayText, TreeNode(frame, "Dielectric").ForeColor)
             Assert.Equal(SystemColors.GrayText, TreeNode(frame, "LocalOperator").ForeColor)
@@ -96,7 +89,7 @@ Public Class CEngineTests
         ' a WHG device: product configuration, conversion and user alarms off, local operator on
         m_Device.Value("APPLICATION_MODE") = "1"
         m_Device.Value("DEVICE_ID") = "RLT-45D00WHG-4711"
-        Using frame As CFrame = StartOnline()
+        Using frame As CFrame = CDtmStartTests.StartOnline(m_Device)
             Assert.Equal(SystemColors.GrayText, TreeNode(frame, "Conversion").ForeColor)
             Assert.NotEqual(SystemColors.GrayText, TreeNode(frame, "LocalOperator").ForeColor)
             Assert.Equal(TTreeItemFlags.TIF_ENABLED Or CType(FTreeItemFlags.ReadOnly, TTreeItemFlags), frame.Dtm.Parameter("TI_CONFIGURATION").TreeItemFlags)
@@ -105,7 +98,7 @@ Public Class CEngineTests
 
     <Fact>
     Public Sub J08_RangesDefaultsAndOptionLists()
-        Using frame As CFrame = StartOnline()
+        Using frame As CFrame = CDtmStartTests.StartOnline(m_Device)
             Assert.Equal("0.3..12.5", frame.Dtm.Parameter("BLOCK_DISTANCE").Range)
             Assert.Equal("1..5", frame.Dtm.Parameter("OUTPUT_FUNCTION").Range)
             ' below the antenna extension the block distance is set to it, with a warning
@@ -117,14 +110,14 @@ Public Class CEngineTests
             End Using
         End Using
         m_Device.Value("DEVICE_ID") = "RLT-45D00WHG-4711"
-        Using frame As CFrame = StartOnline()
+        Using frame As CFrame = CDtmStartTests.StartOnline(m_Device)
             Assert.Equal("1,2", frame.Dtm.Parameter("OUTPUT_FUNCTION").Range)
         End Using
     End Sub
 
     <Fact>
     Public Sub J09_UnitSynchronisationAndUtilities()
-        Using frame As CFrame = StartOnline()
+        Using frame As CFrame = CDtmStartTests.StartOnline(m_Device)
             Assert.Equal("1D  1H  1'  1'' ", frame.Dtm.Parameter("OPERATING_TIME_TEXT").Value)
             Assert.Equal("7", frame.Dtm.Parameter("NAMUR_STATUS").Value)
             Assert.Equal("TANK-7", frame.Dtm.Parameter("TAG").Value)

@@ -8,9 +8,7 @@ Public Class CErrorTests
     Private m_Device As New CHartDevice()
 
     Private Function StartPanel(ByVal a_Function As String) As CFrame
-        Dim frame As CFrame = CDtmStartTests.StartFrame(m_Device)
-        frame.Dtm.ReadFromDevice()
-        CUserDriver.PumpUntil(Function() frame.Dtm.Parameter("DEVICE_READ_DONE").Value <> "")
+        Dim frame As CFrame = CDtmStartTests.StartOnline(m_Device)
         frame.Dtm.OpenFunction(a_Function)
         Return frame
     End Function

@@ -14,9 +14,7 @@ Public Class CSetupWizardTests
         For Each item As String In New String() {"SCALE_MAX", "SCALE_MAX_DIST", "SCALE_MAX_VOL", "SCALE_MAX_MASS", "SCALE_MAX_FLOW"}
             m_Device.Value(item) = "10"
         Next
-        Dim frame As CFrame = CDtmStartTests.StartFrame(m_Device)
-        frame.Dtm.ReadFromDevice()
-        CUserDriver.PumpUntil(Function() frame.Dtm.Parameter("DEVICE_READ_DONE").Value <> "")
+        Dim frame As CFrame = CDtmStartTests.StartOnline(m_Device)
         Return frame
     End Function
 

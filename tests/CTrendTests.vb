@@ -42,9 +42,7 @@ Public Class CTrendTests
     End Sub
 
     Private Function StartTrend() As CFrame
-        Dim frame As CFrame = CDtmStartTests.StartFrame(m_Device)
-        frame.Dtm.ReadFromDevice()
-        CUserDriver.PumpUntil(Function() frame.Dtm.Parameter("DEVICE_READ_DONE").Value <> "")
+        Dim frame As CFrame = CDtmStartTests.StartOnline(m_Device)
         frame.Dtm.OpenFunction("DeviceTrend")
         Return frame
     End Function
