@@ -55,9 +55,9 @@ Public Class CConversionTableTests
     ''' <summary>Types a value into a cell of the grid and presses Enter.</summary>
     Private Shared Sub EditCell(ByVal a_Grid As C1FlexGrid, ByVal a_Row As Integer, ByVal a_Col As Integer, ByVal a_Text As String)
         a_Grid.Select(a_Row, a_Col)
-        CCurrentOutputTests.Raise(a_Grid, "KeyPress", New KeyPressEventArgs(a_Text(0)))
+        CUserDriver.Raise(a_Grid, "KeyPress", New KeyPressEventArgs(a_Text(0)))
         a_Grid.Editor.Text = a_Text
-        CCurrentOutputTests.Raise(a_Grid.Editor, "KeyDown", New KeyEventArgs(Keys.Enter))
+        CUserDriver.Raise(a_Grid.Editor, "KeyDown", New KeyEventArgs(Keys.Enter))
     End Sub
 
     Private Shared Function Cell(ByVal a_Grid As C1FlexGrid, ByVal a_Row As Integer, ByVal a_Col As Integer) As Double
@@ -69,41 +69,41 @@ Public Class CConversionTableTests
         Dim csv As String = Path.Combine(Path.GetTempPath(), "J15_conversion.csv")
         File.Delete(csv)
         Using frame As CFrame = CDtmStartTests.StartFrame(), driver As New CUserDriver()
-            Dim panel As Control = CCurrentOutputTests.Open(frame, "ConversionSetup")
-            Dim nextButton As Button = CCurrentOutputTests.WizardButton(panel, "Next")
-            Dim grid As C1FlexGrid = CCurrentOutputTests.Find(Of C1FlexGrid)(panel, "fgTable")
+            Dim panel As Control = CUserDriver.Open(frame, "ConversionSetup")
+            Dim nextButton As Button = CUserDriver.WizardButton(panel, "Next")
+            Dim grid As C1FlexGrid = CUserDriver.Find(Of C1FlexGrid)(panel, "fgTable")
             ' a length unit goes straight to the table, a flow unit to the flumes
             nextButton.PerformClick()
             Combo(panel, "m³").SelectedItem = "cm"
             nextButton.PerformClick()
             Assert.True(grid.Visible)
-            CCurrentOutputTests.WizardButton(panel, "Cancel").PerformClick()
+            CUserDriver.WizardButton(panel, "Cancel").PerformClick()
             nextButton.PerformClick()
             Combo(panel, "m³").SelectedItem = "m³/h"
             nextButton.PerformClick()
-            Assert.Equal(5, CCurrentOutputTests.Find(Of ComboBox)(panel, "FlumeType").SelectedIndex)
+            Assert.Equal(5, CUserDriver.Find(Of ComboBox)(panel, "FlumeType").SelectedIndex)
             nextButton.PerformClick()
             Assert.True(Cell(grid, 30, 2) > Cell(grid, 2, 2) AndAlso Cell(grid, 2, 2) > 0)
-            CCurrentOutputTests.WizardButton(panel, "Cancel").PerformClick()
+            CUserDriver.WizardButton(panel, "Cancel").PerformClick()
             ' a volume unit: the tank shapes, with their pictures, chosen with the arrows
             nextButton.PerformClick()
             Combo(panel, "m³").SelectedItem = "m³"
             nextButton.PerformClick()
-            Dim shape As ComboBox = CCurrentOutputTests.Find(Of ComboBox)(panel, "TankShape")
+            Dim shape As ComboBox = CUserDriver.Find(Of ComboBox)(panel, "TankShape")
             Assert.Equal(1, shape.SelectedIndex)
-            CCurrentOutputTests.Find(Of Button)(panel, "TankShapeSelectorNext").PerformClick()
-            CCurrentOutputTests.Find(Of Button)(panel, "TankShapeSelectorNext").PerformClick()
-            CCurrentOutputTests.Find(Of Button)(panel, "TankShapeSelectorBack").PerformClick()
-            CCurrentOutputTests.Find(Of Button)(panel, "TankShapeSelectorNext").PerformClick()
+            CUserDriver.Find(Of Button)(panel, "TankShapeSelectorNext").PerformClick()
+            CUserDriver.Find(Of Button)(panel, "TankShapeSelectorNext").PerformClick()
+            CUserDriver.Find(Of Button)(panel, "TankShapeSelectorBack").PerformClick()
+            CUserDriver.Find(Of Button)(panel, "TankShapeSelectorNext").PerformClick()
             Assert.Equal(3, shape.SelectedIndex)
-            Dim picture As PictureBox = CCurrentOutputTests.Find(Of PictureBox)(panel, "PictureBox1")
+            Dim picture As PictureBox = CUserDriver.Find(Of PictureBox)(panel, "PictureBox1")
             Assert.True(picture.Visible AndAlso picture.Image IsNot Nothing)
             ' a vertical cylinder, 2 m high and 2 m wide: 30 points up to 2 pi m³
             nextButton.PerformClick()
             Assert.Equal(0, Cell(grid, 1, 2))
             Assert.Equal(2, Cell(grid, 30, 1))
             Assert.Equal(6.28, Cell(grid, 30, 2))
-            Dim chart As C1Chart = CCurrentOutputTests.Find(Of C1Chart)(panel, "C1Chart1")
+            Dim chart As C1Chart = CUserDriver.Find(Of C1Chart)(panel, "C1Chart1")
             Assert.True(chart.Visible)
             Assert.Equal(30, chart.ChartGroups(0).ChartData.SeriesList(0).Y.Length)
             ' refused entries keep the cell
@@ -114,7 +114,7 @@ Public Class CConversionTableTests
             Assert.EndsWith(Cell(grid, 6, 2).ToString(), driver.Messages(1))
             Assert.Equal(Cell(grid, 5, 2), 4 * 6.28 / 29, 2)
             Using answer As New CFileDialogAnswer(FileDialogOf(panel, "SaveFileDialog1"), csv)
-                CCurrentOutputTests.Find(Of Button)(panel, "Export").PerformClick()
+                CUserDriver.Find(Of Button)(panel, "Export").PerformClick()
             End Using
             Dim lines() As String = File.ReadAllLines(csv)
             Assert.Equal(31, lines.Length)
@@ -125,8 +125,8 @@ Public Class CConversionTableTests
             Assert.Equal(2 * Math.PI, frame.Dtm.Parameter("CONV_VOLUME_30").DoubleValue, 5)
             Assert.True(frame.Dtm.ClosePanel())
             ' changing a unit converts the stored table
-            panel = CCurrentOutputTests.Open(frame, "ConversionSetup")
-            CCurrentOutputTests.WizardButton(panel, "Next").PerformClick()
+            panel = CUserDriver.Open(frame, "ConversionSetup")
+            CUserDriver.WizardButton(panel, "Next").PerformClick()
             Combo(panel, "m³").SelectedItem = "l"
             Assert.Equal(2000 * Math.PI, frame.Dtm.Parameter("CONV_VOLUME_30").DoubleValue, 2)
             Combo(panel, "cm", "m³").SelectedItem = "cm"
@@ -143,19 +143,19 @@ Public Class CConversionTableTests
                 frame.Dtm.Parameter("CONV_LEVEL_" & i).Value = CStr(i)
                 frame.Dtm.Parameter("CONV_VOLUME_" & i).Value = CStr(10 * i)
             Next
-            Dim panel As Control = CCurrentOutputTests.Open(frame, "ConversionTable")
-            Dim grid As C1FlexGrid = CCurrentOutputTests.Find(Of C1FlexGrid)(panel, "fgTable")
-            Dim accept As Button = CCurrentOutputTests.Find(Of Button)(panel, "btnAccept")
+            Dim panel As Control = CUserDriver.Open(frame, "ConversionTable")
+            Dim grid As C1FlexGrid = CUserDriver.Find(Of C1FlexGrid)(panel, "fgTable")
+            Dim accept As Button = CUserDriver.Find(Of Button)(panel, "btnAccept")
             Assert.Equal(30, Cell(grid, 3, 2))
             Assert.False(accept.Enabled)
             ' a click on the chart selects the point's row
-            Dim chart As C1Chart = CCurrentOutputTests.Find(Of C1Chart)(panel, "C1Chart1")
+            Dim chart As C1Chart = CUserDriver.Find(Of C1Chart)(panel, "C1Chart1")
             Dim x, y As Integer
             chart.ChartGroups(0).DataCoordToCoord(2, 20, x, y)
-            CCurrentOutputTests.Raise(chart, "MouseDown", New MouseEventArgs(MouseButtons.Left, 1, x, y, 0))
+            CUserDriver.Raise(chart, "MouseDown", New MouseEventArgs(MouseButtons.Left, 1, x, y, 0))
             Assert.Equal(2, grid.Row)
             ' insert a point before row 2, fill it, accept
-            CCurrentOutputTests.Find(Of Button)(panel, "btnInsert").PerformClick()
+            CUserDriver.Find(Of Button)(panel, "btnInsert").PerformClick()
             EditCell(grid, 2, 1, "1.5")
             EditCell(grid, 2, 2, "15")
             accept.PerformClick()
@@ -164,7 +164,7 @@ Public Class CConversionTableTests
             Assert.Equal(30, frame.Dtm.Parameter("CONV_VOLUME_4").DoubleValue)
             ' delete row 1; closing with the table not stored asks
             grid.Select(1, 1)
-            CCurrentOutputTests.Find(Of Button)(panel, "btnDelete").PerformClick()
+            CUserDriver.Find(Of Button)(panel, "btnDelete").PerformClick()
             Assert.Equal(1.5, Cell(grid, 1, 1))
             driver.Answer(DialogResult.No)
             Assert.False(frame.Dtm.ClosePanel())
@@ -174,7 +174,7 @@ Public Class CConversionTableTests
             ' import: the first line is skipped, rows up to the first one that is not monotonic
             File.WriteAllLines(csv, New String() {"Level;Volume", "0;0", "1;100", "2;250", "3;200", "4;300"})
             Using answer As New CFileDialogAnswer(FileDialogOf(panel, "OpenFileDialog1"), csv)
-                CCurrentOutputTests.Find(Of Button)(panel, "ButtonImport").PerformClick()
+                CUserDriver.Find(Of Button)(panel, "ButtonImport").PerformClick()
             End Using
             Assert.Equal(250, Cell(grid, 3, 2))
             Assert.Null(grid(4, 2))
@@ -182,7 +182,7 @@ Public Class CConversionTableTests
             Assert.Equal(250, frame.Dtm.Parameter("CONV_VOLUME_3").DoubleValue)
             ' deleting the table of a volume output warns and sets the output function to level
             frame.Dtm.Parameter("OUTPUT_FUNCTION").Value = "3"
-            CCurrentOutputTests.Find(Of Button)(panel, "btn_DeleteTable").PerformClick()
+            CUserDriver.Find(Of Button)(panel, "btn_DeleteTable").PerformClick()
             Assert.Contains("current output function", driver.Messages.Last())
             Assert.Equal("1", frame.Dtm.Parameter("OUTPUT_FUNCTION").Value)
             Assert.Equal("0", frame.Dtm.Parameter("CONV_TABLE_SIZE").Value)

@@ -7,32 +7,6 @@ Public Class CCurrentOutputTests
 
     Private m_Device As New CHartDevice()
 
-    ''' <summary>Opens a function's panel on the simulated device .</summary>
-    Friend Shared Function Open(ByVal a_Frame As CFrame, ByVal a_Id As String) As Control
-        a_Frame.Dtm.OpenFunction(a_Id)
-        CUserDriver.Pump(100)
-        Return a_Frame.Dtm.OpenPanel.ExternControl
-    End Function
-
-    Friend Shared Function Find(Of T As Control)(ByVal a_Panel As Control, ByVal a_Name As String) As T
-        Return CType(a_Panel.Controls.Find(a_Name, True)(0), T)
-    End Function
-
-    ''' <summary>A wizard button of the panel's progress bar, by its tag (Next, Back, Cancel).</summary>
-    Friend Shared Function WizardButton(ByVal a_Panel As Control, ByVal a_Tag As String) As Button
-        For Each ctrl As Control In a_Panel.Controls
-            If TypeOf ctrl Is Button AndAlso CStr(ctrl.Tag) = a_Tag Then Return CType(ctrl, Button)
-            Dim found As Button = WizardButton(ctrl, a_Tag)
-            If found IsNot Nothing Then Return found
-        Next
-        Return Nothing
-    End Function
-
-    ''' <summary>What a user's hand on a control raises (Scroll, MouseUp, ...).</summary>
-    Friend Shared Sub Raise(ByVal a_Ctrl As Control, ByVal a_Event As String, ByVal a_Args As EventArgs)
-        a_Ctrl.GetType().GetMethod("On" & a_Event, BindingFlags.Instance Or BindingFlags.NonPublic, Nothing, New Type() {a_Args.GetType()}, Nothing).Invoke(a_Ctrl, New Object() {a_Args})
-    End Sub
-
     Private Function Fixed() As Boolean
         Return (m_Device.Status And CHartDevice.STATUS_CURRENT_FIXED) <> 0
     End Function
@@ -40,43 +14,43 @@ Public Class CCurrentOutputTests
     <Fact>
     Public Sub J17_CurrentSimulationFixesTheCurrentAndLeavesIt()
         Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
-            Dim panel As Control = Open(frame, "CurrentSimulation")
-            Dim slider As TrackBar = Find(Of TrackBar)(panel, "TrackBar1")
-            Dim current As TextBox = Find(Of TextBox)(panel, "tbxCurrentVal")
+            Dim panel As Control = CUserDriver.Open(frame, "CurrentSimulation")
+            Dim slider As TrackBar = CUserDriver.Find(Of TrackBar)(panel, "TrackBar1")
+            Dim current As TextBox = CUserDriver.Find(Of TextBox)(panel, "tbxCurrentVal")
             slider.Value = (slider.Minimum + slider.Maximum) \ 2
-            Raise(slider, "Scroll", EventArgs.Empty)
+            CUserDriver.Raise(slider, "Scroll", EventArgs.Empty)
             Assert.Equal("12.000", current.Text)
-            Assert.Equal("5.000", Find(Of TextBox)(panel, "tbxProcessVal").Text)
+            Assert.Equal("5.000", CUserDriver.Find(Of TextBox)(panel, "tbxProcessVal").Text)
             ' typed: a current outside 4..20 mA turns red and changes nothing else
             current.Focus()
             current.Text = "25"
             Assert.Equal(Color.Red, current.ForeColor)
             current.Text = "16"
-            Assert.Equal("7.500", Find(Of TextBox)(panel, "tbxProcessVal").Text)
-            Find(Of Button)(panel, "btnStart").PerformClick()
-            CUserDriver.PumpUntil(Function() Find(Of Panel)(panel, "pnl_CurrentState").Visible)
+            Assert.Equal("7.500", CUserDriver.Find(Of TextBox)(panel, "tbxProcessVal").Text)
+            CUserDriver.Find(Of Button)(panel, "btnStart").PerformClick()
+            CUserDriver.PumpUntil(Function() CUserDriver.Find(Of Panel)(panel, "pnl_CurrentState").Visible)
             Assert.True(Fixed())
             Assert.Equal("16", m_Device.Value("LOOP_CURRENT"))
-            Assert.Equal("16.000  mA", Find(Of Label)(panel, "lbl_FixedValue").Text)
-            Assert.NotEqual("22:37", Find(Of Label)(panel, "lbl_TimeStampValue").Text)
+            Assert.Equal("16.000  mA", CUserDriver.Find(Of Label)(panel, "lbl_FixedValue").Text)
+            Assert.NotEqual("22:37", CUserDriver.Find(Of Label)(panel, "lbl_TimeStampValue").Text)
             ' closing while fixed asks; No keeps the panel
             driver.Answer(DialogResult.No)
             Assert.False(frame.Dtm.ClosePanel())
             Assert.Contains("still fixed", driver.Messages.Last())
             ' stop after 00:00 warns of 24 hours
-            Find(Of DateTimePicker)(panel, "DateTimePicker1").Value = Date.Today
-            Find(Of CheckBox)(panel, "cbx_StopAfter").Checked = True
+            CUserDriver.Find(Of DateTimePicker)(panel, "DateTimePicker1").Value = Date.Today
+            CUserDriver.Find(Of CheckBox)(panel, "cbx_StopAfter").Checked = True
             CUserDriver.PumpUntil(Function() driver.Messages.Count = 2)
             Assert.Contains("24 hours", driver.Messages(1))
-            Find(Of Button)(panel, "btnStop").PerformClick()
-            CUserDriver.PumpUntil(Function() Not Find(Of Panel)(panel, "pnl_CurrentState").Visible AndAlso Find(Of Button)(panel, "btnStart").Enabled)
+            CUserDriver.Find(Of Button)(panel, "btnStop").PerformClick()
+            CUserDriver.PumpUntil(Function() Not CUserDriver.Find(Of Panel)(panel, "pnl_CurrentState").Visible AndAlso CUserDriver.Find(Of Button)(panel, "btnStart").Enabled)
             Assert.False(Fixed())
             Assert.Equal("12", m_Device.Value("LOOP_CURRENT"))
             Assert.True(frame.Dtm.ClosePanel())
         End Using
         ' offline: the device is not connected, the panel is disabled and closes
         Using frame As CFrame = CDtmStartTests.StartFrame(), driver As New CUserDriver()
-            Dim panel As Control = Open(frame, "CurrentSimulation")
+            Dim panel As Control = CUserDriver.Open(frame, "CurrentSimulation")
             Assert.Equal("The device is not connected.", driver.Messages.Single())
             Assert.False(panel.Enabled)
             Assert.True(frame.Dtm.ClosePanel())
@@ -86,22 +60,22 @@ Public Class CCurrentOutputTests
     <Fact>
     Public Sub J17b_HartCurrentSimulationWithErrorCurrentAndRefusal()
         Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
-            Dim panel As Control = Open(frame, "HartCurrentSimulation")
-            Dim start As Button = Find(Of Button)(panel, "btn_StartStopSimulation")
-            Dim slider As TrackBar = Find(Of TrackBar)(panel, "tbr_CurrentValue")
-            Dim errorCurrent As CheckBox = Find(Of CheckBox)(panel, "cbx_SimulateErrorCurrent")
+            Dim panel As Control = CUserDriver.Open(frame, "HartCurrentSimulation")
+            Dim start As Button = CUserDriver.Find(Of Button)(panel, "btn_StartStopSimulation")
+            Dim slider As TrackBar = CUserDriver.Find(Of TrackBar)(panel, "tbr_CurrentValue")
+            Dim errorCurrent As CheckBox = CUserDriver.Find(Of CheckBox)(panel, "cbx_SimulateErrorCurrent")
             start.PerformClick()
-            CUserDriver.PumpUntil(Function() Find(Of Label)(panel, "lbl_State").Text = "Simulation active")
+            CUserDriver.PumpUntil(Function() CUserDriver.Find(Of Label)(panel, "lbl_State").Text = "Simulation active")
             Assert.True(Fixed())
             Assert.Equal("4", m_Device.Value("LOOP_CURRENT"))
             ' moving the slider asks; No puts it back, Yes sets the value
             slider.Value = 120
             driver.Answer(DialogResult.No)
-            Raise(slider, "MouseUp", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+            CUserDriver.Raise(slider, "MouseUp", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
             Assert.Equal(40, slider.Value)
             slider.Value = 120
             driver.Answer(DialogResult.Yes)
-            Raise(slider, "MouseUp", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+            CUserDriver.Raise(slider, "MouseUp", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
             CUserDriver.PumpUntil(Function() m_Device.Value("LOOP_CURRENT") = "12")
             errorCurrent.Checked = True
             CUserDriver.PumpUntil(Function() m_Device.Value("LOOP_CURRENT") = "3.6")
@@ -115,7 +89,7 @@ Public Class CCurrentOutputTests
             start.PerformClick()
             CUserDriver.PumpUntil(Function() driver.Messages.Contains("Unable to enter the simulation mode.") AndAlso start.Enabled)
             Assert.Contains("In write protect mode", String.Join("|", driver.Messages))
-            Assert.Equal("Simulation inactive", Find(Of Label)(panel, "lbl_State").Text)
+            Assert.Equal("Simulation inactive", CUserDriver.Find(Of Label)(panel, "lbl_State").Text)
             Assert.True(frame.Dtm.ClosePanel())
         End Using
     End Sub
@@ -123,22 +97,22 @@ Public Class CCurrentOutputTests
     <Fact>
     Public Sub J18_CalibrationPointStoresAValidMeasuredValue()
         Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
-            Dim panel As Control = Open(frame, "CalibrationPoint4")
-            Find(Of Button)(panel, "btnSetCalMode").PerformClick()
-            CUserDriver.PumpUntil(Function() Find(Of Button)(panel, "btnStoreValue").Enabled)
+            Dim panel As Control = CUserDriver.Open(frame, "CalibrationPoint4")
+            CUserDriver.Find(Of Button)(panel, "btnSetCalMode").PerformClick()
+            CUserDriver.PumpUntil(Function() CUserDriver.Find(Of Button)(panel, "btnStoreValue").Enabled)
             Assert.True(Fixed())
             Assert.Equal("4", m_Device.Value("LOOP_CURRENT"))
-            Dim measured As TextBox = Find(Of TextBox)(panel, "TextBox1")
+            Dim measured As TextBox = CUserDriver.Find(Of TextBox)(panel, "TextBox1")
             Assert.True(measured.Visible)
             measured.Text = "9"
-            Find(Of Button)(panel, "btnStoreValue").PerformClick()
+            CUserDriver.Find(Of Button)(panel, "btnStoreValue").PerformClick()
             CUserDriver.PumpUntil(Function() driver.Messages.Count = 1)
             Assert.Equal("The parameter is invalid.", driver.Messages(0))
             measured.Text = "4.02"
-            Find(Of Button)(panel, "btnStoreValue").PerformClick()
+            CUserDriver.Find(Of Button)(panel, "btnStoreValue").PerformClick()
             CUserDriver.PumpUntil(Function() m_Device.Value("CAL_MEASURED_LOW") = "4.02")
-            CUserDriver.PumpUntil(Function() Find(Of Button)(panel, "btnExitCal").Enabled)
-            Find(Of Button)(panel, "btnExitCal").PerformClick()
+            CUserDriver.PumpUntil(Function() CUserDriver.Find(Of Button)(panel, "btnExitCal").Enabled)
+            CUserDriver.Find(Of Button)(panel, "btnExitCal").PerformClick()
             CUserDriver.PumpUntil(Function() driver.Messages.Count = 2)
             Assert.Equal("The calibration mode is off.", driver.Messages(1))
             Assert.False(Fixed())
@@ -149,9 +123,9 @@ Public Class CCurrentOutputTests
     <Fact>
     Public Sub J18b_CurrentCalibrationWizardTakesBothPoints()
         Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
-            Dim panel As Control = Open(frame, "CurrentCalibration")
-            Dim nextButton As Button = WizardButton(panel, "Next")
-            Dim entry As TextBox = Find(Of TextBox)(panel, "TextBox1")
+            Dim panel As Control = CUserDriver.Open(frame, "CurrentCalibration")
+            Dim nextButton As Button = CUserDriver.WizardButton(panel, "Next")
+            Dim entry As TextBox = CUserDriver.Find(Of TextBox)(panel, "TextBox1")
             nextButton.PerformClick()
             CUserDriver.PumpUntil(Function() entry.Visible AndAlso panel.Enabled)
             Assert.Equal("4", m_Device.Value("LOOP_CURRENT"))
@@ -175,11 +149,11 @@ Public Class CCurrentOutputTests
         ' offline: the device is not connected
         Using frame As CFrame = CDtmStartTests.StartFrame(m_Device), driver As New CUserDriver()
             frame.SetOnline(False)
-            Dim panel As Control = Open(frame, "CurrentCalibration")
-            WizardButton(panel, "Next").PerformClick()
+            Dim panel As Control = CUserDriver.Open(frame, "CurrentCalibration")
+            CUserDriver.WizardButton(panel, "Next").PerformClick()
             CUserDriver.PumpUntil(Function() driver.Messages.Count = 1)
             Assert.Equal("The device is not connected.", driver.Messages(0))
-            Assert.False(Find(Of TextBox)(panel, "TextBox1").Visible)
+            Assert.False(CUserDriver.Find(Of TextBox)(panel, "TextBox1").Visible)
         End Using
     End Sub
 

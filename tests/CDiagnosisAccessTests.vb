@@ -8,42 +8,28 @@ Public Class CDiagnosisAccessTests
 
     Private m_Device As New CHartDevice()
 
-    Private Shared Function Find(Of T As Control)(ByVal a_Frame As CFrame, ByVal a_Name As String) As T
-        Return CType(a_Frame.Dtm.OpenPanel.ExternControl.Controls.Find(a_Name, True)(0), T)
-    End Function
-
-    Private Shared Function Text(ByVal a_Frame As CFrame, ByVal a_Key As String) As String
-        Dim translator As New JALDETO.GUI.CJaldetoPrivateGUITranslator(a_Frame.Dtm.Environment)
-        translator.AddDictionaryFile("PrFunc_ha45d001")
-        Return translator.GetEntry(a_Key)
-    End Function
-
     ''' <summary>Enters a code of digits 0-3 into a password field: on the keypad, or with the keys 1-4.</summary>
     Private Shared Sub EnterCode(ByVal a_Frame As CFrame, ByVal a_Field As String, ByVal a_Code As String, Optional ByVal a_Keys As Boolean = False)
-        Dim field As TextBox = Find(Of TextBox)(a_Frame, a_Field)
-        Dim keypad As Control = Find(Of Control)(a_Frame, "PanelButtons")
+        Dim field As TextBox = CUserDriver.Find(Of TextBox)(a_Frame, a_Field)
+        Dim keypad As Control = CUserDriver.Find(Of Control)(a_Frame, "PanelButtons")
         field.Focus()
         For Each digit As Char In a_Code
             Dim i As Integer = AscW(digit) - AscW("0"c)
             If a_Keys Then
-                Raise(field, "OnKeyUp", New KeyEventArgs(Keys.D1 + i))
+                CUserDriver.Raise(field, "KeyUp", New KeyEventArgs(Keys.D1 + i))
             Else
                 Dim key As Control = keypad.Controls("Label" & (i + 1))
-                Raise(key, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
-                Raise(key, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+                CUserDriver.Raise(key, "MouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+                CUserDriver.Raise(key, "MouseUp", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
             End If
         Next
         CUserDriver.Pump(100)
     End Sub
 
-    Private Shared Sub Raise(ByVal a_Ctrl As Control, ByVal a_Method As String, ByVal a_Args As EventArgs)
-        GetType(Control).GetMethod(a_Method, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(a_Ctrl, New Object() {a_Args})
-    End Sub
-
     ''' <summary>J26b as a user does it: old code, Yes, the new code twice.</summary>
     Private Shared Sub ChangePassword(ByVal a_Frame As CFrame, ByVal a_Old As String, ByVal a_New As String, ByVal a_Confirm As String)
         a_Frame.Dtm.OpenFunction("ChangePassword")
-        Find(Of ComboBox)(a_Frame, "ComboBox1").SelectedIndex = 0
+        CUserDriver.Find(Of ComboBox)(a_Frame, "ComboBox1").SelectedIndex = 0
         EnterCode(a_Frame, "txtEnterPassword", a_Old)
         EnterCode(a_Frame, "txtNewPassword", a_New)
         EnterCode(a_Frame, "txtConfirmPassword", a_Confirm)
@@ -54,24 +40,24 @@ Public Class CDiagnosisAccessTests
         m_Device.Value("STATUS_FAILURE") = "4"
         Using frame As CFrame = CDtmStartTests.StartOnline(m_Device)
             frame.Dtm.OpenFunction("HartDiagnosis")
-            Dim tree As TreeView = Find(Of TreeView)(frame, "tvw_ActiveDiagnosisValues")
+            Dim tree As TreeView = CUserDriver.Find(Of TreeView)(frame, "tvw_ActiveDiagnosisValues")
             CUserDriver.PumpUntil(Function() tree.Nodes.Count = 2)
             Assert.Equal(New String() {"Failure", "Maintenance required"}, {tree.Nodes(0).Text, tree.Nodes(1).Text})
             Assert.Equal(New Integer() {2, 2, 0}, {tree.Nodes(0).ImageIndex, tree.Nodes(0).Nodes(0).ImageIndex, tree.Nodes(1).Nodes(0).ImageIndex})
             Assert.Equal(3, tree.ImageList.Images.Count)
             tree.SelectedNode = tree.Nodes(0).Nodes(0)
-            Assert.Equal("Echo lost", Find(Of Label)(frame, "lbl_ErrorCategoryDetails").Text)
-            Assert.Equal("The device receives no level echo.", Find(Of Label)(frame, "lbl_DetailedStatusDescription").Text)
-            Assert.Equal("Check the antenna, the tank height and the installation.", Find(Of Label)(frame, "lbl_DetailedMeasuresToSolve").Text)
+            Assert.Equal("Echo lost", CUserDriver.Find(Of Label)(frame, "lbl_ErrorCategoryDetails").Text)
+            Assert.Equal("The device receives no level echo.", CUserDriver.Find(Of Label)(frame, "lbl_DetailedStatusDescription").Text)
+            Assert.Equal("Check the antenna, the tank height and the installation.", CUserDriver.Find(Of Label)(frame, "lbl_DetailedMeasuresToSolve").Text)
             ' read again: the new status shows
             m_Device.Value("STATUS_CHECK") = "1"
-            Find(Of Button)(frame, "btn_ReadFromDevice").PerformClick()
+            CUserDriver.Find(Of Button)(frame, "btn_ReadFromDevice").PerformClick()
             CUserDriver.PumpUntil(Function() tree.Nodes.Count = 3)
             Assert.Equal("Fixed current", tree.Nodes(1).Nodes(0).Text)
             ' a failed read: red text, no tree
             m_Device.Connected = False
-            Find(Of Button)(frame, "btn_ReadFromDevice").PerformClick()
-            Dim status As Label = Find(Of Label)(frame, "lbl_StatusUpdated")
+            CUserDriver.Find(Of Button)(frame, "btn_ReadFromDevice").PerformClick()
+            Dim status As Label = CUserDriver.Find(Of Label)(frame, "lbl_StatusUpdated")
             CUserDriver.PumpUntil(Function() status.ForeColor = Color.Red)
             Assert.Empty(tree.Nodes)
             ' offline the panel is disabled
@@ -85,19 +71,19 @@ Public Class CDiagnosisAccessTests
         m_Device.MemoryFaults = &H4
         Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
             frame.Dtm.OpenFunction("InternalTest")
-            Find(Of Button)(frame, "btnStartTest").PerformClick()
-            Dim ram As CheckBox = Find(Of CheckBox)(frame, "cbxRamErr")
+            CUserDriver.Find(Of Button)(frame, "btnStartTest").PerformClick()
+            Dim ram As CheckBox = CUserDriver.Find(Of CheckBox)(frame, "cbxRamErr")
             CUserDriver.PumpUntil(Function() ram.Checked)
-            Assert.False(Find(Of CheckBox)(frame, "cbxRomErr").Checked)
+            Assert.False(CUserDriver.Find(Of CheckBox)(frame, "cbxRomErr").Checked)
             Assert.Equal(CStr(CHartDevice.TEST_STEPS - 1), frame.Dtm.Parameter("SELF_TEST_COUNTER").Value)
             Assert.Equal(CDbl(CHartDevice.TEST_STEPS), CType(frame.Dtm.OpenPanel.ExternControl.Controls.Find("ProgBar", True)(0), Object).Value)
             Assert.Equal("2", m_Device.Value("STATUS_FAILURE"))
             ' offline it says so
             frame.SetOnline(False)
             Dim shown As Integer = driver.Messages.Count
-            Find(Of Button)(frame, "btnStartTest").PerformClick()
+            CUserDriver.Find(Of Button)(frame, "btnStartTest").PerformClick()
             CUserDriver.PumpUntil(Function() driver.Messages.Count > shown)
-            Assert.Equal(Text(frame, "msg_DeviceIsNotConnected"), driver.Messages.Last())
+            Assert.Equal(CUserDriver.Translated(frame, "msg_DeviceIsNotConnected"), driver.Messages.Last())
         End Using
     End Sub
 
@@ -106,20 +92,20 @@ Public Class CDiagnosisAccessTests
         Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
             ' two different new codes are refused
             ChangePassword(frame, "000000", "231102", "231103")
-            Assert.Contains(Text(frame, "msg_PasswordsAreNotSame"), driver.Messages)
+            Assert.Contains(CUserDriver.Translated(frame, "msg_PasswordsAreNotSame"), driver.Messages)
             Assert.False(m_Device.PasswordActive)
             ChangePassword(frame, "000000", "231102", "231102")
-            CUserDriver.PumpUntil(Function() driver.Messages.Contains(Text(frame, "msg_NewPasswordAccepted")))
+            CUserDriver.PumpUntil(Function() driver.Messages.Contains(CUserDriver.Translated(frame, "msg_NewPasswordAccepted")))
             Assert.True(m_Device.PasswordActive)
             ' a wrong old code is refused by the device
             ChangePassword(frame, "333333", "120033", "120033")
-            CUserDriver.PumpUntil(Function() driver.Messages.Contains(Text(frame, "msg_IncorrectPassword")))
+            CUserDriver.PumpUntil(Function() driver.Messages.Contains(CUserDriver.Translated(frame, "msg_IncorrectPassword")))
             Assert.True(m_Device.PasswordActive)
             ' deactivate with the right code
             frame.Dtm.OpenFunction("ChangePassword")
-            Find(Of ComboBox)(frame, "ComboBox1").SelectedIndex = 1
+            CUserDriver.Find(Of ComboBox)(frame, "ComboBox1").SelectedIndex = 1
             EnterCode(frame, "txtEnterPassword", "231102")
-            CUserDriver.PumpUntil(Function() driver.Messages.Contains(Text(frame, "msg_PasswordDisactivated")))
+            CUserDriver.PumpUntil(Function() driver.Messages.Contains(CUserDriver.Translated(frame, "msg_PasswordDisactivated")))
             Assert.False(m_Device.PasswordActive)
         End Using
     End Sub
@@ -128,21 +114,21 @@ Public Class CDiagnosisAccessTests
     Public Sub J26a_LogInAndOutWithTheDeviceCode()
         Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
             ChangePassword(frame, "000000", "231102", "231102")
-            CUserDriver.PumpUntil(Function() driver.Messages.Contains(Text(frame, "msg_NewPasswordAccepted")))
+            CUserDriver.PumpUntil(Function() driver.Messages.Contains(CUserDriver.Translated(frame, "msg_NewPasswordAccepted")))
             frame.Dtm.OpenFunction("LogInOut")
             ' a wrong code, with the keys 1-4
             EnterCode(frame, "txtEnterPassword", "333333", True)
-            CUserDriver.PumpUntil(Function() driver.Messages.Contains(Text(frame, "msg_IncorrectPassword")))
+            CUserDriver.PumpUntil(Function() driver.Messages.Contains(CUserDriver.Translated(frame, "msg_IncorrectPassword")))
             Assert.Equal("0", frame.Dtm.Parameter("DEVICE_ACCESS_LEVEL").Value)
             ' the right code on the keypad: supervisor, the supervisor's tree items show
             EnterCode(frame, "txtEnterPassword", "231102")
-            CUserDriver.PumpUntil(Function() driver.Messages.Contains(Text(frame, "msg_PasswordAccepted")))
+            CUserDriver.PumpUntil(Function() driver.Messages.Contains(CUserDriver.Translated(frame, "msg_PasswordAccepted")))
             Assert.Equal("1", frame.Dtm.Parameter("DEVICE_ACCESS_LEVEL").Value)
             Assert.Equal("1", m_Device.Value("DEVICE_ACCESS_LEVEL"))
             Assert.Equal(TTreeItemFlags.TIF_ENABLED, frame.Dtm.Parameter("TI_SUPERVISOR").TreeItemFlags)
             ' log out
-            Find(Of Button)(frame, "KrButtonOK").PerformClick()
-            CUserDriver.PumpUntil(Function() driver.Messages.Contains(Text(frame, "msg_LogOutAccepted")))
+            CUserDriver.Find(Of Button)(frame, "KrButtonOK").PerformClick()
+            CUserDriver.PumpUntil(Function() driver.Messages.Contains(CUserDriver.Translated(frame, "msg_LogOutAccepted")))
             Assert.Equal("0", frame.Dtm.Parameter("DEVICE_ACCESS_LEVEL").Value)
             Assert.Equal(TTreeItemFlags.TIF_ENABLED Or TTreeItemFlags.TIF_FIRMWARE_DISABLED, frame.Dtm.Parameter("TI_SUPERVISOR").TreeItemFlags)
         End Using

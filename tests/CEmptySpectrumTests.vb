@@ -12,14 +12,10 @@ Public Class CEmptySpectrumTests
         Return frame
     End Function
 
-    Private Shared Function Ctrl(ByVal a_Frame As CFrame, ByVal a_Name As String) As Control
-        Return a_Frame.Dtm.OpenPanel.ExternControl.Controls.Find(a_Name, True)(0)
-    End Function
-
     ''' <summary>Clicks a button and pumps until the panel is idle again (its first button enabled) with a_Count messages shown.</summary>
     Private Shared Sub ClickAndWait(ByVal a_Frame As CFrame, ByVal a_Button As String, ByVal a_Driver As CUserDriver, ByVal a_Count As Integer, Optional ByVal a_Idle As String = "btnUpload")
-        CType(Ctrl(a_Frame, a_Button), Button).PerformClick()
-        CUserDriver.PumpUntil(Function() a_Driver.Messages.Count >= a_Count AndAlso Ctrl(a_Frame, a_Idle).Enabled, 20000)
+        CType(CUserDriver.Find(Of Control)(a_Frame, a_Button), Button).PerformClick()
+        CUserDriver.PumpUntil(Function() a_Driver.Messages.Count >= a_Count AndAlso CUserDriver.Find(Of Control)(a_Frame, a_Idle).Enabled, 20000)
         CUserDriver.Pump(100)
     End Sub
 
@@ -40,14 +36,14 @@ Public Class CEmptySpectrumTests
     <Fact>
     Public Sub J29_CloseAndCancelDuringATransferThenUploadAndDownload()
         Using frame As CFrame = StartPanel("EmptySpectrum"), driver As New CUserDriver()
-            Assert.False(Ctrl(frame, "btnDownload").Enabled)
+            Assert.False(CUserDriver.Find(Of Control)(frame, "btnDownload").Enabled)
             ' closing during a transfer asks (Cancel keeps the panel); Cancel ends the transfer without a
             ' message and leaves the device's port open, so the next upload must reset it (code 10)
-            CType(Ctrl(frame, "btnUpload"), Button).PerformClick()
-            CType(Ctrl(frame, "btnCancel"), Button).PerformClick()
+            CType(CUserDriver.Find(Of Control)(frame, "btnUpload"), Button).PerformClick()
+            CType(CUserDriver.Find(Of Control)(frame, "btnCancel"), Button).PerformClick()
             driver.Answer(DialogResult.Cancel)
             Assert.False(frame.Dtm.ClosePanel())
-            CUserDriver.PumpUntil(Function() Ctrl(frame, "btnUpload").Enabled)
+            CUserDriver.PumpUntil(Function() CUserDriver.Find(Of Control)(frame, "btnUpload").Enabled)
             Assert.Equal(New String() {"An action is in progress. Terminate it?"}, driver.Messages.ToArray())
             driver.Messages.Clear()
             driver.Answer(DialogResult.Yes)
@@ -55,7 +51,7 @@ Public Class CEmptySpectrumTests
             Assert.Equal("The empty spectrum was uploaded from the device.", driver.Messages(0))
             Dim es As String = m_Device.Value("EMPTY_SPECTRUM")
             Assert.Equal(es, frame.Dtm.Parameter("ES_DATA").Value)
-            Assert.True(Ctrl(frame, "ctlSpectrumDisplay").Visible)
+            Assert.True(CUserDriver.Find(Of Control)(frame, "ctlSpectrumDisplay").Visible)
             ' a changed last point in the DTM's data goes to the device and is stored there
             Dim changed As String = es.Substring(0, es.Length - 4) & "0102"
             Assert.True(frame.Dtm.ClosePanel())
@@ -79,7 +75,7 @@ Public Class CEmptySpectrumTests
             Assert.Equal(New String() {"Present level: 0.400 m" & vbCrLf & "The vessel must be empty. Record the empty spectrum now?", "The empty spectrum was recorded and stored."}, driver.Messages.ToArray())
             Assert.NotEqual(old, m_Device.Value("EMPTY_SPECTRUM"))
             Assert.Equal(m_Device.Value("EMPTY_SPECTRUM"), frame.Dtm.Parameter("ES_DATA").Value)
-            Assert.True(Ctrl(frame, "ctlSpectrumDisplay").Visible)
+            Assert.True(CUserDriver.Find(Of Control)(frame, "ctlSpectrumDisplay").Visible)
         End Using
     End Sub
 

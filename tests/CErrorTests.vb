@@ -13,19 +13,15 @@ Public Class CErrorTests
         Return frame
     End Function
 
-    Private Shared Function Ctrl(ByVal a_Frame As CFrame, ByVal a_Name As String) As Control
-        Return a_Frame.Dtm.OpenPanel.ExternControl.Controls.Find(a_Name, True)(0)
-    End Function
-
     Private Shared Sub Click(ByVal a_Frame As CFrame, ByVal a_Button As String, ByVal a_Driver As CUserDriver, ByVal a_Messages As Integer)
-        CType(Ctrl(a_Frame, a_Button), Button).PerformClick()
-        CUserDriver.PumpUntil(Function() a_Driver.Messages.Count >= a_Messages AndAlso Ctrl(a_Frame, "btnUpdate").Enabled)
+        CType(CUserDriver.Find(Of Control)(a_Frame, a_Button), Button).PerformClick()
+        CUserDriver.PumpUntil(Function() a_Driver.Messages.Count >= a_Messages AndAlso CUserDriver.Find(Of Control)(a_Frame, "btnUpdate").Enabled)
         CUserDriver.Pump(100)
     End Sub
 
     ''' <summary>The grid's rows below the header: type, event, state and temperature of each record.</summary>
     Private Shared Function Rows(ByVal a_Frame As CFrame) As String()
-        Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = CType(Ctrl(a_Frame, "FG"), C1.Win.C1FlexGrid.C1FlexGrid)
+        Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = CType(CUserDriver.Find(Of Control)(a_Frame, "FG"), C1.Win.C1FlexGrid.C1FlexGrid)
         Dim result As New List(Of String)
         For r As Integer = 1 To grid.Rows.Count - 1
             result.Add(String.Join(";", grid(r, 1), grid(r, 2), grid(r, 3), grid(r, 6)))
@@ -41,7 +37,7 @@ Public Class CErrorTests
         Using frame As CFrame = StartPanel("ErrorRecords"), driver As New CUserDriver()
             Click(frame, "btnUpdate", driver, 0)
             Assert.Equal(all, Rows(frame))
-            CType(Ctrl(frame, "cbMaxNumber"), ComboBox).SelectedIndex = 1
+            CType(CUserDriver.Find(Of Control)(frame, "cbMaxNumber"), ComboBox).SelectedIndex = 1
             Click(frame, "btnUpdate", driver, 0)
             Assert.Equal(all, Rows(frame))
             ' the last read shows again on reopening, without a read
@@ -62,7 +58,7 @@ Public Class CErrorTests
             m_Device.Value("DEVICE_ACCESS_LEVEL") = "2"
             frame.Dtm.ReadFromDevice()
             CUserDriver.PumpUntil(Function() frame.Dtm.Parameter("DEVICE_ACCESS_LEVEL").Value = "2")
-            CType(Ctrl(frame, "cbxSelector"), ComboBox).SelectedIndex = 1
+            CType(CUserDriver.Find(Of Control)(frame, "cbxSelector"), ComboBox).SelectedIndex = 1
             Click(frame, "btnClearErrors", driver, 2)
             Assert.Equal("The errors were cleared.", driver.Messages(1))
             Assert.Equal(3, m_Device.ErrorRecordCount)

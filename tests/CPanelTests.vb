@@ -7,26 +7,8 @@ Public Class CPanelTests
 
     Private m_Device As New CHartDevice()
 
-    Private Function Open(ByVal a_Frame As CFrame, ByVal a_Id As String) As Control
-        a_Frame.Dtm.OpenFunction(a_Id)
-        CUserDriver.Pump(50)
-        Return a_Frame.Dtm.OpenPanel.ExternControl
-    End Function
-
-    Friend Shared Function Find(Of T As Control)(ByVal a_Panel As Control, ByVal a_Name As String) As T
-        Return CType(a_Panel.Controls.Find(a_Name, True)(0), T)
-    End Function
-
-    ''' <summary>The CParameter of an argument, found by the name it shows.</summary>
-    Friend Shared Function Prm(ByVal a_Panel As Control, ByVal a_Name As String) As PrFunc_ha45d001.CParameter
-        For Each p As Control In a_Panel.Controls.Find("lblPrmName", True)
-            If p.Text = a_Name Then Return CType(p.Parent, PrFunc_ha45d001.CParameter)
-        Next
-        Return Nothing
-    End Function
-
     Private Shared Function Shown(ByVal a_Prm As PrFunc_ha45d001.CParameter) As String
-        Return Find(Of TextBox)(a_Prm, "TextBox1").Text
+        Return CUserDriver.Find(Of TextBox)(a_Prm, "TextBox1").Text
     End Function
 
     <Fact>
@@ -34,15 +16,15 @@ Public Class CPanelTests
         m_Device.Value("THRESHOLD_1") = "2.5" : m_Device.Value("THRESHOLD_1_STATUS") = "1"
         m_Device.Value("THRESHOLD_2") = "7.25" : m_Device.Value("THRESHOLD_2_STATUS") = "0"
         Using frame As CFrame = CDtmStartTests.StartFrame(m_Device)
-            Dim panel As Control = Open(frame, "Thresholds")
-            Find(Of Button)(panel, "btnUpdate").PerformClick()
-            CUserDriver.PumpUntil(Function() Shown(Prm(panel, "2nd threshold")) = "7.25")
-            Assert.Equal("2.5", Shown(Prm(panel, "1st threshold")))
+            Dim panel As Control = CUserDriver.Open(frame, "Thresholds")
+            CUserDriver.Find(Of Button)(panel, "btnUpdate").PerformClick()
+            CUserDriver.PumpUntil(Function() Shown(CUserDriver.Prm(panel, "2nd threshold")) = "7.25")
+            Assert.Equal("2.5", Shown(CUserDriver.Prm(panel, "1st threshold")))
             Assert.Equal("1", frame.Dtm.Parameter("THRESHOLD_1_STATUS").Value)
-            Assert.False(Prm(panel, "1st threshold").Enabled)
+            Assert.False(CUserDriver.Prm(panel, "1st threshold").Enabled)
             frame.Dtm.ClosePanel()
             frame.SetOnline(False)
-            Assert.False(Open(frame, "Thresholds").Visible)
+            Assert.False(CUserDriver.Open(frame, "Thresholds").Visible)
         End Using
     End Sub
 
@@ -52,15 +34,15 @@ Public Class CPanelTests
             m_Device.Value("DIAG_" & i) = (i + 0.12345).ToString(Globalization.CultureInfo.InvariantCulture)
         Next
         Using frame As CFrame = CDtmStartTests.StartFrame(m_Device)
-            Dim panel As Control = Open(frame, "DiagnosticValues")
-            Find(Of Button)(panel, "btnUpdate").PerformClick()
+            Dim panel As Control = CUserDriver.Open(frame, "DiagnosticValues")
+            CUserDriver.Find(Of Button)(panel, "btnUpdate").PerformClick()
             CUserDriver.PumpUntil(Function() frame.Dtm.Parameter("DIAG_10").Value = "10.12345")
             frame.Dtm.ClosePanel()
-            panel = Open(frame, "DiagnosticValues")
-            Assert.Equal("2.1", Shown(Prm(panel, "Damping")))
-            Assert.Equal("3.123", Shown(Prm(panel, "Target flow")))
-            Assert.Equal("9.12", Shown(Prm(panel, "K-factor")))
-            Assert.Equal("4.12345", Shown(Prm(panel, "Diagnostic value 4")))
+            panel = CUserDriver.Open(frame, "DiagnosticValues")
+            Assert.Equal("2.1", Shown(CUserDriver.Prm(panel, "Damping")))
+            Assert.Equal("3.123", Shown(CUserDriver.Prm(panel, "Target flow")))
+            Assert.Equal("9.12", Shown(CUserDriver.Prm(panel, "K-factor")))
+            Assert.Equal("4.12345", Shown(CUserDriver.Prm(panel, "Diagnostic value 4")))
         End Using
     End Sub
 
@@ -69,11 +51,11 @@ Public Class CPanelTests
         m_Device.Value("DIELECTRIC_MEASUREMENT") = "1" : m_Device.Value("DIELECTRIC_VALUE") = "2.4"
         m_Device.Value("DIELECTRIC_STATUS") = "0" : m_Device.Value("DIELECTRIC_CLASS") = "1"
         Using frame As CFrame = CDtmStartTests.StartFrame(m_Device)
-            Dim panel As Control = Open(frame, "DielectricDisplay")
-            Find(Of Button)(panel, "btnUpdate").PerformClick()
-            Dim cls As ComboBox = Find(Of ComboBox)(Prm(panel, "Dielectric class"), "ComboBox1")
+            Dim panel As Control = CUserDriver.Open(frame, "DielectricDisplay")
+            CUserDriver.Find(Of Button)(panel, "btnUpdate").PerformClick()
+            Dim cls As ComboBox = CUserDriver.Find(Of ComboBox)(CUserDriver.Prm(panel, "Dielectric class"), "ComboBox1")
             CUserDriver.PumpUntil(Function() cls.Text = "Medium (εr 1.9 to 4)")
-            Assert.Equal("2.4", Shown(Prm(panel, "Dielectric constant εr")))
+            Assert.Equal("2.4", Shown(CUserDriver.Prm(panel, "Dielectric constant εr")))
         End Using
     End Sub
 
@@ -84,12 +66,12 @@ Public Class CPanelTests
             m_Device.Value("STATUS_BYTE_" & i) = "0"
         Next
         Using frame As CFrame = CDtmStartTests.StartFrame(m_Device)
-            Dim panel As Control = Open(frame, "DeviceStatus")
+            Dim panel As Control = CUserDriver.Open(frame, "DeviceStatus")
             CUserDriver.PumpUntil(Function() frame.Dtm.Parameter("STATUS_BYTE_5").Value = "9")
             m_Device.Value("STATUS_BYTE_0") = "6"
             CUserDriver.Pump(100)
             Assert.Equal("4", frame.Dtm.Parameter("STATUS_BYTE_0").Value)
-            Find(Of Button)(panel, "btnUpdate").PerformClick()
+            CUserDriver.Find(Of Button)(panel, "btnUpdate").PerformClick()
             CUserDriver.PumpUntil(Function() frame.Dtm.Parameter("STATUS_BYTE_0").Value = "6")
         End Using
     End Sub
@@ -97,30 +79,30 @@ Public Class CPanelTests
     <Fact>
     Public Sub J23_ThePictureOfTheArgumentShowsAndAMissingOneHidesThePanel()
         Using frame As CFrame = CDtmStartTests.StartFrame(m_Device)
-            Dim panel As Control = Open(frame, "DevicePicture")
+            Dim panel As Control = CUserDriver.Open(frame, "DevicePicture")
             Assert.True(panel.Visible)
-            Assert.NotNull(Find(Of PictureBox)(panel, "PictureBox1").Image)
+            Assert.NotNull(CUserDriver.Find(Of PictureBox)(panel, "PictureBox1").Image)
             frame.Dtm.ClosePanel()
-            panel = Open(frame, "DevicePictureText")
-            Assert.True(Find(Of PictureBox)(panel, "PictureBox1").Visible)
-            Assert.Equal("Radar level transmitter", Find(Of Label)(panel, "Label1").Text)
+            panel = CUserDriver.Open(frame, "DevicePictureText")
+            Assert.True(CUserDriver.Find(Of PictureBox)(panel, "PictureBox1").Visible)
+            Assert.Equal("Radar level transmitter", CUserDriver.Find(Of Label)(panel, "Label1").Text)
             frame.Dtm.ClosePanel()
             frame.Dtm.Parameter("IMG_DEVICE").Value = "Device\Missing.bmp"
-            Assert.False(Open(frame, "DevicePicture").Visible)
+            Assert.False(CUserDriver.Open(frame, "DevicePicture").Visible)
             frame.Dtm.ClosePanel()
-            Assert.False(Find(Of PictureBox)(Open(frame, "DevicePictureText"), "PictureBox1").Visible)
+            Assert.False(CUserDriver.Find(Of PictureBox)(CUserDriver.Open(frame, "DevicePictureText"), "PictureBox1").Visible)
         End Using
     End Sub
 
     <Fact>
     Public Sub J27_AWrongServicePasswordIsRefused()
         Using frame As CFrame = CDtmStartTests.StartFrame(m_Device), driver As New CUserDriver()
-            Dim panel As Control = Open(frame, "ServicePassword")
-            Dim entry As TextBox = Find(Of TextBox)(panel, "tbx_ServicePassword")
+            Dim panel As Control = CUserDriver.Open(frame, "ServicePassword")
+            Dim entry As TextBox = CUserDriver.Find(Of TextBox)(panel, "tbx_ServicePassword")
             entry.Text = "WRONG"
-            Find(Of Button)(panel, "btn_ApplyPasswd").PerformClick()
+            CUserDriver.Find(Of Button)(panel, "btn_ApplyPasswd").PerformClick()
             CUserDriver.PumpUntil(Function() driver.Messages.Count = 1)
-            Assert.Equal(Translated(frame, "msg_InvServicePwd"), driver.Messages(0))
+            Assert.Equal(CUserDriver.Translated(frame, "msg_InvServicePwd"), driver.Messages(0))
             Assert.Equal("0", frame.Dtm.Parameter("SERVICE_UNLOCKED").Value)
         End Using
     End Sub
@@ -129,14 +111,14 @@ Public Class CPanelTests
     Public Sub J13_TheSummaryRowsAreListedUnderTheHeaderOfItsName()
         Using frame As CFrame = CDtmStartTests.StartFrame(m_Device)
             frame.Dtm.Parameter("INSTALLATION_SUMMARY").Value = "Tank height:12.500:m;Output function:Level: ;bad;"
-            Dim panel As Control = Open(frame, "InstallationSummary")
-            Assert.Equal("  " & Translated(frame, "InstallationSetupSummary"), Find(Of Label)(panel, "lblHeader").Text)
-            Dim list As ListView = Find(Of ListView)(panel, "ListView1")
+            Dim panel As Control = CUserDriver.Open(frame, "InstallationSummary")
+            Assert.Equal("  " & CUserDriver.Translated(frame, "InstallationSetupSummary"), CUserDriver.Find(Of Label)(panel, "lblHeader").Text)
+            Dim list As ListView = CUserDriver.Find(Of ListView)(panel, "ListView1")
             Assert.Equal(2, list.Items.Count)
             Assert.Equal(New String() {"1", "Tank height", "12.500", "m"}, Row(list, 0))
             frame.Dtm.ClosePanel()
-            panel = Open(frame, "OutputSummary")
-            Assert.Equal("  " & Translated(frame, "OutputSetupSummary"), Find(Of Label)(panel, "lblHeader").Text)
+            panel = CUserDriver.Open(frame, "OutputSummary")
+            Assert.Equal("  " & CUserDriver.Translated(frame, "OutputSetupSummary"), CUserDriver.Find(Of Label)(panel, "lblHeader").Text)
         End Using
     End Sub
 
@@ -148,23 +130,17 @@ Public Class CPanelTests
         Return cells.ToArray()
     End Function
 
-    Friend Shared Function Translated(ByVal a_Frame As CFrame, ByVal a_Key As String) As String
-        Dim tr As New JALDETO.GUI.CJaldetoPrivateGUITranslator(a_Frame.Dtm.Environment)
-        tr.AddDictionaryFile("PrFunc_ha45d001")
-        Return tr.GetEntry(a_Key)
-    End Function
-
     <Fact>
     Public Sub AValueFieldRefusesLettersAndOffersItsRangeValues()
         Using frame As CFrame = CDtmStartTests.StartFrame(m_Device)
-            Dim panel As Control = Open(frame, "InstallationSetup")
-            Dim height As PrFunc_ha45d001.CParameter = Prm(panel, "Tank height")
-            Dim box As TextBox = Find(Of TextBox)(height, "TextBox1")
+            Dim panel As Control = CUserDriver.Open(frame, "InstallationSetup")
+            Dim height As PrFunc_ha45d001.CParameter = CUserDriver.Prm(panel, "Tank height")
+            Dim box As TextBox = CUserDriver.Find(Of TextBox)(height, "TextBox1")
             box.Text = "12"
             box.SelectionStart = 2
             box.SelectedText = "x"
             Assert.Equal("12", box.Text)
-            Dim menu As ContextMenu = Find(Of Label)(height, "lblPrmName").ContextMenu
+            Dim menu As ContextMenu = CUserDriver.Find(Of Label)(height, "lblPrmName").ContextMenu
             Assert.Equal(3, menu.MenuItems.Count)
             Assert.EndsWith("= 10", menu.MenuItems(0).Text)
             Assert.EndsWith("= 0.2", menu.MenuItems(1).Text)
@@ -176,8 +152,8 @@ Public Class CPanelTests
     Public Sub J10_AComboListsItsValueListWithTranslatedNames()
         Using frame As CFrame = CDtmStartTests.StartFrame(m_Device)
             frame.Dtm.Parameter("SETUP_MODE").Value = "0"
-            Dim panel As Control = Open(frame, "CurrentOutputSetup")
-            Dim combo As ComboBox = Find(Of ComboBox)(Prm(panel, "Error output"), "ComboBox1")
+            Dim panel As Control = CUserDriver.Open(frame, "CurrentOutputSetup")
+            Dim combo As ComboBox = CUserDriver.Find(Of ComboBox)(CUserDriver.Prm(panel, "Error output"), "ComboBox1")
             Assert.Equal(New Object() {"3.6 mA", "22 mA", "Hold last value"}, combo.Items.Cast(Of Object)().ToArray())
 
         End Using

@@ -18,12 +18,6 @@ Public Class CSetupWizardTests
         Return frame
     End Function
 
-    Private Shared Function Open(ByVal a_Frame As CFrame, ByVal a_Id As String) As Control
-        a_Frame.Dtm.OpenFunction(a_Id)
-        CUserDriver.Pump(50)
-        Return a_Frame.Dtm.OpenPanel.ExternControl
-    End Function
-
     ''' <summary>Presses Next, Back or Cancel of the wizard's progress bar.</summary>
     Private Shared Sub Press(ByVal a_Panel As Control, ByVal a_Button As String)
         Click(a_Panel, a_Button)
@@ -42,12 +36,8 @@ Public Class CSetupWizardTests
         Next
     End Sub
 
-    Private Shared Function Prm(ByVal a_Panel As Control, ByVal a_Name As String) As PrFunc_ha45d001.CParameter
-        Return CPanelTests.Prm(a_Panel, a_Name)
-    End Function
-
     Private Shared Sub Type(ByVal a_Prm As PrFunc_ha45d001.CParameter, ByVal a_Text As String)
-        Dim box As TextBox = CPanelTests.Find(Of TextBox)(a_Prm, "TextBox1")
+        Dim box As TextBox = CUserDriver.Find(Of TextBox)(a_Prm, "TextBox1")
         box.SelectAll()
         Dim wndProc As Reflection.MethodInfo = GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
         For Each c As Char In a_Text
@@ -57,7 +47,7 @@ Public Class CSetupWizardTests
     End Sub
 
     Private Shared Sub Choose(ByVal a_Prm As PrFunc_ha45d001.CParameter, ByVal a_Text As String)
-        Dim combo As ComboBox = CPanelTests.Find(Of ComboBox)(a_Prm, "ComboBox1")
+        Dim combo As ComboBox = CUserDriver.Find(Of ComboBox)(a_Prm, "ComboBox1")
         combo.SelectedIndex = combo.Items.IndexOf(a_Text)
         CUserDriver.Pump(20)
     End Sub
@@ -78,28 +68,28 @@ Public Class CSetupWizardTests
     <Fact>
     Public Sub J11_InstallationSetupStepsToTheSummaryAndWritesTheDevice()
         Using frame As CFrame = StartOnline(), driver As New CUserDriver()
-            Dim panel As Control = Open(frame, "InstallationSetup")
+            Dim panel As Control = CUserDriver.Open(frame, "InstallationSetup")
             Press(panel, "Next")
-            Dim height As PrFunc_ha45d001.CParameter = Prm(panel, "Tank height")
+            Dim height As PrFunc_ha45d001.CParameter = CUserDriver.Prm(panel, "Tank height")
             Assert.True(height.Visible)
             Assert.False(frame.Dtm.ClosePanel())
-            Assert.Equal(CPanelTests.Translated(frame, "msg_MethodInProgress"), driver.Messages(0))
+            Assert.Equal(CUserDriver.Translated(frame, "msg_MethodInProgress"), driver.Messages(0))
             Type(height, "50")
             Press(panel, "Next")
-            Assert.Equal(CPanelTests.Translated(frame, "msg_InvalidParameter"), driver.Messages(1))
+            Assert.Equal(CUserDriver.Translated(frame, "msg_InvalidParameter"), driver.Messages(1))
             Assert.True(height.Visible)
             Type(height, "14")
             Press(panel, "Next")
-            Choose(Prm(panel, "Output function"), "Distance")
+            Choose(CUserDriver.Prm(panel, "Output function"), "Distance")
             Press(panel, "Next")
-            Assert.True(Prm(panel, "Output range").Visible)
+            Assert.True(CUserDriver.Prm(panel, "Output range").Visible)
             Press(panel, "Next")
-            Type(Prm(panel, "Level at 4 mA"), "1")
-            Type(Prm(panel, "Level at 20 mA"), "9")
+            Type(CUserDriver.Prm(panel, "Level at 4 mA"), "1")
+            Type(CUserDriver.Prm(panel, "Level at 20 mA"), "9")
             Press(panel, "Next")
-            Choose(Prm(panel, "Error output"), "22 mA")
+            Choose(CUserDriver.Prm(panel, "Error output"), "22 mA")
             Press(panel, "Next")
-            Type(Prm(panel, "Tag"), "tank-new-1")
+            Type(CUserDriver.Prm(panel, "Tag"), "tank-new-1")
             Press(panel, "Next")
             Dim rows As List(Of String) = Summary(panel)
             Assert.Equal(7, rows.Count)
@@ -108,7 +98,7 @@ Public Class CSetupWizardTests
             Next
             driver.Answer(DialogResult.Yes)
             Press(panel, "Next")
-            Assert.Equal(CPanelTests.Translated(frame, "msg_WouldYouLikeStore"), driver.Messages(2))
+            Assert.Equal(CUserDriver.Translated(frame, "msg_WouldYouLikeStore"), driver.Messages(2))
             CUserDriver.PumpUntil(Function() m_Device.Value("TAG") = "TANK-NEW")
             Assert.Equal("14", m_Device.Value("TANK_HEIGHT"))
             Assert.Equal("2", m_Device.Value("OUTPUT_FUNCTION"))
@@ -121,9 +111,9 @@ Public Class CSetupWizardTests
     <Fact>
     Public Sub J11_CancelRestoresTheStartValues()
         Using frame As CFrame = StartOnline()
-            Dim panel As Control = Open(frame, "InstallationSetup")
+            Dim panel As Control = CUserDriver.Open(frame, "InstallationSetup")
             Press(panel, "Next")
-            Type(Prm(panel, "Tank height"), "20")
+            Type(CUserDriver.Prm(panel, "Tank height"), "20")
             Assert.Equal("20", frame.Dtm.Parameter("TANK_HEIGHT").Value)
             Press(panel, "Cancel")
             Assert.Equal("12.5", frame.Dtm.Parameter("TANK_HEIGHT").Value)
@@ -133,24 +123,24 @@ Public Class CSetupWizardTests
 
     ''' <summary>Steps a current output setup from its output function page to its summary.</summary>
     Private Shared Sub StepThroughOutputSetup(ByVal a_Panel As Control)
-        Choose(Prm(a_Panel, "Output function"), "Volume")
+        Choose(CUserDriver.Prm(a_Panel, "Output function"), "Volume")
         Press(a_Panel, "Next")
-        Assert.True(Prm(a_Panel, "Volume at 20 mA").Visible)
-        Assert.False(Prm(a_Panel, "Level at 20 mA").Visible)
-        Type(Prm(a_Panel, "Volume at 4 mA"), "5")
-        Type(Prm(a_Panel, "Volume at 20 mA"), "50")
+        Assert.True(CUserDriver.Prm(a_Panel, "Volume at 20 mA").Visible)
+        Assert.False(CUserDriver.Prm(a_Panel, "Level at 20 mA").Visible)
+        Type(CUserDriver.Prm(a_Panel, "Volume at 4 mA"), "5")
+        Type(CUserDriver.Prm(a_Panel, "Volume at 20 mA"), "50")
         Press(a_Panel, "Next")
-        Assert.True(Prm(a_Panel, "Output range").Visible)
+        Assert.True(CUserDriver.Prm(a_Panel, "Output range").Visible)
         Press(a_Panel, "Next")
-        Choose(Prm(a_Panel, "Error output"), "Hold last value")
-        Assert.True(Prm(a_Panel, "Error output").Visible)
+        Choose(CUserDriver.Prm(a_Panel, "Error output"), "Hold last value")
+        Assert.True(CUserDriver.Prm(a_Panel, "Error output").Visible)
         Press(a_Panel, "Next")
     End Sub
 
     <Fact>
     Public Sub J12_CurrentOutputSetupWritesTheChosenRangePair()
         Using frame As CFrame = StartOnline(), driver As New CUserDriver()
-            Dim panel As Control = Open(frame, "CurrentOutputSetup")
+            Dim panel As Control = CUserDriver.Open(frame, "CurrentOutputSetup")
             Press(panel, "Next")
             StepThroughOutputSetup(panel)
             Assert.Contains("Output function|Volume|", Summary(panel))
@@ -168,10 +158,10 @@ Public Class CSetupWizardTests
     <Fact>
     Public Sub J12b_UploadThenTheSameStepsAndAWriteProtectedDeviceRefuses()
         Using frame As CFrame = StartOnline(), driver As New CUserDriver()
-            Dim panel As Control = Open(frame, "CurrentOutputSetup2")
+            Dim panel As Control = CUserDriver.Open(frame, "CurrentOutputSetup2")
             m_Device.Value("TANK_HEIGHT") = "13"
             Press(panel, "Next")
-            Dim upload As PrFunc_ha45d001.CProgressBar = CPanelTests.Find(Of PrFunc_ha45d001.CProgressBar)(panel, "UploadProgressBar")
+            Dim upload As PrFunc_ha45d001.CProgressBar = CUserDriver.Find(Of PrFunc_ha45d001.CProgressBar)(panel, "UploadProgressBar")
             Assert.True(upload.Visible)
             CUserDriver.PumpUntil(Function() upload.Value = 100)
             Assert.Equal("13", frame.Dtm.Parameter("TANK_HEIGHT").Value)
@@ -182,7 +172,7 @@ Public Class CSetupWizardTests
             driver.Answer(DialogResult.Yes)
             Press(panel, "Next")
             CUserDriver.PumpUntil(Function() driver.Messages.Count = 2)
-            Assert.Equal(CPanelTests.Translated(frame, "msg_WriteProtectModeSupervisor"), driver.Messages(1))
+            Assert.Equal(CUserDriver.Translated(frame, "msg_WriteProtectModeSupervisor"), driver.Messages(1))
             Assert.Equal("10", m_Device.Value("SCALE_MAX_VOL"))
         End Using
     End Sub
@@ -190,16 +180,16 @@ Public Class CSetupWizardTests
     <Fact>
     Public Sub J14_CompleteSetupRunsBothWizardsAndEndsWithBothSummaries()
         Using frame As CFrame = StartOnline(), driver As New CUserDriver()
-            Dim panel As Control = Open(frame, "CompleteSetup")
+            Dim panel As Control = CUserDriver.Open(frame, "CompleteSetup")
             Press(panel, "Next")
-            Type(Prm(panel, "Tank height"), "15")
+            Type(CUserDriver.Prm(panel, "Tank height"), "15")
             For i As Integer = 1 To 6
                 Press(panel, "Next")
             Next
             Assert.Contains("Tank height|15|m", Summary(panel))
             driver.Answer(DialogResult.Yes)
             Press(panel, "Next")
-            CUserDriver.PumpUntil(Function() m_Device.Value("TANK_HEIGHT") = "15" AndAlso Prm(panel, "Output function") IsNot Nothing)
+            CUserDriver.PumpUntil(Function() m_Device.Value("TANK_HEIGHT") = "15" AndAlso CUserDriver.Prm(panel, "Output function") IsNot Nothing)
             Press(panel, "Next")
             StepThroughOutputSetup(panel)
             driver.Answer(DialogResult.Yes)
@@ -209,8 +199,8 @@ Public Class CSetupWizardTests
             For Each header As Control In panel.Controls.Find("lblHeader", True)
                 headers.Add(header.Text.Trim())
             Next
-            Assert.Contains(CPanelTests.Translated(frame, "InstallationSetupSummary"), headers)
-            Assert.Contains(CPanelTests.Translated(frame, "OutputSetupSummary"), headers)
+            Assert.Contains(CUserDriver.Translated(frame, "InstallationSetupSummary"), headers)
+            Assert.Contains(CUserDriver.Translated(frame, "OutputSetupSummary"), headers)
             Assert.Equal(12, Summary(panel).Count)
             Assert.True(frame.Dtm.ClosePanel())
         End Using

@@ -47,12 +47,8 @@ Public Class CTrendTests
         Return frame
     End Function
 
-    Private Shared Function Ctrl(Of T As Control)(ByVal a_Frame As CFrame, ByVal a_Name As String) As T
-        Return CType(a_Frame.Dtm.OpenPanel.ExternControl.Controls.Find(a_Name, True)(0), T)
-    End Function
-
     Private Shared Function Blocks(ByVal a_Frame As CFrame) As Integer
-        Return CInt(Ctrl(Of TextBox)(a_Frame, "tbx_NoOfBlocks").Text)
+        Return CInt(CUserDriver.Find(Of TextBox)(a_Frame, "tbx_NoOfBlocks").Text)
     End Function
 
     ''' <summary>
@@ -60,13 +56,13 @@ Public Class CTrendTests
     ''' block count would (the device answers at once, so the reads follow one another without a pause).
     ''' </summary>
     Private Shared Sub Record(ByVal a_Frame As CFrame, ByVal a_Blocks As Integer)
-        Dim count As TextBox = Ctrl(Of TextBox)(a_Frame, "tbx_NoOfBlocks")
+        Dim count As TextBox = CUserDriver.Find(Of TextBox)(a_Frame, "tbx_NoOfBlocks")
         Dim stopAt As EventHandler = Sub(sender, e)
-                                         If CInt(count.Text) >= a_Blocks Then Ctrl(Of Button)(a_Frame, "btn_Stop").PerformClick()
+                                         If CInt(count.Text) >= a_Blocks Then CUserDriver.Find(Of Button)(a_Frame, "btn_Stop").PerformClick()
                                      End Sub
         AddHandler count.TextChanged, stopAt
-        Ctrl(Of CheckBox)(a_Frame, "chk_Record").Checked = True
-        CUserDriver.PumpUntil(Function() Not Ctrl(Of CheckBox)(a_Frame, "chk_Record").Checked, 30000)
+        CUserDriver.Find(Of CheckBox)(a_Frame, "chk_Record").Checked = True
+        CUserDriver.PumpUntil(Function() Not CUserDriver.Find(Of CheckBox)(a_Frame, "chk_Record").Checked, 30000)
         RemoveHandler count.TextChanged, stopAt
         CUserDriver.Pump(100)
     End Sub
@@ -92,7 +88,7 @@ Public Class CTrendTests
             AnswerFile("run.dat")
             Record(frame, 2)
             Dim n As Integer = Blocks(frame)
-            Dim block As TextBox = Ctrl(Of TextBox)(frame, "tbx_ActualBlock")
+            Dim block As TextBox = CUserDriver.Find(Of TextBox)(frame, "tbx_ActualBlock")
             Assert.Equal("0", frame.Dtm.Parameter("TREND_RECORDING").Value)
             ' a second recording asks whether to append to the file
             driver.Answer(DialogResult.Yes)
@@ -100,22 +96,22 @@ Public Class CTrendTests
             Assert.Equal(1, driver.Messages.Count)
             n = Blocks(frame)
             AnswerFile("run.dat")
-            Ctrl(Of Button)(frame, "btn_LoadFile").PerformClick()
+            CUserDriver.Find(Of Button)(frame, "btn_LoadFile").PerformClick()
             Assert.Equal(n.ToString(), block.Text)
-            Ctrl(Of Button)(frame, "btn_First").PerformClick()
+            CUserDriver.Find(Of Button)(frame, "btn_First").PerformClick()
             Assert.Equal("1", block.Text)
-            Assert.False(Ctrl(Of Button)(frame, "btn_Previous").Enabled)
-            Ctrl(Of Button)(frame, "btn_Next").PerformClick()
+            Assert.False(CUserDriver.Find(Of Button)(frame, "btn_Previous").Enabled)
+            CUserDriver.Find(Of Button)(frame, "btn_Next").PerformClick()
             Assert.Equal("2", block.Text)
-            Ctrl(Of Button)(frame, "btn_Previous").PerformClick()
+            CUserDriver.Find(Of Button)(frame, "btn_Previous").PerformClick()
             Assert.Equal("1", block.Text)
-            Ctrl(Of Button)(frame, "btn_Last").PerformClick()
+            CUserDriver.Find(Of Button)(frame, "btn_Last").PerformClick()
             Assert.Equal(n.ToString(), block.Text)
             ' playback runs from the first block to the last and releases its button there
-            Ctrl(Of Button)(frame, "btn_First").PerformClick()
-            Ctrl(Of NumericUpDown)(frame, "nud_PlaybackInterval").Value = 0.1D
-            Ctrl(Of CheckBox)(frame, "chk_Play").Checked = True
-            CUserDriver.PumpUntil(Function() Not Ctrl(Of CheckBox)(frame, "chk_Play").Checked)
+            CUserDriver.Find(Of Button)(frame, "btn_First").PerformClick()
+            CUserDriver.Find(Of NumericUpDown)(frame, "nud_PlaybackInterval").Value = 0.1D
+            CUserDriver.Find(Of CheckBox)(frame, "chk_Play").Checked = True
+            CUserDriver.PumpUntil(Function() Not CUserDriver.Find(Of CheckBox)(frame, "chk_Play").Checked)
             Assert.Equal(n.ToString(), block.Text)
             ' closing with data asks: No keeps the trend
             driver.Answer(DialogResult.No)
@@ -132,7 +128,7 @@ Public Class CTrendTests
             AnswerFile("views.dat")
             Record(frame, 2)
             AnswerFile("views.dat")
-            Ctrl(Of Button)(frame, "btn_LoadFile").PerformClick()
+            CUserDriver.Find(Of Button)(frame, "btn_LoadFile").PerformClick()
             Dim container As Object = frame.Dtm.OpenPanel
             Dim menu As ContextMenu = CType(container.GetType().GetProperty("ctm_TrendSelection", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(container), ContextMenu)
             For Each entry As MenuItem In menu.MenuItems
@@ -141,12 +137,12 @@ Public Class CTrendTests
                     Assert.False(item.Enabled)
                 Next
             Next
-            Ctrl(Of Button)(frame, "btn_First").PerformClick()
+            CUserDriver.Find(Of Button)(frame, "btn_First").PerformClick()
             CUserDriver.Pump(300)
-            Dim views = Ctrl(Of Panel)(frame, "pnl_TrendArea").Controls.OfType(Of Form)().ToList()
+            Dim views = CUserDriver.Find(Of Panel)(frame, "pnl_TrendArea").Controls.OfType(Of Form)().ToList()
             Assert.Equal(8, views.Count)
             ' each shows block 1 (the measured values its time in the chart header)
-            Assert.Equal("1", Ctrl(Of TextBox)(frame, "tbx_ActualBlock").Text)
+            Assert.Equal("1", CUserDriver.Find(Of TextBox)(frame, "tbx_ActualBlock").Text)
             Dim stamp As String = Convert.ToString(CType(container, PrFunc_ha45d001.IDeviceTrendContainer).GetTimeStamp(0))
             Assert.Equal(stamp, CType(views.First(Function(v) v.Text = "Measured values").Controls.Find("C1Chart1", True)(0), C1.Win.C1Chart.C1Chart).Header.Text)
             Assert.Empty(driver.Messages)
@@ -161,11 +157,11 @@ Public Class CTrendTests
             frame.Dtm.Parameter("ES_DATA").Value = m_Device.Value("EMPTY_SPECTRUM")
             frame.Dtm.OpenFunction("ExportImport")
             AnswerFile("export.dat")
-            Ctrl(Of Button)(frame, "btn_Export").PerformClick()
+            CUserDriver.Find(Of Button)(frame, "btn_Export").PerformClick()
             frame.Dtm.Parameter("TANK_HEIGHT").Value = "3"
             frame.Dtm.Parameter("ES_DATA").Value = ""
             AnswerFile("export.dat")
-            Ctrl(Of Button)(frame, "btn_Import").PerformClick()
+            CUserDriver.Find(Of Button)(frame, "btn_Import").PerformClick()
             Assert.Equal("7.5", frame.Dtm.Parameter("TANK_HEIGHT").Value)
             ' the file keeps the spectrum from its 5th byte on: size and data come back, source and type as 0
             Dim es As String = m_Device.Value("EMPTY_SPECTRUM")
@@ -183,7 +179,7 @@ Public Class CTrendTests
             File.WriteAllBytes(Path.Combine(m_Dir, "bad.dat"), bytes.Take(bytes.Length - 100).ToArray())
             driver.Answer(DialogResult.No)
             AnswerFile("bad.dat")
-            Ctrl(Of Button)(frame, "btn_LoadFile").PerformClick()
+            CUserDriver.Find(Of Button)(frame, "btn_LoadFile").PerformClick()
             Assert.Equal(1, driver.Messages.Count)
             Assert.Equal("0", Blocks(frame).ToString())
         End Using

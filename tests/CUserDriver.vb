@@ -45,6 +45,57 @@ Public Class CUserDriver
         End While
     End Sub
 
+#Region "A user's hand on a panel"
+
+    ''' <summary>Opens a function of the DTM's tree and returns its panel.</summary>
+    Public Shared Function Open(ByVal a_Frame As Frame.CFrame, ByVal a_Id As String) As Control
+        a_Frame.Dtm.OpenFunction(a_Id)
+        Pump(100)
+        Return a_Frame.Dtm.OpenPanel.ExternControl
+    End Function
+
+    ''' <summary>A control of a panel by its name.</summary>
+    Public Shared Function Find(Of T As Control)(ByVal a_Panel As Control, ByVal a_Name As String) As T
+        Return CType(a_Panel.Controls.Find(a_Name, True)(0), T)
+    End Function
+
+    ''' <summary>A control of the frame's open panel by its name.</summary>
+    Public Shared Function Find(Of T As Control)(ByVal a_Frame As Frame.CFrame, ByVal a_Name As String) As T
+        Return Find(Of T)(a_Frame.Dtm.OpenPanel.ExternControl, a_Name)
+    End Function
+
+    ''' <summary>A wizard button of the panel's progress bar, by its tag (Next, Back, Cancel).</summary>
+    Public Shared Function WizardButton(ByVal a_Panel As Control, ByVal a_Tag As String) As Button
+        For Each ctrl As Control In a_Panel.Controls
+            If TypeOf ctrl Is Button AndAlso CStr(ctrl.Tag) = a_Tag Then Return CType(ctrl, Button)
+            Dim found As Button = WizardButton(ctrl, a_Tag)
+            If found IsNot Nothing Then Return found
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>The CParameter of an argument, found by the name it shows.</summary>
+    Public Shared Function Prm(ByVal a_Panel As Control, ByVal a_Name As String) As PrFunc_ha45d001.CParameter
+        For Each p As Control In a_Panel.Controls.Find("lblPrmName", True)
+            If p.Text = a_Name Then Return CType(p.Parent, PrFunc_ha45d001.CParameter)
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>What a user's hand on a control raises (Scroll, MouseUp, ...).</summary>
+    Public Shared Sub Raise(ByVal a_Ctrl As Control, ByVal a_Event As String, ByVal a_Args As EventArgs)
+        a_Ctrl.GetType().GetMethod("On" & a_Event, BindingFlags.Instance Or BindingFlags.NonPublic, Nothing, New Type() {a_Args.GetType()}, Nothing).Invoke(a_Ctrl, New Object() {a_Args})
+    End Sub
+
+    ''' <summary>The text of a key of the panels' dictionary.</summary>
+    Public Shared Function Translated(ByVal a_Frame As Frame.CFrame, ByVal a_Key As String) As String
+        Dim translator As New JALDETO.GUI.CJaldetoPrivateGUITranslator(a_Frame.Dtm.Environment)
+        translator.AddDictionaryFile("PrFunc_ha45d001")
+        Return translator.GetEntry(a_Key)
+    End Function
+
+#End Region
+
     Private Sub m_Timer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles m_Timer.Tick
         For Each f As Form In Application.OpenForms
             If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible Then
