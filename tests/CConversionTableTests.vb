@@ -4,44 +4,8 @@ Imports C1.Win.C1Chart
 Imports C1.Win.C1FlexGrid
 Imports Frame
 
-''' <summary>J15-J16: the conversion (linearisation) table, its setup wizard and its editor, driven as a user would.</summary>
+''' <summary>The conversion (linearisation) table, its setup wizard and its editor, driven as a user would.</summary>
 Public Class CConversionTableTests
-
-    ''' <summary>Answers a panel's file dialog (Mono's) with a file name, as a user types it and presses the button.</summary>
-    Private Class CFileDialogAnswer
-        Implements IDisposable
-
-        Private WithEvents m_Timer As New Windows.Forms.Timer() With {.Interval = 50}
-        Private m_Dialog As FileDialog
-        Private m_FileName As String
-
-        Public Sub New(ByVal a_Dialog As FileDialog, ByVal a_FileName As String)
-            m_Dialog = a_Dialog
-            m_FileName = a_FileName
-            m_Timer.Start()
-        End Sub
-
-        Private Function Field(ByVal a_Type As Type, ByVal a_Name As String) As Object
-            Return a_Type.GetField(a_Name, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(m_Dialog)
-        End Function
-
-        Private Sub m_Timer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles m_Timer.Tick
-            Dim form As Form = CType(Field(GetType(CommonDialog), "form"), Form)
-            If form Is Nothing OrElse Not form.Visible Then Return
-            m_Timer.Stop()
-            CType(Field(GetType(FileDialog), "fileNameComboBox"), ComboBox).Text = m_FileName
-            CType(Field(GetType(FileDialog), "openSaveButton"), Button).PerformClick()
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            m_Timer.Dispose()
-        End Sub
-
-    End Class
-
-    Private Shared Function FileDialogOf(ByVal a_Panel As Control, ByVal a_Name As String) As FileDialog
-        Return CType(a_Panel.GetType().GetProperty(a_Name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(a_Panel, Nothing), FileDialog)
-    End Function
 
     ''' <summary>The shown pick list that offers a text (a unit parameter of the wizard).</summary>
     Private Shared Function Combo(ByVal a_Panel As Control, ByVal a_Item As String, Optional ByVal a_NotItem As String = "-") As ComboBox
@@ -65,8 +29,8 @@ Public Class CConversionTableTests
     End Function
 
     <Fact>
-    Public Sub J15_ConversionSetupComputesChecksExportsAndStoresTheTable()
-        Dim csv As String = Path.Combine(Path.GetTempPath(), "J15_conversion.csv")
+    Public Sub ConversionSetupComputesChecksExportsAndStoresTheTable()
+        Dim csv As String = Path.Combine(Path.GetTempPath(), "conversion_setup.csv")
         File.Delete(csv)
         Using frame As CFrame = CDtmStartTests.StartFrame(), driver As New CUserDriver()
             Dim panel As Control = CUserDriver.Open(frame, "ConversionSetup")
@@ -113,9 +77,8 @@ Public Class CConversionTableTests
             Assert.Contains("less than zero", driver.Messages(0))
             Assert.EndsWith(Cell(grid, 6, 2).ToString(), driver.Messages(1))
             Assert.Equal(Cell(grid, 5, 2), 4 * 6.28 / 29, 2)
-            Using answer As New CFileDialogAnswer(FileDialogOf(panel, "SaveFileDialog1"), csv)
-                CUserDriver.Find(Of Button)(panel, "Export").PerformClick()
-            End Using
+            driver.AnswerFile(csv)
+            CUserDriver.Find(Of Button)(panel, "Export").PerformClick()
             Dim lines() As String = File.ReadAllLines(csv)
             Assert.Equal(31, lines.Length)
             Assert.Equal("Level;Conversion", lines(0))
@@ -135,8 +98,8 @@ Public Class CConversionTableTests
     End Sub
 
     <Fact>
-    Public Sub J16_TableEditorEditsImportsAndStoresTheTable()
-        Dim csv As String = Path.Combine(Path.GetTempPath(), "J16_import.csv")
+    Public Sub TableEditorEditsImportsAndStoresTheTable()
+        Dim csv As String = Path.Combine(Path.GetTempPath(), "table_import.csv")
         Using frame As CFrame = CDtmStartTests.StartFrame(), driver As New CUserDriver()
             frame.Dtm.Parameter("CONV_TABLE_SIZE").Value = "3"
             For i As Integer = 1 To 3
@@ -173,9 +136,8 @@ Public Class CConversionTableTests
             Assert.Equal("3", frame.Dtm.Parameter("CONV_TABLE_SIZE").Value)
             ' import: the first line is skipped, rows up to the first one that is not monotonic
             File.WriteAllLines(csv, New String() {"Level;Volume", "0;0", "1;100", "2;250", "3;200", "4;300"})
-            Using answer As New CFileDialogAnswer(FileDialogOf(panel, "OpenFileDialog1"), csv)
-                CUserDriver.Find(Of Button)(panel, "ButtonImport").PerformClick()
-            End Using
+            driver.AnswerFile(csv)
+            CUserDriver.Find(Of Button)(panel, "ButtonImport").PerformClick()
             Assert.Equal(250, Cell(grid, 3, 2))
             Assert.Null(grid(4, 2))
             accept.PerformClick()

@@ -2,7 +2,7 @@ Imports System.Reflection
 Imports HartDevice
 Imports Frame
 
-''' <summary>J17-J18b: current output simulation and calibration, driven as a user would.</summary>
+''' <summary>Current output simulation and calibration, driven as a user would.</summary>
 Public Class CCurrentOutputTests
 
     Private m_Device As New CHartDevice()
@@ -12,7 +12,7 @@ Public Class CCurrentOutputTests
     End Function
 
     <Fact>
-    Public Sub J17_CurrentSimulationFixesTheCurrentAndLeavesIt()
+    Public Sub CurrentSimulationFixesTheCurrentAndLeavesIt()
         Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
             Dim panel As Control = CUserDriver.Open(frame, "CurrentSimulation")
             Dim slider As TrackBar = CUserDriver.Find(Of TrackBar)(panel, "TrackBar1")
@@ -58,7 +58,7 @@ Public Class CCurrentOutputTests
     End Sub
 
     <Fact>
-    Public Sub J17b_HartCurrentSimulationWithErrorCurrentAndRefusal()
+    Public Sub HartCurrentSimulationWithErrorCurrentAndRefusal()
         Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
             Dim panel As Control = CUserDriver.Open(frame, "HartCurrentSimulation")
             Dim start As Button = CUserDriver.Find(Of Button)(panel, "btn_StartStopSimulation")
@@ -95,7 +95,7 @@ Public Class CCurrentOutputTests
     End Sub
 
     <Fact>
-    Public Sub J18_CalibrationPointStoresAValidMeasuredValue()
+    Public Sub CalibrationPointStoresAValidMeasuredValue()
         Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
             Dim panel As Control = CUserDriver.Open(frame, "CalibrationPoint4")
             CUserDriver.Find(Of Button)(panel, "btnSetCalMode").PerformClick()
@@ -121,7 +121,7 @@ Public Class CCurrentOutputTests
     End Sub
 
     <Fact>
-    Public Sub J18b_CurrentCalibrationWizardTakesBothPoints()
+    Public Sub CurrentCalibrationWizardTakesBothPoints()
         Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
             Dim panel As Control = CUserDriver.Open(frame, "CurrentCalibration")
             Dim nextButton As Button = CUserDriver.WizardButton(panel, "Next")

@@ -3,7 +3,7 @@ Imports MIDETRA.DTM.PrivateFunctions
 Imports HartDevice
 Imports Frame
 
-''' <summary>HART diagnosis, internal self-test and device passwords (J24, J25, J26a, J26b).</summary>
+''' <summary>HART diagnosis, internal self-test and device passwords.</summary>
 Public Class CDiagnosisAccessTests
 
     Private m_Device As New CHartDevice()
@@ -26,7 +26,7 @@ Public Class CDiagnosisAccessTests
         CUserDriver.Pump(100)
     End Sub
 
-    ''' <summary>J26b as a user does it: old code, Yes, the new code twice.</summary>
+    ''' <summary>Changing the password as a user does it: old code, Yes, the new code twice.</summary>
     Private Shared Sub ChangePassword(ByVal a_Frame As CFrame, ByVal a_Old As String, ByVal a_New As String, ByVal a_Confirm As String)
         a_Frame.Dtm.OpenFunction("ChangePassword")
         CUserDriver.Find(Of ComboBox)(a_Frame, "ComboBox1").SelectedIndex = 0
@@ -36,7 +36,7 @@ Public Class CDiagnosisAccessTests
     End Sub
 
     <Fact>
-    Public Sub J25_DiagnosisTreeOfActiveStatusesWithDetails()
+    Public Sub DiagnosisTreeOfActiveStatusesWithDetails()
         m_Device.Value("STATUS_FAILURE") = "4"
         Using frame As CFrame = CDtmStartTests.StartOnline(m_Device)
             frame.Dtm.OpenFunction("HartDiagnosis")
@@ -67,7 +67,7 @@ Public Class CDiagnosisAccessTests
     End Sub
 
     <Fact>
-    Public Sub J24_SelfTestRunsWithProgressAndShowsTheMemoryResult()
+    Public Sub SelfTestRunsWithProgressAndShowsTheMemoryResult()
         m_Device.MemoryFaults = &H4
         Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
             frame.Dtm.OpenFunction("InternalTest")
@@ -88,7 +88,7 @@ Public Class CDiagnosisAccessTests
     End Sub
 
     <Fact>
-    Public Sub J26b_ChangeAndDeactivateThePassword()
+    Public Sub ChangeAndDeactivateThePassword()
         Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
             ' two different new codes are refused
             ChangePassword(frame, "000000", "231102", "231103")
@@ -111,7 +111,7 @@ Public Class CDiagnosisAccessTests
     End Sub
 
     <Fact>
-    Public Sub J26a_LogInAndOutWithTheDeviceCode()
+    Public Sub LogInAndOutWithTheDeviceCode()
         Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
             ChangePassword(frame, "000000", "231102", "231102")
             CUserDriver.PumpUntil(Function() driver.Messages.Contains(CUserDriver.Translated(frame, "msg_NewPasswordAccepted")))

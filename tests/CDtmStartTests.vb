@@ -2,7 +2,7 @@ Imports System.IO
 Imports IKS.DTM.FDT.Runtime
 Imports Frame
 
-''' <summary>J01-J03: the DTM's start from the frame.</summary>
+''' <summary>The DTM's start from the frame.</summary>
 Public Class CDtmStartTests
 
     ''' <summary>The frame as the start makes it: the DTM registered, on the simulated device (or without one).</summary>
@@ -23,7 +23,7 @@ Public Class CDtmStartTests
     End Function
 
     <Fact>
-    Public Sub J01_AboutShowsVersionOnlyWithRuntimeContext()
+    Public Sub AboutShowsVersionOnlyWithRuntimeContext()
         Using frame As CFrame = StartFrame(), driver As New CUserDriver()
             frame.Dtm.AboutDialog()
             frame.Dtm.RTContext = Nothing
@@ -33,7 +33,7 @@ Public Class CDtmStartTests
     End Sub
 
     <Fact>
-    Public Sub J02_FrameFindsTheDtmOnlyWhileRegistered()
+    Public Sub FrameFindsTheDtmOnlyWhileRegistered()
         Dim dtmAssembly = GetType(ha45d001_1_00.CDtmMain).Assembly
         CFrame.RegisterAssembly(dtmAssembly, True)
         Assert.Contains(GetType(ha45d001_1_00.CDtmGUIControl), CRTRegisterServices.GetRegisteredTypes(CRTRegisterServices.RTCommProtocolId.HART))
@@ -43,7 +43,7 @@ Public Class CDtmStartTests
     End Sub
 
     <Fact>
-    Public Sub J03_WindowLayoutAndNavigationWidth()
+    Public Sub WindowLayoutAndNavigationWidth()
         Using frame As CFrame = StartFrame()
             Dim gui = frame.DtmGUI
             Assert.Equal(90, gui.IdentificationArea.Height)

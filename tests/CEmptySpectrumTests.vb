@@ -1,7 +1,7 @@
 Imports HartDevice
 Imports Frame
 
-''' <summary>J28-J30: the HART block transfer, the empty spectrum upload/download and its setup, on the simulated device.</summary>
+''' <summary>The HART block transfer, the empty spectrum upload/download and its setup, on the simulated device.</summary>
 Public Class CEmptySpectrumTests
 
     Private m_Device As New CHartDevice()
@@ -20,7 +20,7 @@ Public Class CEmptySpectrumTests
     End Sub
 
     <Fact>
-    Public Sub J28_BadHeaderOrBrokenConnectionEndTheTransferWithTheirReason()
+    Public Sub BadHeaderOrBrokenConnectionEndTheTransferWithTheirReason()
         Using frame As CFrame = StartPanel("EmptySpectrum"), driver As New CUserDriver()
             ' 500 points: not a valid point count
             Dim es As String = m_Device.Value("EMPTY_SPECTRUM")
@@ -34,7 +34,7 @@ Public Class CEmptySpectrumTests
     End Sub
 
     <Fact>
-    Public Sub J29_CloseAndCancelDuringATransferThenUploadAndDownload()
+    Public Sub CloseAndCancelDuringATransferThenUploadAndDownload()
         Using frame As CFrame = StartPanel("EmptySpectrum"), driver As New CUserDriver()
             Assert.False(CUserDriver.Find(Of Control)(frame, "btnDownload").Enabled)
             ' closing during a transfer asks (Cancel keeps the panel); Cancel ends the transfer without a
@@ -66,7 +66,7 @@ Public Class CEmptySpectrumTests
     End Sub
 
     <Fact>
-    Public Sub J30_SetupRecordsTheSpectrumOfTheEmptyVessel()
+    Public Sub SetupRecordsTheSpectrumOfTheEmptyVessel()
         Using frame As CFrame = StartPanel("EmptySpectrumSetup"), driver As New CUserDriver()
             Dim old As String = m_Device.Value("EMPTY_SPECTRUM")
             m_Device.Value("LEVEL") = "0.4"

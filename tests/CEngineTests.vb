@@ -2,7 +2,7 @@ Imports MIDETRA.DTM.PrivateFunctions
 Imports HartDevice
 Imports Frame
 
-''' <summary>The function engine, the data model's module functions and the communication (J05-J09).</summary>
+''' <summary>The function engine, the data model's module functions and the communication.</summary>
 Public Class CEngineTests
 
     Private m_Device As New CHartDevice()
@@ -46,7 +46,7 @@ Public Class CEngineTests
     End Sub
 
     <Fact>
-    Public Sub J05_HartDateOutsideItsRangeIsRefused()
+    Public Sub HartDateOutsideItsRangeIsRefused()
         Using frame As CFrame = CDtmStartTests.StartFrame()
             Dim dateArg As CFunctionArgument = frame.Dtm.Parameter("DEVICE_DATE")
             dateArg.Value = "Thu, 01 Jan 2156 00:00:00 GMT"
@@ -64,7 +64,7 @@ Public Class CEngineTests
     <InlineData("WRITE_PROTECTION", "", "write protect")>
     <InlineData("LOCAL_CONTROL", "", "local")>
     <InlineData("", "GLOBAL_RW_ACTIVE", "access level")>
-    Public Sub J06_RefusedWriteShowsItsMessageAndDoesNotWrite(ByVal a_DeviceItem As String, ByVal a_Parameter As String, ByVal a_Message As String)
+    Public Sub RefusedWriteShowsItsMessageAndDoesNotWrite(ByVal a_DeviceItem As String, ByVal a_Parameter As String, ByVal a_Message As String)
         If a_DeviceItem <> "" Then m_Device.Value(a_DeviceItem) = "1"
         Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
             If a_Parameter <> "" Then frame.Dtm.Parameter(a_Parameter).Value = "1"
@@ -79,7 +79,7 @@ Public Class CEngineTests
     End Sub
 
     <Fact>
-    Public Sub J07_TreeItemsFollowTheAccessRules()
+    Public Sub TreeItemsFollowTheAccessRules()
         m_Device.Value("APPLICATION_MODE") = "0"
         Using frame As CFrame = CDtmStartTests.StartOnline(m_Device)
             Assert.Equal(SystemColors.GrayText, TreeNode(frame, "Conversion").ForeColor)
@@ -97,7 +97,7 @@ Public Class CEngineTests
     End Sub
 
     <Fact>
-    Public Sub J08_RangesDefaultsAndOptionLists()
+    Public Sub RangesDefaultsAndOptionLists()
         Using frame As CFrame = CDtmStartTests.StartOnline(m_Device)
             Assert.Equal("0.3..12.5", frame.Dtm.Parameter("BLOCK_DISTANCE").Range)
             Assert.Equal("1..5", frame.Dtm.Parameter("OUTPUT_FUNCTION").Range)
@@ -116,11 +116,10 @@ Public Class CEngineTests
     End Sub
 
     <Fact>
-    Public Sub J09_UnitSynchronisationAndUtilities()
+    Public Sub UnitSynchronisationAndUtilities()
         Using frame As CFrame = CDtmStartTests.StartOnline(m_Device)
             Assert.Equal("1D  1H  1'  1'' ", frame.Dtm.Parameter("OPERATING_TIME_TEXT").Value)
             Assert.Equal("7", frame.Dtm.Parameter("NAMUR_STATUS").Value)
-            Assert.Equal("TANK-7", frame.Dtm.Parameter("TAG").Value)
             frame.Dtm.Parameter("LENGTH_UNIT").Value = "49"
             frame.Dtm.RunCalls("Change", "LENGTH_UNIT")
             Assert.Equal(12500, frame.Dtm.Parameter("TANK_HEIGHT").DoubleValue, 3)

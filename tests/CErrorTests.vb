@@ -2,7 +2,7 @@ Imports HartDevice
 Imports Frame
 Imports PrFunc_ha45d001
 
-''' <summary>J31-J33: error records (port 131), error history (counters) and the error trend area, on the simulated device.</summary>
+''' <summary>Error records (port 131), error history (counters) and the error trend area, on the simulated device.</summary>
 Public Class CErrorTests
 
     Private m_Device As New CHartDevice()
@@ -30,7 +30,7 @@ Public Class CErrorTests
     End Function
 
     <Fact>
-    Public Sub J31_ErrorRecordsAreReadShownAgainAndClearedWithServiceAccess()
+    Public Sub ErrorRecordsAreReadShownAgainAndClearedWithServiceAccess()
         Dim separator As String = String.Join(";", Enumerable.Repeat("===============================", 3)) & ";==============================="
         Dim all() As String = {"Measurement error;Supply voltage low;On;21.5 °C", "Measurement error;Supply voltage low;Off;22 °C", separator,
                                "Information;Measurement detected;On;23.1 °C", "Warning;Temperature high;On;81.2 °C", "Warning;Temperature high;Off;79.9 °C"}
@@ -66,7 +66,7 @@ Public Class CErrorTests
     End Sub
 
     <Fact>
-    Public Sub J32_ErrorHistoryShowsTheTimeOfCountersAboveZero()
+    Public Sub ErrorHistoryShowsTheTimeOfCountersAboveZero()
         Using frame As CFrame = StartPanel("ErrorHistory"), driver As New CUserDriver()
             m_Device.Value("ERROR_COUNT_3") = "0"
             m_Device.Value("ERROR_COUNT_5") = "4"
@@ -85,7 +85,7 @@ Public Class CErrorTests
     End Sub
 
     <Fact>
-    Public Sub J33_ErrorTrendAreaCountsAndDrawsItsFlags()
+    Public Sub ErrorTrendAreaCountsAndDrawsItsFlags()
         Using form As New Form(), area As New CErrorTrendArea() With {.Dock = DockStyle.Fill}
             form.Controls.Add(area)
             form.Show()

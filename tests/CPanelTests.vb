@@ -2,7 +2,7 @@ Imports MIDETRA.DTM.PrivateFunctions
 Imports HartDevice
 Imports Frame
 
-''' <summary>The parameter and status panels (J10, J13, J19-J23, J27).</summary>
+''' <summary>The parameter and status panels.</summary>
 Public Class CPanelTests
 
     Private m_Device As New CHartDevice()
@@ -12,7 +12,7 @@ Public Class CPanelTests
     End Function
 
     <Fact>
-    Public Sub J19_UpdateReadsBothThresholdsAndHidesOffline()
+    Public Sub UpdateReadsBothThresholdsAndHidesOffline()
         m_Device.Value("THRESHOLD_1") = "2.5" : m_Device.Value("THRESHOLD_1_STATUS") = "1"
         m_Device.Value("THRESHOLD_2") = "7.25" : m_Device.Value("THRESHOLD_2_STATUS") = "0"
         Using frame As CFrame = CDtmStartTests.StartFrame(m_Device)
@@ -29,7 +29,7 @@ Public Class CPanelTests
     End Sub
 
     <Fact>
-    Public Sub J20_DiagnosticValuesAreReadAndShownRounded()
+    Public Sub DiagnosticValuesAreReadAndShownRounded()
         For i As Integer = 1 To 10
             m_Device.Value("DIAG_" & i) = (i + 0.12345).ToString(Globalization.CultureInfo.InvariantCulture)
         Next
@@ -47,7 +47,7 @@ Public Class CPanelTests
     End Sub
 
     <Fact>
-    Public Sub J21_DielectricShowsTheTextOfItsClass()
+    Public Sub DielectricShowsTheTextOfItsClass()
         m_Device.Value("DIELECTRIC_MEASUREMENT") = "1" : m_Device.Value("DIELECTRIC_VALUE") = "2.4"
         m_Device.Value("DIELECTRIC_STATUS") = "0" : m_Device.Value("DIELECTRIC_CLASS") = "1"
         Using frame As CFrame = CDtmStartTests.StartFrame(m_Device)
@@ -60,7 +60,7 @@ Public Class CPanelTests
     End Sub
 
     <Fact>
-    Public Sub J22_StatusBytesAreReadOnOpeningAndOnUpdate()
+    Public Sub StatusBytesAreReadOnOpeningAndOnUpdate()
         m_Device.Value("STATUS_BYTE_0") = "4" : m_Device.Value("STATUS_BYTE_5") = "9"
         For i As Integer = 1 To 4
             m_Device.Value("STATUS_BYTE_" & i) = "0"
@@ -77,7 +77,7 @@ Public Class CPanelTests
     End Sub
 
     <Fact>
-    Public Sub J23_ThePictureOfTheArgumentShowsAndAMissingOneHidesThePanel()
+    Public Sub ThePictureOfTheArgumentShowsAndAMissingOneHidesThePanel()
         Using frame As CFrame = CDtmStartTests.StartFrame(m_Device)
             Dim panel As Control = CUserDriver.Open(frame, "DevicePicture")
             Assert.True(panel.Visible)
@@ -95,7 +95,7 @@ Public Class CPanelTests
     End Sub
 
     <Fact>
-    Public Sub J27_AWrongServicePasswordIsRefused()
+    Public Sub AWrongServicePasswordIsRefused()
         Using frame As CFrame = CDtmStartTests.StartFrame(m_Device), driver As New CUserDriver()
             Dim panel As Control = CUserDriver.Open(frame, "ServicePassword")
             Dim entry As TextBox = CUserDriver.Find(Of TextBox)(panel, "tbx_ServicePassword")
@@ -108,7 +108,7 @@ Public Class CPanelTests
     End Sub
 
     <Fact>
-    Public Sub J13_TheSummaryRowsAreListedUnderTheHeaderOfItsName()
+    Public Sub TheSummaryRowsAreListedUnderTheHeaderOfItsName()
         Using frame As CFrame = CDtmStartTests.StartFrame(m_Device)
             frame.Dtm.Parameter("INSTALLATION_SUMMARY").Value = "Tank height:12.500:m;Output function:Level: ;bad;"
             Dim panel As Control = CUserDriver.Open(frame, "InstallationSummary")
@@ -149,7 +149,7 @@ Public Class CPanelTests
     End Sub
 
     <Fact>
-    Public Sub J10_AComboListsItsValueListWithTranslatedNames()
+    Public Sub AComboListsItsValueListWithTranslatedNames()
         Using frame As CFrame = CDtmStartTests.StartFrame(m_Device)
             frame.Dtm.Parameter("SETUP_MODE").Value = "0"
             Dim panel As Control = CUserDriver.Open(frame, "CurrentOutputSetup")

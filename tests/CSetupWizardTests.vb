@@ -1,8 +1,7 @@
 Imports HartDevice
 Imports Frame
-Imports JALDETO.GUI.Controls
 
-''' <summary>The setup wizards (J11-J14).</summary>
+''' <summary>The setup wizards.</summary>
 Public Class CSetupWizardTests
 
     Private m_Device As New CHartDevice()
@@ -20,20 +19,8 @@ Public Class CSetupWizardTests
 
     ''' <summary>Presses Next, Back or Cancel of the wizard's progress bar.</summary>
     Private Shared Sub Press(ByVal a_Panel As Control, ByVal a_Button As String)
-        Click(a_Panel, a_Button)
+        CUserDriver.WizardButton(a_Panel, a_Button).PerformClick()
         CUserDriver.Pump(50)
-    End Sub
-
-    Private Shared Sub Click(ByVal a_Ctrl As Control, ByVal a_Button As String)
-        For Each child As Control In a_Ctrl.Controls
-            If Not TypeOf child Is CJaldetoProgressBar Then
-                Click(child, a_Button)
-            ElseIf child.Visible Then
-                For Each btn As Control In child.Controls
-                    If CStr(btn.Tag) = a_Button Then CType(btn, Button).PerformClick()
-                Next
-            End If
-        Next
     End Sub
 
     Private Shared Sub Type(ByVal a_Prm As PrFunc_ha45d001.CParameter, ByVal a_Text As String)
@@ -66,7 +53,7 @@ Public Class CSetupWizardTests
     End Function
 
     <Fact>
-    Public Sub J11_InstallationSetupStepsToTheSummaryAndWritesTheDevice()
+    Public Sub InstallationSetupStepsToTheSummaryAndWritesTheDevice()
         Using frame As CFrame = StartOnline(), driver As New CUserDriver()
             Dim panel As Control = CUserDriver.Open(frame, "InstallationSetup")
             Press(panel, "Next")
@@ -109,7 +96,7 @@ Public Class CSetupWizardTests
     End Sub
 
     <Fact>
-    Public Sub J11_CancelRestoresTheStartValues()
+    Public Sub CancelRestoresTheStartValues()
         Using frame As CFrame = StartOnline()
             Dim panel As Control = CUserDriver.Open(frame, "InstallationSetup")
             Press(panel, "Next")
@@ -138,7 +125,7 @@ Public Class CSetupWizardTests
     End Sub
 
     <Fact>
-    Public Sub J12_CurrentOutputSetupWritesTheChosenRangePair()
+    Public Sub CurrentOutputSetupWritesTheChosenRangePair()
         Using frame As CFrame = StartOnline(), driver As New CUserDriver()
             Dim panel As Control = CUserDriver.Open(frame, "CurrentOutputSetup")
             Press(panel, "Next")
@@ -156,7 +143,7 @@ Public Class CSetupWizardTests
     End Sub
 
     <Fact>
-    Public Sub J12b_UploadThenTheSameStepsAndAWriteProtectedDeviceRefuses()
+    Public Sub UploadThenTheSameStepsAndAWriteProtectedDeviceRefuses()
         Using frame As CFrame = StartOnline(), driver As New CUserDriver()
             Dim panel As Control = CUserDriver.Open(frame, "CurrentOutputSetup2")
             m_Device.Value("TANK_HEIGHT") = "13"
@@ -178,7 +165,7 @@ Public Class CSetupWizardTests
     End Sub
 
     <Fact>
-    Public Sub J14_CompleteSetupRunsBothWizardsAndEndsWithBothSummaries()
+    Public Sub CompleteSetupRunsBothWizardsAndEndsWithBothSummaries()
         Using frame As CFrame = StartOnline(), driver As New CUserDriver()
             Dim panel As Control = CUserDriver.Open(frame, "CompleteSetup")
             Press(panel, "Next")

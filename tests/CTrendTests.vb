@@ -4,41 +4,19 @@ Imports System.Reflection
 Imports HartDevice
 Imports Frame
 
-''' <summary>J34-J43: the device trend (recording, playback, views), its frame-message flag (J04) and export/import, on the simulated device.</summary>
+''' <summary>The device trend (recording, playback, views), its frame-message flag and export/import, on the simulated device.</summary>
 Public Class CTrendTests
     Implements IDisposable
 
     Private m_Device As New CHartDevice()
     Private m_Dir As String = Path.Combine(Path.GetTempPath(), "trend" & Guid.NewGuid().ToString("N"))
-    Private WithEvents m_FileTimer As New Windows.Forms.Timer() With {.Interval = 30}
-    Private m_Files As New Queue(Of String)
 
     Public Sub New()
         Directory.CreateDirectory(m_Dir)
-        m_FileTimer.Start()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        m_FileTimer.Dispose()
         Directory.Delete(m_Dir, True)
-    End Sub
-
-    ''' <summary>The file name typed into the next file dialog ("" cancels it).</summary>
-    Private Sub AnswerFile(ByVal a_Name As String)
-        m_Files.Enqueue(If(a_Name = "", "", Path.Combine(m_Dir, a_Name)))
-    End Sub
-
-    ''' <summary>Answers Mono's file dialog as a user would: types the name and presses Open/Save (or Cancel).</summary>
-    Private Sub m_FileTimer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles m_FileTimer.Tick
-        For Each f As Form In Application.OpenForms
-            If f.GetType().Name <> "DialogForm" OrElse Not f.Visible OrElse m_Files.Count = 0 Then Continue For
-            Dim dlg As Object = f.GetType().GetField("owner", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(f)
-            Dim name As String = m_Files.Dequeue()
-            Dim flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic
-            CType(GetType(FileDialog).GetField("fileNameComboBox", flags).GetValue(dlg), ComboBox).Text = name
-            GetType(FileDialog).GetMethod(If(name = "", "OnClickCancelButton", "OnClickOpenSaveButton"), flags).Invoke(dlg, New Object() {Nothing, EventArgs.Empty})
-            Exit For
-        Next
     End Sub
 
     Private Function StartTrend() As CFrame
@@ -68,7 +46,7 @@ Public Class CTrendTests
     End Sub
 
     <Fact>
-    Public Sub J04_FrameMessagesAreSuppressedWhileTheTrendIsOpen()
+    Public Sub FrameMessagesAreSuppressedWhileTheTrendIsOpen()
         Using frame As CFrame = StartTrend(), driver As New CUserDriver()
             Assert.Equal("1", frame.Dtm.Parameter("SUPPRESS_FRAME_MESSAGES").Value)
             m_Device.Connected = False
@@ -83,9 +61,9 @@ Public Class CTrendTests
     End Sub
 
     <Fact>
-    Public Sub J34_RecordsThenLoadsAndStepsThroughTheBlocks()
+    Public Sub RecordsThenLoadsAndStepsThroughTheBlocks()
         Using frame As CFrame = StartTrend(), driver As New CUserDriver()
-            AnswerFile("run.dat")
+            driver.AnswerFile(Path.Combine(m_Dir, "run.dat"))
             Record(frame, 2)
             Dim n As Integer = Blocks(frame)
             Dim block As TextBox = CUserDriver.Find(Of TextBox)(frame, "tbx_ActualBlock")
@@ -95,7 +73,7 @@ Public Class CTrendTests
             Record(frame, n + 1)
             Assert.Equal(1, driver.Messages.Count)
             n = Blocks(frame)
-            AnswerFile("run.dat")
+            driver.AnswerFile(Path.Combine(m_Dir, "run.dat"))
             CUserDriver.Find(Of Button)(frame, "btn_LoadFile").PerformClick()
             Assert.Equal(n.ToString(), block.Text)
             CUserDriver.Find(Of Button)(frame, "btn_First").PerformClick()
@@ -123,11 +101,11 @@ Public Class CTrendTests
     End Sub
 
     <Fact>
-    Public Sub J36_J43_EachViewOpensFromTheTrendMenuAndShowsTheCurrentBlock()
+    Public Sub EachViewOpensFromTheTrendMenuAndShowsTheCurrentBlock()
         Using frame As CFrame = StartTrend(), driver As New CUserDriver()
-            AnswerFile("views.dat")
+            driver.AnswerFile(Path.Combine(m_Dir, "views.dat"))
             Record(frame, 2)
-            AnswerFile("views.dat")
+            driver.AnswerFile(Path.Combine(m_Dir, "views.dat"))
             CUserDriver.Find(Of Button)(frame, "btn_LoadFile").PerformClick()
             Dim container As Object = frame.Dtm.OpenPanel
             Dim menu As ContextMenu = CType(container.GetType().GetProperty("ctm_TrendSelection", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(container), ContextMenu)
@@ -156,11 +134,11 @@ Public Class CTrendTests
             frame.Dtm.Parameter("TANK_HEIGHT").Value = "7.5"
             frame.Dtm.Parameter("ES_DATA").Value = m_Device.Value("EMPTY_SPECTRUM")
             frame.Dtm.OpenFunction("ExportImport")
-            AnswerFile("export.dat")
+            driver.AnswerFile(Path.Combine(m_Dir, "export.dat"))
             CUserDriver.Find(Of Button)(frame, "btn_Export").PerformClick()
             frame.Dtm.Parameter("TANK_HEIGHT").Value = "3"
             frame.Dtm.Parameter("ES_DATA").Value = ""
-            AnswerFile("export.dat")
+            driver.AnswerFile(Path.Combine(m_Dir, "export.dat"))
             CUserDriver.Find(Of Button)(frame, "btn_Import").PerformClick()
             Assert.Equal("7.5", frame.Dtm.Parameter("TANK_HEIGHT").Value)
             ' the file keeps the spectrum from its 5th byte on: size and data come back, source and type as 0
@@ -171,14 +149,14 @@ Public Class CTrendTests
     End Sub
 
     <Fact>
-    Public Sub J35_AFileWithBadBlocksAsksWhetherToGoOn()
+    Public Sub AFileWithBadBlocksAsksWhetherToGoOn()
         Using frame As CFrame = StartTrend(), driver As New CUserDriver()
-            AnswerFile("bad.dat")
+            driver.AnswerFile(Path.Combine(m_Dir, "bad.dat"))
             Record(frame, 1)
             Dim bytes() As Byte = File.ReadAllBytes(Path.Combine(m_Dir, "bad.dat"))
             File.WriteAllBytes(Path.Combine(m_Dir, "bad.dat"), bytes.Take(bytes.Length - 100).ToArray())
             driver.Answer(DialogResult.No)
-            AnswerFile("bad.dat")
+            driver.AnswerFile(Path.Combine(m_Dir, "bad.dat"))
             CUserDriver.Find(Of Button)(frame, "btn_LoadFile").PerformClick()
             Assert.Equal(1, driver.Messages.Count)
             Assert.Equal("0", Blocks(frame).ToString())

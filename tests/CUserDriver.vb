@@ -11,6 +11,7 @@ Public Class CUserDriver
     Private WithEvents m_Timer As New Windows.Forms.Timer() With {.Interval = 30}
     Private m_Answers As New Queue(Of DialogResult)
     Private m_Messages As New List(Of String)
+    Private m_Files As New Queue(Of String)
 
     Public Sub New()
         m_Timer.Start()
@@ -26,6 +27,11 @@ Public Class CUserDriver
     ''' <summary>The answer to the next message box (without one, the box gets its first button).</summary>
     Public Sub Answer(ByVal a_Result As DialogResult)
         m_Answers.Enqueue(a_Result)
+    End Sub
+
+    ''' <summary>The file name typed into the next file dialog ("" cancels it).</summary>
+    Public Sub AnswerFile(ByVal a_FileName As String)
+        m_Files.Enqueue(a_FileName)
     End Sub
 
     Public Shared Sub PumpUntil(ByVal a_Condition As Func(Of Boolean), Optional ByVal a_TimeoutMs As Integer = 10000)
@@ -64,9 +70,10 @@ Public Class CUserDriver
         Return Find(Of T)(a_Frame.Dtm.OpenPanel.ExternControl, a_Name)
     End Function
 
-    ''' <summary>A wizard button of the panel's progress bar, by its tag (Next, Back, Cancel).</summary>
+    ''' <summary>A wizard button of the panel's shown progress bar, by its tag (Next, Back, Cancel).</summary>
     Public Shared Function WizardButton(ByVal a_Panel As Control, ByVal a_Tag As String) As Button
         For Each ctrl As Control In a_Panel.Controls
+            If Not ctrl.Visible Then Continue For
             If TypeOf ctrl Is Button AndAlso CStr(ctrl.Tag) = a_Tag Then Return CType(ctrl, Button)
             Dim found As Button = WizardButton(ctrl, a_Tag)
             If found IsNot Nothing Then Return found
@@ -96,8 +103,17 @@ Public Class CUserDriver
 
 #End Region
 
+    ''' <summary>Answers message boxes, and Mono's file dialogs as a user would: types the name and presses Open/Save (or Cancel).</summary>
     Private Sub m_Timer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles m_Timer.Tick
         For Each f As Form In Application.OpenForms
+            If f.GetType().Name = "DialogForm" AndAlso f.Visible AndAlso m_Files.Count > 0 Then
+                Dim dlg As Object = f.GetType().GetField("owner", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(f)
+                Dim name As String = m_Files.Dequeue()
+                Dim flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic
+                CType(GetType(FileDialog).GetField("fileNameComboBox", flags).GetValue(dlg), ComboBox).Text = name
+                GetType(FileDialog).GetMethod(If(name = "", "OnClickCancelButton", "OnClickOpenSaveButton"), flags).Invoke(dlg, New Object() {Nothing, EventArgs.Empty})
+                Exit For
+            End If
             If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible Then
                 m_Messages.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(f)))
                 Dim buttons() As Button = CType(f.GetType().GetField("buttons", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(f), Button())

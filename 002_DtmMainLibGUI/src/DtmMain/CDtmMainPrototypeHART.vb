@@ -362,8 +362,7 @@ Namespace Global.DtmMainLib.DtmMain
             m_Tree.Nodes.Clear()
             For Each fct As DataRow In m_DataModel.Tables("Function").Rows
                 If Field(fct, "Call") <> "" Then Continue For
-                Dim flags As TTreeItemFlags = TTreeItemFlags.TIF_ENABLED
-                If Field(fct, "Enable") <> "" Then flags = m_Parameters(Field(fct, "Enable")).TreeItemFlags
+                Dim flags As TTreeItemFlags = NodeFlags(fct)
                 If (flags And TTreeItemFlags.TIF_FIRMWARE_DISABLED) <> 0 Then Continue For
                 Dim node As New TreeNode(Field(fct, "Name")) With {.Tag = Field(fct, "Id"), .Name = Field(fct, "Id")}
                 If (flags And TTreeItemFlags.TIF_ENABLED) = 0 Then node.ForeColor = SystemColors.GrayText
@@ -380,6 +379,16 @@ Namespace Global.DtmMainLib.DtmMain
             m_FillingTree = False
         End Sub
 
+        ''' <summary>The flags of a tree node: enabled while it and each node above it are; hidden or read-only when one of them is.</summary>
+        Private Function NodeFlags(ByVal a_Function As DataRow) As TTreeItemFlags
+            Dim flags As TTreeItemFlags = TTreeItemFlags.TIF_ENABLED
+            If Field(a_Function, "Enable") <> "" Then flags = m_Parameters(Field(a_Function, "Enable")).TreeItemFlags
+            Dim parent As DataRow = FindFunction(Field(a_Function, "Parent"))
+            If parent Is Nothing Then Return flags
+            Dim above As TTreeItemFlags = NodeFlags(parent)
+            Return (flags And above And TTreeItemFlags.TIF_ENABLED) Or ((flags Or above) And Not TTreeItemFlags.TIF_ENABLED)
+        End Function
+
         Private Function FindFunction(ByVal a_Id As String) As DataRow
             For Each fct As DataRow In m_DataModel.Tables("Function").Rows
                 If Field(fct, "Id") = a_Id Then Return fct
@@ -390,14 +399,14 @@ Namespace Global.DtmMainLib.DtmMain
         ''' <summary>Opens the function of a tree node (by its Id) in the application area.</summary>
         Public Sub OpenFunction(ByVal a_Id As String)
             Dim fct As DataRow = FindFunction(a_Id)
-            If Not ClosePanel() OrElse fct Is Nothing OrElse Field(fct, "Class") = "" Then Return
+            If Not ClosePanel() OrElse fct Is Nothing OrElse Field(fct, "Class") = "" OrElse (NodeFlags(fct) And TTreeItemFlags.TIF_ENABLED) = 0 Then Return
             RunCalls(CALL_OPEN, a_Id)
             m_PanelArgs = Arguments(fct)
             m_PanelValues = Array.ConvertAll(m_PanelArgs, Function(a) a.Value)
             m_Panel = TryCast(CallFunction(fct, m_PanelArgs), IExternGUIControl)
             If m_Panel Is Nothing Then Return
             m_PanelFunction = a_Id
-            m_Panel.Locked = m_Locked
+            m_Panel.Locked = m_Locked OrElse (NodeFlags(fct) And CType(FTreeItemFlags.ReadOnly, TTreeItemFlags)) <> 0
             Dim ctrl As Control = m_Panel.ExternControl
             ctrl.Dock = DockStyle.Fill
             m_GUI.ApplicationArea.Controls.Add(ctrl)
