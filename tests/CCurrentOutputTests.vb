@@ -14,6 +14,7 @@ Public Class CCurrentOutputTests
     <Fact>
     Public Sub CurrentSimulationFixesTheCurrentAndLeavesIt()
         Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
+            CUserDriver.Grant(frame, "SERVICE_UNLOCKED")
             Dim panel As Control = CUserDriver.Open(frame, "CurrentSimulation")
             Dim slider As TrackBar = CUserDriver.Find(Of TrackBar)(panel, "TrackBar1")
             Dim current As TextBox = CUserDriver.Find(Of TextBox)(panel, "tbxCurrentVal")
@@ -50,6 +51,7 @@ Public Class CCurrentOutputTests
         End Using
         ' offline: the device is not connected, the panel is disabled and closes
         Using frame As CFrame = CDtmStartTests.StartFrame(), driver As New CUserDriver()
+            CUserDriver.Grant(frame, "SERVICE_UNLOCKED")
             Dim panel As Control = CUserDriver.Open(frame, "CurrentSimulation")
             Assert.Equal("The device is not connected.", driver.Messages.Single())
             Assert.False(panel.Enabled)
@@ -60,6 +62,7 @@ Public Class CCurrentOutputTests
     <Fact>
     Public Sub HartCurrentSimulationWithErrorCurrentAndRefusal()
         Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
+            CUserDriver.Grant(frame, "SERVICE_UNLOCKED")
             Dim panel As Control = CUserDriver.Open(frame, "HartCurrentSimulation")
             Dim start As Button = CUserDriver.Find(Of Button)(panel, "btn_StartStopSimulation")
             Dim slider As TrackBar = CUserDriver.Find(Of TrackBar)(panel, "tbr_CurrentValue")

@@ -133,6 +133,7 @@ Public Class CTrendTests
             frame.SetOnline(False)
             frame.Dtm.Parameter("TANK_HEIGHT").Value = "7.5"
             frame.Dtm.Parameter("ES_DATA").Value = m_Device.Value("EMPTY_SPECTRUM")
+            CUserDriver.Grant(frame, "SERVICE_UNLOCKED")
             frame.Dtm.OpenFunction("ExportImport")
             driver.AnswerFile(Path.Combine(m_Dir, "export.dat"))
             CUserDriver.Find(Of Button)(frame, "btn_Export").PerformClick()

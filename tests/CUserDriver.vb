@@ -60,6 +60,16 @@ Public Class CUserDriver
         Return a_Frame.Dtm.OpenPanel.ExternControl
     End Function
 
+    ''' <summary>
+    ''' Opens the access to gated functions as a granted login or service unlock leaves it: SERVICE_UNLOCKED
+    ''' set, or a tree item parameter enabled and shown; then the DTM runs its tree rules again.
+    ''' </summary>
+    Public Shared Sub Grant(ByVal a_Frame As Frame.CFrame, ByVal a_Id As String)
+        Dim prm As MIDETRA.DTM.PrivateFunctions.CFunctionArgument = a_Frame.Dtm.Parameter(a_Id)
+        If a_Id = "SERVICE_UNLOCKED" Then prm.Value = "1" Else prm.TreeItemFlags = MIDETRA.DTM.PrivateFunctions.TTreeItemFlags.TIF_ENABLED
+        a_Frame.Dtm.UserLevel = a_Frame.Dtm.UserLevel
+    End Sub
+
     ''' <summary>A control of a panel by its name.</summary>
     Public Shared Function Find(Of T As Control)(ByVal a_Panel As Control, ByVal a_Name As String) As T
         Return CType(a_Panel.Controls.Find(a_Name, True)(0), T)
