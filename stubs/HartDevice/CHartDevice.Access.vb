@@ -1,7 +1,8 @@
 ' Stand-in (see CHartDevice.vb): the simulated device's access level and password. Command 171
-' (DEVICE_ACCESS_LEVEL, then DEVICE_PASSWORD) sets the access level when the code fits the active
-' password, else answers 0x1F; command 137 (PASSWORD_NEW_HIGH, then PASSWORD_NEW_LOW) sets the
-' password (bit 15 = active) from access level 1 up. The device starts with no active password.
+' (DEVICE_ACCESS_LEVEL, then DEVICE_PASSWORD) logs out (level 0), or grants level 1 with the device's
+' own password or with any code while none is active; a wrong code and every higher level it answers
+' with 0x1F (it holds no maker's codes). Command 137 (PASSWORD_NEW_HIGH, then PASSWORD_NEW_LOW) sets
+' the password (bit 15 = active) from access level 1 up. The device starts with no active password.
 Namespace Global.HartDevice
 
     Partial Public Class CHartDevice
@@ -47,7 +48,7 @@ Namespace Global.HartDevice
             a_Value = "0"
             If a_WriteValue Is Nothing Then Return RC_SUCCESS
             Dim code As Byte = RC_SUCCESS
-            If m_RequestedLevel <> 0 AndAlso PasswordActive AndAlso CInt(a_WriteValue) <> (m_Password And Not PASSWORD_ACTIVE) Then
+            If m_RequestedLevel > 1 OrElse (m_RequestedLevel = 1 AndAlso PasswordActive AndAlso CInt(a_WriteValue) <> (m_Password And Not PASSWORD_ACTIVE)) Then
                 code = RC_WRONG_PASSWORD
             Else
                 Value("DEVICE_ACCESS_LEVEL") = m_RequestedLevel.ToString()
