@@ -100,6 +100,7 @@ Public Class CCurrentOutputTests
     <Fact>
     Public Sub CalibrationPointStoresAValidMeasuredValue()
         Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
+            CUserDriver.Grant(frame, "TI_SERVICE_LEVEL")
             Dim panel As Control = CUserDriver.Open(frame, "CalibrationPoint4")
             CUserDriver.Find(Of Button)(panel, "btnSetCalMode").PerformClick()
             CUserDriver.PumpUntil(Function() CUserDriver.Find(Of Button)(panel, "btnStoreValue").Enabled)
@@ -126,6 +127,7 @@ Public Class CCurrentOutputTests
     <Fact>
     Public Sub CurrentCalibrationWizardTakesBothPoints()
         Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
+            CUserDriver.Grant(frame, "TI_SERVICE_LEVEL")
             Dim panel As Control = CUserDriver.Open(frame, "CurrentCalibration")
             Dim nextButton As Button = CUserDriver.WizardButton(panel, "Next")
             Dim entry As TextBox = CUserDriver.Find(Of TextBox)(panel, "TextBox1")
@@ -152,6 +154,7 @@ Public Class CCurrentOutputTests
         ' offline: the device is not connected
         Using frame As CFrame = CDtmStartTests.StartFrame(m_Device), driver As New CUserDriver()
             frame.SetOnline(False)
+            CUserDriver.Grant(frame, "TI_SERVICE_LEVEL")
             Dim panel As Control = CUserDriver.Open(frame, "CurrentCalibration")
             CUserDriver.WizardButton(panel, "Next").PerformClick()
             CUserDriver.PumpUntil(Function() driver.Messages.Count = 1)

@@ -28,6 +28,7 @@ Public Class CDiagnosisAccessTests
 
     ''' <summary>Changing the password as a user does it: old code, Yes, the new code twice.</summary>
     Private Shared Sub ChangePassword(ByVal a_Frame As CFrame, ByVal a_Old As String, ByVal a_New As String, ByVal a_Confirm As String)
+        CUserDriver.Grant(a_Frame, "TI_SUPERVISOR")
         a_Frame.Dtm.OpenFunction("ChangePassword")
         CUserDriver.Find(Of ComboBox)(a_Frame, "ComboBox1").SelectedIndex = 0
         EnterCode(a_Frame, "txtEnterPassword", a_Old)
@@ -111,6 +112,26 @@ Public Class CDiagnosisAccessTests
     End Sub
 
     <Fact>
+    Public Sub LoginRefusedByTheDeviceLeavesTheGatedFunctionsClosed()
+        Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
+            ' the frame's user may ask for the service level; the device grants none above 1
+            frame.Dtm.UserLevel = 2
+            frame.Dtm.OpenFunction("LogInOut")
+            CUserDriver.Find(Of ComboBox)(frame, "ComboBox1").SelectedIndex = 2
+            EnterCode(frame, "txtEnterPassword", "333333")
+            CUserDriver.PumpUntil(Function() driver.Messages.Contains(CUserDriver.Translated(frame, "msg_IncorrectPassword")))
+            Assert.Equal("0", m_Device.Value("DEVICE_ACCESS_LEVEL"))
+            Dim tree As TreeView = frame.DtmGUI.NavigationArea.TreeView
+            For Each id As String In New String() {"EmptySpectrum", "EmptySpectrumSetup", "CurrentCalibration", "CalibrationPoint4", "CalibrationPoint20"}
+                Assert.Equal(SystemColors.GrayText, tree.Nodes.Find(id, True)(0).ForeColor)
+            Next
+            Assert.Empty(tree.Nodes.Find("ChangePassword", True))
+            frame.Dtm.OpenFunction("CurrentCalibration")
+            Assert.Null(frame.Dtm.OpenPanel)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub LogInAndOutWithTheDeviceCode()
         Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
             ChangePassword(frame, "000000", "231102", "231102")
@@ -131,6 +152,12 @@ Public Class CDiagnosisAccessTests
             CUserDriver.PumpUntil(Function() driver.Messages.Contains(CUserDriver.Translated(frame, "msg_LogOutAccepted")))
             Assert.Equal("0", frame.Dtm.Parameter("DEVICE_ACCESS_LEVEL").Value)
             Assert.Equal(TTreeItemFlags.TIF_ENABLED Or TTreeItemFlags.TIF_FIRMWARE_DISABLED, frame.Dtm.Parameter("TI_SUPERVISOR").TreeItemFlags)
+            Dim tree As TreeView = frame.DtmGUI.NavigationArea.TreeView
+            Assert.Empty(tree.Nodes.Find("ChangePassword", True))
+            ' logged in again, change password shows
+            EnterCode(frame, "txtEnterPassword", "231102")
+            CUserDriver.PumpUntil(Function() driver.Messages.FindAll(Function(m) m = CUserDriver.Translated(frame, "msg_PasswordAccepted")).Count = 2)
+            Assert.NotEmpty(tree.Nodes.Find("ChangePassword", True))
         End Using
     End Sub
 

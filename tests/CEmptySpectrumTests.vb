@@ -8,6 +8,7 @@ Public Class CEmptySpectrumTests
 
     Private Function StartPanel(ByVal a_Function As String) As CFrame
         Dim frame As CFrame = CDtmStartTests.StartOnline(m_Device)
+        CUserDriver.Grant(frame, "TI_SERVICE_LEVEL")
         frame.Dtm.OpenFunction(a_Function)
         Return frame
     End Function
