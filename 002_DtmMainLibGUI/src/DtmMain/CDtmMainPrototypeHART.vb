@@ -65,18 +65,13 @@ Namespace Global.DtmMainLib.DtmMain
         Private Sub LoadDataModel()
             Dim folder As String = Path.Combine(m_InstallPath, "XMLData")
             m_DataModel.ReadXml(Path.Combine(folder, "DTMDataModel.xml"))
-            Dim texts As New DataSet()
-            Dim textFile As String = Path.Combine(folder, "DTMDataModel_" & m_Env.Language & ".xml")
-            texts.ReadXml(If(File.Exists(textFile), textFile, Path.Combine(folder, "DTMDataModel_eng.xml")))
-            Dim translations As New Dictionary(Of String, String)
-            For Each row As DataRow In texts.Tables(0).Rows
-                translations(Convert.ToString(row(0))) = Convert.ToString(row("Name"))
-            Next
+            Dim translator As New JALDETO.GUI.CJaldetoPrivateGUITranslator(m_Env)
+            translator.AddDictionaryFile("DTMDataModel")
             For Each table As DataTable In New DataTable() {m_DataModel.Tables("Parameter"), m_DataModel.Tables("Function")}
                 For Each row As DataRow In table.Rows
                     For Each column As String In New String() {"Name", "Default"}
                         Dim text As String = Field(row, column)
-                        If text.StartsWith("$") AndAlso translations.ContainsKey(text.Substring(1)) Then row(column) = translations(text.Substring(1))
+                        If text.StartsWith("$") Then row(column) = translator.GetEntry(text)
                     Next
                 Next
             Next

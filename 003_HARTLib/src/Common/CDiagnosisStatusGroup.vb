@@ -15,6 +15,7 @@ Public Class CDiagnosisStatusGroup
     Private m_DataModelFile As String
     Private m_TableName As String
     Private m_GroupName As String
+    Private m_Translator As JALDETO.GUI.CJaldetoPrivateGUITranslator
     Private m_Statuses As New SortedDictionary(Of Integer, CDiagnosisSingleStatus)
 #End Region
 
@@ -25,6 +26,8 @@ Public Class CDiagnosisStatusGroup
         m_DataModelFile = a_DataModelFile
         m_TableName = a_TableName
         m_GroupName = a_GroupName
+        m_Translator = New JALDETO.GUI.CJaldetoPrivateGUITranslator(a_env)
+        m_Translator.AddDictionaryFile(Path.GetFileNameWithoutExtension(a_DataModelFile.Replace("\"c, Path.DirectorySeparatorChar)))
         SetLanguage(a_env.Language)
     End Sub
 
@@ -34,19 +37,11 @@ Public Class CDiagnosisStatusGroup
 
     ''' <summary>Loads the group's status definitions with the texts of a language.</summary>
     Public Sub SetLanguage(ByVal a_Language As String)
-        Dim texts As New Dictionary(Of String, String)
-        Dim textFile As String = m_DataModelFile.Substring(0, m_DataModelFile.Length - 4) & "_" & a_Language & ".xml"
-        If Not File.Exists(textFile) Then textFile = m_DataModelFile.Substring(0, m_DataModelFile.Length - 4) & "_eng.xml"
-        If File.Exists(textFile) Then
-            For Each row As XmlNode In LoadXml(textFile).DocumentElement.ChildNodes
-                If row.NodeType = XmlNodeType.Element Then texts(row.SelectSingleNode("Id").InnerText) = row.SelectSingleNode("Name").InnerText
-            Next
-        End If
-
+        m_Translator.RunTranslation(a_Language)
         m_Statuses.Clear()
         For Each row As XmlNode In LoadXml(m_DataModelFile).DocumentElement.SelectNodes(m_TableName)
             m_Statuses(CInt(row.SelectSingleNode("Bit").InnerText)) = New CDiagnosisSingleStatus( _
-                GetText(row, "Text", texts), GetText(row, "Description", texts), GetText(row, "Measures", texts), _
+                GetText(row, "Text"), GetText(row, "Description"), GetText(row, "Measures"), _
                 CType(CInt(row.SelectSingleNode("Category").InnerText), CGlobals.eErrorCategory))
         Next
     End Sub
@@ -86,11 +81,11 @@ Public Class CDiagnosisStatusGroup
         Return doc
     End Function
 
-    Private Shared Function GetText(ByVal a_Row As XmlNode, ByVal a_Column As String, ByVal a_Texts As Dictionary(Of String, String)) As String
+    Private Function GetText(ByVal a_Row As XmlNode, ByVal a_Column As String) As String
         Dim node As XmlNode = a_Row.SelectSingleNode(a_Column)
         If node Is Nothing Then Return ""
         Dim text As String = node.InnerText.Trim()
-        If text.StartsWith("$") AndAlso a_Texts.ContainsKey(text.Substring(1)) Then Return a_Texts(text.Substring(1))
+        If text.StartsWith("$") Then Return m_Translator.GetEntry(text)
         Return text
     End Function
 
