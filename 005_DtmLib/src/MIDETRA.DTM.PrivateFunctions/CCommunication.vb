@@ -11,6 +11,13 @@ Namespace Global.MIDETRA.DTM.PrivateFunctions
         Private m_Value As String
         Private m_ResponseCode As Byte()
 
+        ''' <summary>The dictionary keys (HART_Comm_DB) of the response texts, by response code.</summary>
+        Private Shared ReadOnly s_ResponseKeys As New Dictionary(Of Byte, String) From {
+            {0, "RESP_Success"}, {2, "RESP_InvalidSelection"}, {3, "RESP_ParamTooLarge"}, {4, "RESP_ParamTooSmall"},
+            {5, "RESP_TooFewDataBytes"}, {6, "RESP_DevSpecCmdErr"}, {7, "RESP_WriteProtected"}, {8, "RESP_UpdateInProgress"},
+            {10, "RESP_PortMustBeReset"}, {16, "RESP_AccessRestricted"}, {23, "RESP_NoCmdSpecErr"}, {31, "RESP_WrongPassword"},
+            {32, "RESP_DeviceBusy"}, {64, "RESP_CmdNotImplemented"}}
+
         Public Sub New(ByVal a_Item As String, ByVal a_Value As String, ByVal a_ResponseCode As Byte())
             m_Item = a_Item
             m_Value = If(a_Value, "")
@@ -42,26 +49,12 @@ Namespace Global.MIDETRA.DTM.PrivateFunctions
 
         Public ReadOnly Property ResponseCodeText() As String Implements ICommunicationItemEventArgs.ResponseCodeText
             Get
-                If m_ResponseCode.Length = 0 Then Return "No answer from the device"
-                Dim text As String
-                Select Case m_ResponseCode(0)
-                    Case 0 : text = "Success"
-                    Case 2 : text = "Invalid selection"
-                    Case 3 : text = "Passed parameter too large"
-                    Case 4 : text = "Passed parameter too small"
-                    Case 5 : text = "Too few data bytes received"
-                    Case 6 : text = "Device-specific command error"
-                    Case 7 : text = "In write protect mode"
-                    Case 8 : text = "Update in progress"
-                    Case 10 : text = "Port must be reset"
-                    Case 16 : text = "Access restricted"
-                    Case 23 : text = "No command specific error"
-                    Case 31 : text = "Wrong password"
-                    Case 32 : text = "Device is busy"
-                    Case 64 : text = "Command not implemented"
-                    Case Else : text = "Device error"
-                End Select
-                Return m_ResponseCode(0).ToString() & " - " & text
+                Dim translator As New JALDETO.GUI.CJaldetoPrivateGUITranslator()
+                translator.AddDictionaryFile("HART_Comm_DB")
+                If m_ResponseCode.Length = 0 Then Return translator.GetEntry("RESP_NoAnswer")
+                Dim key As String = Nothing
+                If s_ResponseKeys.TryGetValue(m_ResponseCode(0), key) Then Return translator.GetEntry(key)
+                Return m_ResponseCode(0).ToString() & " - " & translator.GetEntry("RESP_DeviceError")
             End Get
         End Property
 
