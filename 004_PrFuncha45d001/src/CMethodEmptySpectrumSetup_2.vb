@@ -43,7 +43,7 @@ Imports MIDETRA.DTM.PrivateFunctions
         HBT_1.Init(a_args, a_env, 0)
         m_TelDataLen = Byte.Parse(a_args(C_MaxTelDataLength).IntValue.ToString)
         SetLanguage(a_env.Language)
-        If a_args(C_ES_DTMRawData).Value <> "" Then DisplaySpectrum()
+        If a_args(C_ES_DTMRawData).Value <> "" Then CUpDownEmptySpectrum.DisplaySpectrum(ctlSpectrumDisplay, a_args(C_ES_DTMRawData).Value)
         If a_args(0).CommunicationItem = "" Then
             a_env.ShowMessage(Translator.GetEntry("msg_DeviceIsNotConnected"), lblHeader.Text, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
             Me.Enabled = False
@@ -116,34 +116,6 @@ Imports MIDETRA.DTM.PrivateFunctions
         AppEnvironment.ShowMessage(Translator.GetEntry(a_Key), lblHeader.Text, MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
     End Sub
 
-    Private Sub DisplaySpectrum()
-        Dim l_Block As New CRecordsDataBlock
-        Dim l_ES As New CDeviceTrendStructures.SEmptySpectrum
-        Dim l_SpectData As CSpectrumDisplay.SSpectData = Nothing
-        Dim l_SpectSignals As CSpectrumDisplay.SSpectSignals = Nothing
-        l_Block.Init(CRecordsDataBlock.eBlockID.EmptySpectrumData, DateTime.Now, FunctionArguments(C_ES_DTMRawData).Value)
-        If Not l_Block.GetBlockData(l_ES) Then Return
-        l_SpectData.emptyGain = l_ES.Gain
-        l_SpectData.actualGain = l_ES.Gain
-        l_SpectData.nSpcVal = CInt(l_ES.NoOfPoints)
-        l_SpectData.nDftVal = l_SpectData.nSpcVal * 2
-        l_SpectData.nSigVal = l_SpectData.nDftVal
-        ReDim l_SpectSignals.espCmplx(l_ES.EmptySpectrumData.Length \ 2 - 1)
-        For i As Integer = 0 To l_SpectSignals.espCmplx.Length - 1
-            l_SpectSignals.espCmplx(i) = BitConverter.ToUInt16(l_ES.EmptySpectrumData, i * 2)
-        Next
-        ctlSpectrumDisplay.SetXAxis(CSpectrumDisplay.EnXAxis.Indices)
-        ctlSpectrumDisplay.DrawSpectrum(CSpectrumDisplay.EnSpectrumType.EmptySpectrum, l_SpectData, l_SpectSignals)
-        ' the amplitude axis ends 10 % above the highest point, as in CUpDownEmptySpectrum
-        Dim l_Max As Integer = 0
-        For Each l_Val As Object In ctlSpectrumDisplay.C1Chart1.ChartGroups.Group1.ChartData.SeriesList(1).Y
-            l_Max = Math.Max(l_Max, CInt(l_Val))
-        Next
-        ctlSpectrumDisplay.C1Chart1.ChartArea.AxisY.Max = l_Max + l_Max \ 10
-        ctlSpectrumDisplay.C1Chart1.ChartArea.AxisY2.Max = l_Max + l_Max \ 10
-        ctlSpectrumDisplay.Visible = True
-    End Sub
-
 #End Region
 
 #Region " User actions and transfer events "
@@ -184,7 +156,7 @@ Imports MIDETRA.DTM.PrivateFunctions
             Else
                 FunctionArguments(C_ES_DTMRawData).Value = HBT_1.ExtractedData
                 RaiseUpdateDataEvent()
-                DisplaySpectrum()
+                CUpDownEmptySpectrum.DisplaySpectrum(ctlSpectrumDisplay, FunctionArguments(C_ES_DTMRawData).Value)
                 lblInfo.Text = Translator.GetEntry("msg_ESS_Recorded")
                 AppEnvironment.ShowMessage(lblInfo.Text, lblHeader.Text, MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
             End If

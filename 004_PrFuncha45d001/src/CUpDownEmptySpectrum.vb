@@ -105,7 +105,7 @@ Imports MIDETRA.DTM.PrivateFunctions.Serialize
         ' The chart is shown only when a stored spectrum exists.
         If m_ES_DTMRawData <> "" Then
             Me.ctlSpectrumDisplay.Visible = True
-            Me.DisplaySpectrum()
+            DisplaySpectrum(Me.ctlSpectrumDisplay, Me.m_ES_DTMRawData)
         Else
             Me.ctlSpectrumDisplay.Visible = False
         End If
@@ -229,7 +229,8 @@ Imports MIDETRA.DTM.PrivateFunctions.Serialize
 
     End Sub
 
-    Private Sub DisplaySpectrum()
+    ''' <summary>Draws a stored empty spectrum (raw block data) on a_Display and shows it.</summary>
+    Friend Shared Sub DisplaySpectrum(ByVal a_Display As CSpectrumDisplay, ByVal a_ES_DTMRawData As String)
 
         Dim l_EmptySpectrumStruct As New CDeviceTrendStructures.SEmptySpectrum
         Dim l_recordsDataBlock As New CRecordsDataBlock
@@ -237,7 +238,7 @@ Imports MIDETRA.DTM.PrivateFunctions.Serialize
         Dim l_SpectData As CSpectrumDisplay.SSpectData = Nothing
         Dim l_SpectSignals As CSpectrumDisplay.SSpectSignals = Nothing
 
-        l_recordsDataBlock.Init(CRecordsDataBlock.eBlockID.EmptySpectrumData, DateTime.Now, Me.m_ES_DTMRawData)
+        l_recordsDataBlock.Init(CRecordsDataBlock.eBlockID.EmptySpectrumData, DateTime.Now, a_ES_DTMRawData)
         l_recordsDataBlock.GetBlockData(l_EmptySpectrumStruct)
 
         With l_EmptySpectrumStruct
@@ -276,7 +277,7 @@ Imports MIDETRA.DTM.PrivateFunctions.Serialize
         End With
 
 
-        With Me.ctlSpectrumDisplay
+        With a_Display
 
             .SetXAxis(CSpectrumDisplay.EnXAxis.Indices)
             .DrawSpectrum(CSpectrumDisplay.EnSpectrumType.EmptySpectrum, l_SpectData, l_SpectSignals)
@@ -416,7 +417,7 @@ Imports MIDETRA.DTM.PrivateFunctions.Serialize
 
                             If m_ES_DTMRawData <> "" Then
                                 Me.ctlSpectrumDisplay.Visible = True
-                                Me.DisplaySpectrum()
+                                DisplaySpectrum(Me.ctlSpectrumDisplay, Me.m_ES_DTMRawData)
 
                             End If
 
