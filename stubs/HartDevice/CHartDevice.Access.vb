@@ -8,8 +8,8 @@ Namespace Global.HartDevice
 
 #Region "Members"
 
-        Public Const RC_ACCESS_RESTRICTED As Byte = 16
-        Public Const RC_WRONG_PASSWORD As Byte = &H1F
+        Private Const RC_ACCESS_RESTRICTED As Byte = 16
+        Private Const RC_WRONG_PASSWORD As Byte = &H1F
         Private Const PASSWORD_ACTIVE As Integer = &H8000
 
         Private m_Password As Integer

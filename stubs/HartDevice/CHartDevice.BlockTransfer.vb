@@ -11,7 +11,7 @@ Namespace Global.HartDevice
 
 #Region "Members"
 
-        Public Const RC_PORT_MUST_BE_RESET As Byte = 10
+        Private Const RC_PORT_MUST_BE_RESET As Byte = 10
 
         Private Shared ReadOnly s_TelLengths() As Integer = {8, 16, 32, 64, 128}
 

@@ -11,9 +11,9 @@ Namespace Global.HartDevice
 #Region "Members"
 
         Public Const STATUS_CURRENT_FIXED As Byte = &H8
-        Public Const RC_TOO_LARGE As Byte = 3
-        Public Const RC_TOO_SMALL As Byte = 4
-        Public Const RC_WRONG_MODE As Byte = 6
+        Private Const RC_TOO_LARGE As Byte = 3
+        Private Const RC_TOO_SMALL As Byte = 4
+        Private Const RC_WRONG_MODE As Byte = 6
 
         ''' <summary>The loop current that follows the process while the current is not fixed.</summary>
         Private m_ProcessCurrent As String = "12"

@@ -6,7 +6,7 @@ Namespace Global.HartDevice
 
 #Region "Members"
 
-        Public Const RC_TEST_FINISHED As Byte = 8
+        Private Const RC_TEST_FINISHED As Byte = 8
         ''' <summary>Status reads a self-test takes; the counter runs 0..TEST_STEPS - 1 meanwhile.</summary>
         Public Const TEST_STEPS As Integer = 16
 

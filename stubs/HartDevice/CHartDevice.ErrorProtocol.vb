@@ -12,7 +12,7 @@ Namespace Global.HartDevice
 
 #Region "Members"
 
-        Public Const ERROR_COUNTERS As Integer = 15
+        Private Const ERROR_COUNTERS As Integer = 15
 
         ''' <summary>Event records: time (ticks), code, temperature (1/100 degC); two power-ons.</summary>
         Private m_ErrorRecords As New List(Of Integer()) From {

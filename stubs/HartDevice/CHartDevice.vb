@@ -15,9 +15,9 @@ Namespace Global.HartDevice
 
 #Region "Members"
 
-        Public Const RC_SUCCESS As Byte = 0
-        Public Const RC_WRITE_PROTECTED As Byte = 7
-        Public Const RC_NOT_IMPLEMENTED As Byte = 64
+        Private Const RC_SUCCESS As Byte = 0
+        Private Const RC_WRITE_PROTECTED As Byte = 7
+        Private Const RC_NOT_IMPLEMENTED As Byte = 64
 
         ''' <summary>Answers an item instead of the table: a_WriteValue is Nothing for a read.</summary>
         Protected Delegate Function ItemHandler(ByVal a_WriteValue As String, ByRef a_Value As String) As Byte

@@ -92,13 +92,6 @@ Namespace Global.DtmMainLib.DtmMain
 
 #Region "Properties"
 
-        ''' <summary>The installation path, with a trailing separator.</summary>
-        Public ReadOnly Property InstallPath() As String
-            Get
-                Return m_InstallPath
-            End Get
-        End Property
-
         Public ReadOnly Property Environment() As CAppEnvironment
             Get
                 Return m_Env
@@ -147,14 +140,10 @@ Namespace Global.DtmMainLib.DtmMain
             End Set
         End Property
 
-        Public Property UserLevel() As Integer
+        Public ReadOnly Property UserLevel() As Integer
             Get
                 Return m_Env.UserLevel
             End Get
-            Set(ByVal value As Integer)
-                m_Env.SetUserLevel(value)
-                RefreshRules()
-            End Set
         End Property
 
 #End Region
@@ -200,7 +189,7 @@ Namespace Global.DtmMainLib.DtmMain
 #Region "Module functions"
 
         ''' <summary>The arguments of a function of the data model: its parameters, in the order it names them.</summary>
-        Public Function Arguments(ByVal a_Function As DataRow) As IFunctionArgument()
+        Private Function Arguments(ByVal a_Function As DataRow) As IFunctionArgument()
             Dim ids() As String = Field(a_Function, "Args").Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
             Dim args(ids.Length - 1) As IFunctionArgument
             For i As Integer = 0 To ids.Length - 1
@@ -210,7 +199,7 @@ Namespace Global.DtmMainLib.DtmMain
         End Function
 
         ''' <summary>Calls a function of the data model: its shared method, or without one its (args, env) constructor.</summary>
-        Public Function CallFunction(ByVal a_Function As DataRow, ByVal a_Args() As IFunctionArgument) As Object
+        Private Function CallFunction(ByVal a_Function As DataRow, ByVal a_Args() As IFunctionArgument) As Object
             Dim t As Type = Type.GetType(Field(a_Function, "Class"), True)
             Dim callArgs() As Object = {a_Args, m_Env}
             Try
