@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 ''' <summary>
 ''' Exports the DTM's configuration, conversion table and empty spectrum into a records file
 ''' (CRecordsFile.ExportData) and imports them back from such a file. The arguments follow the
