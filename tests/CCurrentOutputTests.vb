@@ -157,4 +157,38 @@ Public Class CCurrentOutputTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub HartCurrentSimulationChartFollowsTheSimulatedCurrent()
+        Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
+            Dim panel As Control = CUserDriver.Open(frame, "HartCurrentSimulation")
+            ' series 1 is the error-current line, series 2 the marker of the present current (x in % of 4..20 mA)
+            Dim series As C1.Win.C1Chart.ChartDataSeriesCollection = CUserDriver.Find(Of C1.Win.C1Chart.C1Chart)(panel, "Chart1").ChartGroups(0).ChartData.SeriesList
+            Dim loopCurrent As Func(Of Double) = Function() Double.Parse(m_Device.Value("LOOP_CURRENT"), Globalization.CultureInfo.InvariantCulture)
+            Dim start As Button = CUserDriver.Find(Of Button)(panel, "btn_StartStopSimulation")
+            start.PerformClick()
+            CUserDriver.PumpUntil(Function() Fixed() AndAlso start.Enabled)
+            Assert.Equal(New Double() {0, loopCurrent()}, New Double() {series(2).X(0), series(2).Y(0)})
+            Dim slider As TrackBar = CUserDriver.Find(Of TrackBar)(panel, "tbr_CurrentValue")
+            slider.Value = 160
+            CUserDriver.Raise(slider, "Scroll", EventArgs.Empty)
+            driver.Answer(DialogResult.Yes)
+            CUserDriver.Raise(slider, "MouseUp", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+            CUserDriver.PumpUntil(Function() loopCurrent() = 16)
+            Assert.Equal(New Double() {75, 16}, New Double() {series(2).X(0), series(2).Y(0)})
+            Assert.True(series(1).Y(0) < 0)
+            ' the error current: the line shows it and the marker goes
+            CUserDriver.Find(Of CheckBox)(panel, "cbx_SimulateErrorCurrent").Checked = True
+            CUserDriver.PumpUntil(Function() loopCurrent() = 3.6)
+            Assert.Equal(New Double() {3.6, 3.6}, New Double() {series(1).Y(0), series(1).Y(1)})
+            Assert.True(series(2).Y(0) < 0)
+            CUserDriver.Find(Of CheckBox)(panel, "cbx_SimulateErrorCurrent").Checked = False
+            CUserDriver.PumpUntil(Function() loopCurrent() = 16)
+            Assert.Equal(16.0, series(2).Y(0))
+            Assert.True(series(1).Y(0) < 0)
+            start.PerformClick()
+            CUserDriver.PumpUntil(Function() Not Fixed() AndAlso start.Enabled)
+            Assert.True(frame.Dtm.ClosePanel())
+        End Using
+    End Sub
+
 End Class
