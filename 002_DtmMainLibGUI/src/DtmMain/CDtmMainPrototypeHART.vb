@@ -65,18 +65,13 @@ Namespace Global.DtmMainLib.DtmMain
         Private Sub LoadDataModel()
             Dim folder As String = Path.Combine(m_InstallPath, "XMLData")
             m_DataModel.ReadXml(Path.Combine(folder, "DTMDataModel.xml"))
-            Dim texts As New DataSet()
-            Dim textFile As String = Path.Combine(folder, "DTMDataModel_" & m_Env.Language & ".xml")
-            texts.ReadXml(If(File.Exists(textFile), textFile, Path.Combine(folder, "DTMDataModel_eng.xml")))
-            Dim translations As New Dictionary(Of String, String)
-            For Each row As DataRow In texts.Tables(0).Rows
-                translations(Convert.ToString(row(0))) = Convert.ToString(row("Name"))
-            Next
+            Dim translator As New JALDETO.GUI.CJaldetoPrivateGUITranslator(m_Env)
+            translator.AddDictionaryFile("DTMDataModel")
             For Each table As DataTable In New DataTable() {m_DataModel.Tables("Parameter"), m_DataModel.Tables("Function")}
                 For Each row As DataRow In table.Rows
                     For Each column As String In New String() {"Name", "Default"}
                         Dim text As String = Field(row, column)
-                        If text.StartsWith("$") AndAlso translations.ContainsKey(text.Substring(1)) Then row(column) = translations(text.Substring(1))
+                        If text.StartsWith("$") Then row(column) = translator.GetEntry(text)
                     Next
                 Next
             Next
@@ -96,13 +91,6 @@ Namespace Global.DtmMainLib.DtmMain
 #End Region
 
 #Region "Properties"
-
-        ''' <summary>The installation path, with a trailing separator.</summary>
-        Public ReadOnly Property InstallPath() As String
-            Get
-                Return m_InstallPath
-            End Get
-        End Property
 
         Public ReadOnly Property Environment() As CAppEnvironment
             Get
@@ -152,14 +140,10 @@ Namespace Global.DtmMainLib.DtmMain
             End Set
         End Property
 
-        Public Property UserLevel() As Integer
+        Public ReadOnly Property UserLevel() As Integer
             Get
                 Return m_Env.UserLevel
             End Get
-            Set(ByVal value As Integer)
-                m_Env.SetUserLevel(value)
-                RefreshRules()
-            End Set
         End Property
 
 #End Region
@@ -205,7 +189,7 @@ Namespace Global.DtmMainLib.DtmMain
 #Region "Module functions"
 
         ''' <summary>The arguments of a function of the data model: its parameters, in the order it names them.</summary>
-        Public Function Arguments(ByVal a_Function As DataRow) As IFunctionArgument()
+        Private Function Arguments(ByVal a_Function As DataRow) As IFunctionArgument()
             Dim ids() As String = Field(a_Function, "Args").Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
             Dim args(ids.Length - 1) As IFunctionArgument
             For i As Integer = 0 To ids.Length - 1
@@ -215,7 +199,7 @@ Namespace Global.DtmMainLib.DtmMain
         End Function
 
         ''' <summary>Calls a function of the data model: its shared method, or without one its (args, env) constructor.</summary>
-        Public Function CallFunction(ByVal a_Function As DataRow, ByVal a_Args() As IFunctionArgument) As Object
+        Private Function CallFunction(ByVal a_Function As DataRow, ByVal a_Args() As IFunctionArgument) As Object
             Dim t As Type = Type.GetType(Field(a_Function, "Class"), True)
             Dim callArgs() As Object = {a_Args, m_Env}
             Try
