@@ -166,6 +166,7 @@ Public Class CCurrentOutputTests
     <Fact>
     Public Sub HartCurrentSimulationChartFollowsTheSimulatedCurrent()
         Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
+            CUserDriver.Grant(frame, "SERVICE_UNLOCKED")
             Dim panel As Control = CUserDriver.Open(frame, "HartCurrentSimulation")
             ' series 1 is the error-current line, series 2 the marker of the present current (x in % of 4..20 mA)
             Dim series As C1.Win.C1Chart.ChartDataSeriesCollection = CUserDriver.Find(Of C1.Win.C1Chart.C1Chart)(panel, "Chart1").ChartGroups(0).ChartData.SeriesList

@@ -115,7 +115,7 @@ Public Class CDiagnosisAccessTests
     Public Sub LoginRefusedByTheDeviceLeavesTheGatedFunctionsClosed()
         Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
             ' the frame's user may ask for the service level; the device grants none above 1
-            frame.Dtm.UserLevel = 2
+            frame.Dtm.Environment.SetUserLevel(2)
             frame.Dtm.OpenFunction("LogInOut")
             CUserDriver.Find(Of ComboBox)(frame, "ComboBox1").SelectedIndex = 2
             EnterCode(frame, "txtEnterPassword", "333333")

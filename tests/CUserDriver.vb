@@ -67,7 +67,7 @@ Public Class CUserDriver
     Public Shared Sub Grant(ByVal a_Frame As Frame.CFrame, ByVal a_Id As String)
         Dim prm As MIDETRA.DTM.PrivateFunctions.CFunctionArgument = a_Frame.Dtm.Parameter(a_Id)
         If a_Id = "SERVICE_UNLOCKED" Then prm.Value = "1" Else prm.TreeItemFlags = MIDETRA.DTM.PrivateFunctions.TTreeItemFlags.TIF_ENABLED
-        a_Frame.Dtm.UserLevel = a_Frame.Dtm.UserLevel
+        a_Frame.Dtm.RunCalls("Tree")
     End Sub
 
     ''' <summary>A control of a panel by its name.</summary>
