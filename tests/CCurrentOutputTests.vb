@@ -46,7 +46,12 @@ Public Class CCurrentOutputTests
             CUserDriver.PumpUntil(Function() Not CUserDriver.Find(Of Panel)(panel, "pnl_CurrentState").Visible AndAlso CUserDriver.Find(Of Button)(panel, "btnStart").Enabled)
             Assert.False(Fixed())
             Assert.Equal("12", m_Device.Value("LOOP_CURRENT"))
+            ' fixed again, closing with Yes releases the current
+            CUserDriver.Find(Of Button)(panel, "btnStart").PerformClick()
+            CUserDriver.PumpUntil(Function() CUserDriver.Find(Of Panel)(panel, "pnl_CurrentState").Visible)
+            driver.Answer(DialogResult.Yes)
             Assert.True(frame.Dtm.ClosePanel())
+            Assert.False(Fixed())
         End Using
         ' offline: the device is not connected, the panel is disabled and closes
         Using frame As CFrame = CDtmStartTests.StartFrame(), driver As New CUserDriver()
@@ -116,7 +121,12 @@ Public Class CCurrentOutputTests
             CUserDriver.PumpUntil(Function() driver.Messages.Count = 2)
             Assert.Equal("The calibration mode is off.", driver.Messages(1))
             Assert.False(Fixed())
+            ' in calibration mode again, closing with Yes leaves it
+            CUserDriver.Find(Of Button)(panel, "btnSetCalMode").PerformClick()
+            CUserDriver.PumpUntil(Function() Fixed() AndAlso CUserDriver.Find(Of Button)(panel, "btnStoreValue").Enabled)
+            driver.Answer(DialogResult.Yes)
             Assert.True(frame.Dtm.ClosePanel())
+            Assert.False(Fixed())
         End Using
     End Sub
 

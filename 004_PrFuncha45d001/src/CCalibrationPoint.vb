@@ -124,6 +124,7 @@ Public Class CCalibrationPoint
                 Return False
 
             End If
+            btnExitCal_Click(btnExitCal, EventArgs.Empty)
 
 
         End If

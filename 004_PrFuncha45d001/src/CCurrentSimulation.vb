@@ -172,6 +172,7 @@ Partial Public Class CCurrentSimulation
                     m_CurrentOutputState <> E_OUTPUT_STATE.UNFIXED Then
             Dim res As DialogResult = MyBase.AppEnvironment.ShowMessage(MyBase.Translator.GetEntry("SetCurr_OutputStillFixed"), Me.lblHeader.Text, MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2)
             If res <> DialogResult.Yes Then Return False
+            SetCurrentOutput(0)
         End If
 
         ' The timer is stopped and pending transfers aborted before disposing, so no tick or
