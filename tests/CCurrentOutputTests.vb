@@ -13,20 +13,27 @@ Public Class CCurrentOutputTests
 
     <Fact>
     Public Sub CurrentSimulationFixesTheCurrentAndLeavesIt()
+        ' output function distance: its range falls, 10 m at 4 mA and 0 m at 20 mA
+        m_Device.Value("OUTPUT_FUNCTION") = "2"
         Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
             Dim panel As Control = CUserDriver.Open(frame, "CurrentSimulation")
             Dim slider As TrackBar = CUserDriver.Find(Of TrackBar)(panel, "TrackBar1")
             Dim current As TextBox = CUserDriver.Find(Of TextBox)(panel, "tbxCurrentVal")
+            Dim process As TextBox = CUserDriver.Find(Of TextBox)(panel, "tbxProcessVal")
             slider.Value = (slider.Minimum + slider.Maximum) \ 2
             CUserDriver.Raise(slider, "Scroll", EventArgs.Empty)
             Assert.Equal("12.000", current.Text)
             Assert.Equal("5.000", CUserDriver.Find(Of TextBox)(panel, "tbxProcessVal").Text)
+            process.Focus()
+            process.Text = "2.5"
+            Assert.Equal("16.000", current.Text)
+            Assert.Equal(Color.Black, process.ForeColor)
             ' typed: a current outside 4..20 mA turns red and changes nothing else
             current.Focus()
             current.Text = "25"
             Assert.Equal(Color.Red, current.ForeColor)
             current.Text = "16"
-            Assert.Equal("7.500", CUserDriver.Find(Of TextBox)(panel, "tbxProcessVal").Text)
+            Assert.Equal("2.500", CUserDriver.Find(Of TextBox)(panel, "tbxProcessVal").Text)
             CUserDriver.Find(Of Button)(panel, "btnStart").PerformClick()
             CUserDriver.PumpUntil(Function() CUserDriver.Find(Of Panel)(panel, "pnl_CurrentState").Visible)
             Assert.True(Fixed())

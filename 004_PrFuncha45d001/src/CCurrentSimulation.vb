@@ -225,10 +225,10 @@ Partial Public Class CCurrentSimulation
 
         ' Linear map from the input range onto the output range. For example, 12 mA in 4..20
         ' mA with a process range of 3000..5600 gives 3000 + 2600 / 16 * 8 = 4300. a_OutVal is
-        ' set even when False is returned. The range test assumes a_Out_0 is below a_Out_100.
+        ' set even when False is returned.
         a_OutVal = a_Out_0 + (a_Out_100 - a_Out_0) / (a_In_100 - a_In_0) * (a_InVal - a_In_0)
 
-        If a_OutVal < a_Out_0 Or a_OutVal > a_Out_100 Then
+        If a_OutVal < Math.Min(a_Out_0, a_Out_100) Or a_OutVal > Math.Max(a_Out_0, a_Out_100) Then
             Return False
         End If
         Return True
@@ -472,7 +472,7 @@ Partial Public Class CCurrentSimulation
 
                     ' The box turns black only when the value is in range. Otherwise it keeps
                     ' the colour TextChanged gave it.
-                    If (val >= m_P_0_per) And (val <= m_P_100_per) Then
+                    If (val >= Math.Min(m_P_0_per, m_P_100_per)) And (val <= Math.Max(m_P_0_per, m_P_100_per)) Then
                         .ForeColor = Color.Black
                     End If
 
@@ -573,11 +573,11 @@ Partial Public Class CCurrentSimulation
 
                         ' Correct value:
 
-                        If value < m_P_0_per Then
-                            value = m_P_0_per
+                        If value < Math.Min(m_P_0_per, m_P_100_per) Then
+                            value = Math.Min(m_P_0_per, m_P_100_per)
                             valueOK = False
-                        ElseIf value > m_P_100_per Then
-                            value = m_P_100_per
+                        ElseIf value > Math.Max(m_P_0_per, m_P_100_per) Then
+                            value = Math.Max(m_P_0_per, m_P_100_per)
                             valueOK = False
                         End If
 
