@@ -108,14 +108,14 @@ Public Class CSetupWizardTests
         End Using
     End Sub
 
-    ''' <summary>Steps a current output setup from its output function page to its summary.</summary>
-    Private Shared Sub StepThroughOutputSetup(ByVal a_Panel As Control)
-        Choose(CUserDriver.Prm(a_Panel, "Output function"), "Volume")
+    ''' <summary>Steps a current output setup from its output function page to its summary, with a_Function from 5 to 50.</summary>
+    Private Shared Sub StepThroughOutputSetup(ByVal a_Panel As Control, ByVal a_Function As String)
+        Choose(CUserDriver.Prm(a_Panel, "Output function"), a_Function)
         Press(a_Panel, "Next")
-        Assert.True(CUserDriver.Prm(a_Panel, "Volume at 20 mA").Visible)
+        Assert.True(CUserDriver.Prm(a_Panel, a_Function & " at 20 mA").Visible)
         Assert.False(CUserDriver.Prm(a_Panel, "Level at 20 mA").Visible)
-        Type(CUserDriver.Prm(a_Panel, "Volume at 4 mA"), "5")
-        Type(CUserDriver.Prm(a_Panel, "Volume at 20 mA"), "50")
+        Type(CUserDriver.Prm(a_Panel, a_Function & " at 4 mA"), "5")
+        Type(CUserDriver.Prm(a_Panel, a_Function & " at 20 mA"), "50")
         Press(a_Panel, "Next")
         Assert.True(CUserDriver.Prm(a_Panel, "Output range").Visible)
         Press(a_Panel, "Next")
@@ -129,15 +129,15 @@ Public Class CSetupWizardTests
         Using frame As CFrame = StartOnline(), driver As New CUserDriver()
             Dim panel As Control = CUserDriver.Open(frame, "CurrentOutputSetup")
             Press(panel, "Next")
-            StepThroughOutputSetup(panel)
-            Assert.Contains("Output function|Volume|", Summary(panel))
+            StepThroughOutputSetup(panel, "Flow")
+            Assert.Contains("Output function|Flow|", Summary(panel))
             Assert.Contains("Error output|Hold last value|", Summary(panel))
-            Assert.StartsWith("Output function:Volume: ;Volume at 4 mA:5.00:m3;Volume at 20 mA:50:m3;", frame.Dtm.Parameter("OUTPUT_SUMMARY").Value)
+            Assert.StartsWith("Output function:Flow: ;Flow at 4 mA:5.00:m3/h;Flow at 20 mA:50:m3/h;", frame.Dtm.Parameter("OUTPUT_SUMMARY").Value)
             driver.Answer(DialogResult.Yes)
             Press(panel, "Next")
-            CUserDriver.PumpUntil(Function() m_Device.Value("SCALE_MAX_VOL") = "50")
-            Assert.Equal("3", m_Device.Value("OUTPUT_FUNCTION"))
-            Assert.Equal("5", m_Device.Value("SCALE_MIN_VOL"))
+            CUserDriver.PumpUntil(Function() m_Device.Value("SCALE_MAX_FLOW") = "50")
+            Assert.Equal("5", m_Device.Value("OUTPUT_FUNCTION"))
+            Assert.Equal("5", m_Device.Value("SCALE_MIN_FLOW"))
             Assert.Equal("2", m_Device.Value("ERROR_OUTPUT"))
         End Using
     End Sub
@@ -153,14 +153,14 @@ Public Class CSetupWizardTests
             CUserDriver.PumpUntil(Function() upload.Value = 100)
             Assert.Equal("13", frame.Dtm.Parameter("TANK_HEIGHT").Value)
             Press(panel, "Next")
-            StepThroughOutputSetup(panel)
-            Assert.Contains("Output function|Volume|", Summary(panel))
+            StepThroughOutputSetup(panel, "Flow")
+            Assert.Contains("Flow at 4 mA|5.00|m3/h", Summary(panel))
             m_Device.Value("WRITE_PROTECTION") = "1"
             driver.Answer(DialogResult.Yes)
             Press(panel, "Next")
             CUserDriver.PumpUntil(Function() driver.Messages.Count = 2)
             Assert.Equal(CUserDriver.Translated(frame, "msg_WriteProtectModeSupervisor"), driver.Messages(1))
-            Assert.Equal("10", m_Device.Value("SCALE_MAX_VOL"))
+            Assert.Equal("10", m_Device.Value("SCALE_MAX_FLOW"))
         End Using
     End Sub
 
@@ -178,7 +178,7 @@ Public Class CSetupWizardTests
             Press(panel, "Next")
             CUserDriver.PumpUntil(Function() m_Device.Value("TANK_HEIGHT") = "15" AndAlso CUserDriver.Prm(panel, "Output function") IsNot Nothing)
             Press(panel, "Next")
-            StepThroughOutputSetup(panel)
+            StepThroughOutputSetup(panel, "Volume")
             driver.Answer(DialogResult.Yes)
             Press(panel, "Next")
             CUserDriver.PumpUntil(Function() m_Device.Value("SCALE_MAX_VOL") = "50" AndAlso panel.Controls.Find("lblHeader", True).Length = 2)

@@ -24,6 +24,7 @@ Public Enum eCurrentOutputRangeSelection
     x0to20mA = 2
     x20to4mA = 3
     x20to0mA = 4
+    xFlow = 5
 End Enum
 
 ''' <summary>HART length unit codes.</summary>

@@ -292,6 +292,7 @@ Friend Class CMethodCurrentOutputSetup
                 Case eCurrentOutputRangeSelection.x0to20mA : Idx = 1
                 Case eCurrentOutputRangeSelection.x20to4mA : Idx = 2
                 Case eCurrentOutputRangeSelection.x20to0mA : Idx = 3
+                Case eCurrentOutputRangeSelection.xFlow : Idx = 4
             End Select
             AddToSummaryInfo(m_ActualStateInfo(STATE_RANGE).Prm(Idx), SetupSummary)
             ' Idx + (2 * 2) + 1 is Idx + 5, the second-row partner of the first-row parameter. For
@@ -380,12 +381,12 @@ Friend Class CMethodCurrentOutputSetup
                     Case eCurrentOutputRangeSelection.x0to20mA : ParameterOffset = 1
                     Case eCurrentOutputRangeSelection.x20to4mA : ParameterOffset = 2
                     Case eCurrentOutputRangeSelection.x20to0mA : ParameterOffset = 3
+                    Case eCurrentOutputRangeSelection.xFlow : ParameterOffset = 4
                 End Select
 
                 StateInfo.Prm(ParameterOffset).Visible = True
                 ' The first five range parameters sit at indices 0-4 and the second five at 5-9,
-                ' so +5 picks the matching second row. Offsets 0..3 reach only Prm(0)..Prm(3) and
-                ' Prm(5)..Prm(8).
+                ' so +5 picks the matching second row.
                 StateInfo.Prm(ParameterOffset + 5).Visible = True
 
                 LoadImage(StateInfo.Prm(ParameterOffset).ImageFile)

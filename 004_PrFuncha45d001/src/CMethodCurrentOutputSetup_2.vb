@@ -323,7 +323,7 @@ Friend Class CMethodCurrentOutputSetup_2
             AddToSummaryInfo(m_ActualStateInfo(STATE_OUTPUT_FUNCTION).Prm(0), summary)
 
             Dim currentOutputFuncIdx As Integer = FunctionArguments(3).IntValue
-            ' Output function 1 to 4 selects range pair 0 to 3. Any other value leaves pair 0.
+            ' Output function 1 to 5 selects range pair 0 to 4. Any other value leaves pair 0.
             Select Case currentOutputFuncIdx
                 Case 1
                     lowerIdx = 0
@@ -333,6 +333,8 @@ Friend Class CMethodCurrentOutputSetup_2
                     lowerIdx = 2
                 Case 4
                     lowerIdx = 3
+                Case 5
+                    lowerIdx = 4
             End Select
 
             ' The pair is element k and k + 5, as built in InitStatesInfo.
@@ -410,6 +412,8 @@ Friend Class CMethodCurrentOutputSetup_2
                         rowToUpdate = 2
                     Case 4
                         rowToUpdate = 3
+                    Case 5
+                        rowToUpdate = 4
                 End Select
 
                 stcInfo.Prm(rowToUpdate).Visible = True
