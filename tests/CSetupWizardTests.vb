@@ -147,12 +147,18 @@ Public Class CSetupWizardTests
         Using frame As CFrame = StartOnline(), driver As New CUserDriver()
             Dim panel As Control = CUserDriver.Open(frame, "CurrentOutputSetup2")
             m_Device.Value("TANK_HEIGHT") = "13"
+            m_Device.Value("SCALE_MAX_MASS") = "77"
             Press(panel, "Next")
             Dim upload As PrFunc_ha45d001.CProgressBar = CUserDriver.Find(Of PrFunc_ha45d001.CProgressBar)(panel, "UploadProgressBar")
             Assert.True(upload.Visible)
             CUserDriver.PumpUntil(Function() upload.Value = 100)
             Assert.Equal("13", frame.Dtm.Parameter("TANK_HEIGHT").Value)
             Press(panel, "Next")
+            ' the upload reads every value the pages show
+            Choose(CUserDriver.Prm(panel, "Output function"), "Mass")
+            Press(panel, "Next")
+            Assert.Equal("77.00", CUserDriver.Find(Of TextBox)(CUserDriver.Prm(panel, "Mass at 20 mA"), "TextBox1").Text)
+            Press(panel, "Back")
             StepThroughOutputSetup(panel, "Flow")
             Assert.Contains("Flow at 4 mA|5.00|m3/h", Summary(panel))
             m_Device.Value("WRITE_PROTECTION") = "1"
@@ -161,6 +167,19 @@ Public Class CSetupWizardTests
             CUserDriver.PumpUntil(Function() driver.Messages.Count = 2)
             Assert.Equal(CUserDriver.Translated(frame, "msg_WriteProtectModeSupervisor"), driver.Messages(1))
             Assert.Equal("10", m_Device.Value("SCALE_MAX_FLOW"))
+            ' again, and Cancel after the upload: the start values are back and the wizard closes
+            Assert.True(frame.Dtm.ClosePanel())
+            panel = CUserDriver.Open(frame, "CurrentOutputSetup2")
+            Press(panel, "Next")
+            upload = CUserDriver.Find(Of PrFunc_ha45d001.CProgressBar)(panel, "UploadProgressBar")
+            CUserDriver.PumpUntil(Function() upload.Value = 100)
+            Press(panel, "Next")
+            Press(panel, "Next")
+            Type(CUserDriver.Prm(panel, "Level at 4 mA"), "3")
+            Assert.Equal("3", frame.Dtm.Parameter("SCALE_MIN").Value)
+            Press(panel, "Cancel")
+            Assert.Equal("0", frame.Dtm.Parameter("SCALE_MIN").Value)
+            Assert.True(frame.Dtm.ClosePanel())
         End Using
     End Sub
 

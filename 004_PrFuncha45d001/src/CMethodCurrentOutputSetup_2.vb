@@ -539,7 +539,7 @@ Friend Class CMethodCurrentOutputSetup_2
             If strTag = "Cancel" Then
                 ' restore all values to the start value
                 Dim s As Integer
-                For s = STATE_COMPLETE_UPLOAD To (m_ActualStateInfo.Length - 2) ' CAUTION: In this code, does not happen anything, because, m_ActualStateInfo.Length is 7 ... because the STATE_SUMMARY_INFO is 6 and the lenght of the array is 6+1=7, so... "7 - 2" = 5 = STATE_OUTPUT_ERROR ... DO NOT CHANGE!
+                For s = STATE_OUTPUT_FUNCTION To (m_ActualStateInfo.Length - 2)
                     ' Every argument is set back to the value its control held when created,
                     ' before the cancel is reported.
                     For Each param As CParameter In m_ActualStateInfo(s).Prm
@@ -658,10 +658,6 @@ Friend Class CMethodCurrentOutputSetup_2
         ' Progress is in percent, matching the 0 to 100 range the bar is given in
         ' UploadConfigData.
         UploadProgressBar.Value = a_nProgressPercent
-        ' Past 50 percent, all pending asynchronous transfers are aborted.
-        If a_nProgressPercent > 50 Then
-            m_Comm.abortAllAsync()
-        End If
     End Sub
 
     Public Sub UploadConfigData()
