@@ -153,6 +153,7 @@ Public Class CCurrentOutputTests
             CUserDriver.PumpUntil(Function() driver.Messages.Count = 2)
             Assert.Equal("The input is not a valid number.", driver.Messages(0))
             Assert.EndsWith("4..8", driver.Messages(1))
+            Assert.Equal(1, CType(panel, JALDETO.GUI.CJaldetoAuxGUIMethod).State)
             entry.Text = "4.1"
             nextButton.PerformClick()
             CUserDriver.PumpUntil(Function() m_Device.Value("LOOP_CURRENT") = "20" AndAlso panel.Enabled)

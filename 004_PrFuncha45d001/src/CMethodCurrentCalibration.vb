@@ -283,6 +283,8 @@ Partial Public Class CMethodCurrentCalibration
                         If SetValueFromTextBox(FunctionArguments.Item(1), 4, 8) = True Then
                             m_ActualSubState = 0
                             WriteToDeviceWithBtnDisable(FunctionArguments.Item(1))
+                        Else
+                            State = m_ActualState
                         End If
                     End If
                 Case STATE_ENTER_HIGH_VALUE
@@ -291,6 +293,8 @@ Partial Public Class CMethodCurrentCalibration
                         If SetValueFromTextBox(FunctionArguments.Item(2), 16, 20) = True Then
                             m_ActualSubState = 0
                             WriteToDeviceWithBtnDisable(FunctionArguments.Item(2))
+                        Else
+                            State = m_ActualState
                         End If
                     End If
 
