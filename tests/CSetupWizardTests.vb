@@ -209,6 +209,12 @@ Public Class CSetupWizardTests
             Assert.Contains(CUserDriver.Translated(frame, "OutputSetupSummary"), headers)
             Assert.Equal(12, Summary(panel).Count)
             Assert.True(frame.Dtm.ClosePanel())
+            ' Cancel in a wizard ends the complete setup
+            panel = CUserDriver.Open(frame, "CompleteSetup")
+            Press(panel, "Next")
+            Press(panel, "Cancel")
+            CUserDriver.PumpUntil(Function() panel.Controls.Find("lblHeader", True).Length = 2)
+            Assert.True(frame.Dtm.ClosePanel())
         End Using
     End Sub
 

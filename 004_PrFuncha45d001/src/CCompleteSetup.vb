@@ -76,12 +76,12 @@ Friend Class CCompleteSetup
 
     ''' <summary>
     ''' A wizard's data changed: take it over as a host does, hand it on, and go to the next step
-    ''' once the wizard reports its finish.
+    ''' once the wizard reports its finish, or to the end once it reports its cancel.
     ''' </summary>
     Private Sub MethodUpdateData(ByVal sender As Object, ByVal e As EventArgs)
         m_Method.UpdateDataFromExternalControl(m_StepArgs, AppEnvironment)
         RaiseUpdateDataEvent()
-        If m_StepArgs(0).IntValue = CLibTypes.eMethodUpdateInfo.TerminateFinish Then
+        If m_StepArgs(0).IntValue <> CLibTypes.eMethodUpdateInfo.StandardUpdate Then
             ' the wizard goes on after this returns, so it is closed afterwards
             Me.BeginInvoke(New MethodInvoker(AddressOf NextStep))
         End If
@@ -91,7 +91,7 @@ Friend Class CCompleteSetup
         RemoveHandler m_Method.updateDataEvent, AddressOf MethodUpdateData
         Me.Controls.Remove(m_Method)
         m_Method.Close()
-        StartStep(m_Step + 1)
+        StartStep(If(m_StepArgs(0).IntValue = CLibTypes.eMethodUpdateInfo.TerminateCancel, STEP_SUMMARY, m_Step + 1))
     End Sub
 #End Region
 
