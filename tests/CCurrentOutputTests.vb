@@ -13,21 +13,28 @@ Public Class CCurrentOutputTests
 
     <Fact>
     Public Sub CurrentSimulationFixesTheCurrentAndLeavesIt()
+        ' output function distance: its range falls, 10 m at 4 mA and 0 m at 20 mA
+        m_Device.Value("OUTPUT_FUNCTION") = "2"
         Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
             CUserDriver.Grant(frame, "SERVICE_UNLOCKED")
             Dim panel As Control = CUserDriver.Open(frame, "CurrentSimulation")
             Dim slider As TrackBar = CUserDriver.Find(Of TrackBar)(panel, "TrackBar1")
             Dim current As TextBox = CUserDriver.Find(Of TextBox)(panel, "tbxCurrentVal")
+            Dim process As TextBox = CUserDriver.Find(Of TextBox)(panel, "tbxProcessVal")
             slider.Value = (slider.Minimum + slider.Maximum) \ 2
             CUserDriver.Raise(slider, "Scroll", EventArgs.Empty)
             Assert.Equal("12.000", current.Text)
             Assert.Equal("5.000", CUserDriver.Find(Of TextBox)(panel, "tbxProcessVal").Text)
+            process.Focus()
+            process.Text = "2.5"
+            Assert.Equal("16.000", current.Text)
+            Assert.Equal(Color.Black, process.ForeColor)
             ' typed: a current outside 4..20 mA turns red and changes nothing else
             current.Focus()
             current.Text = "25"
             Assert.Equal(Color.Red, current.ForeColor)
             current.Text = "16"
-            Assert.Equal("7.500", CUserDriver.Find(Of TextBox)(panel, "tbxProcessVal").Text)
+            Assert.Equal("2.500", CUserDriver.Find(Of TextBox)(panel, "tbxProcessVal").Text)
             CUserDriver.Find(Of Button)(panel, "btnStart").PerformClick()
             CUserDriver.PumpUntil(Function() CUserDriver.Find(Of Panel)(panel, "pnl_CurrentState").Visible)
             Assert.True(Fixed())
@@ -47,7 +54,12 @@ Public Class CCurrentOutputTests
             CUserDriver.PumpUntil(Function() Not CUserDriver.Find(Of Panel)(panel, "pnl_CurrentState").Visible AndAlso CUserDriver.Find(Of Button)(panel, "btnStart").Enabled)
             Assert.False(Fixed())
             Assert.Equal("12", m_Device.Value("LOOP_CURRENT"))
+            ' fixed again, closing with Yes releases the current
+            CUserDriver.Find(Of Button)(panel, "btnStart").PerformClick()
+            CUserDriver.PumpUntil(Function() CUserDriver.Find(Of Panel)(panel, "pnl_CurrentState").Visible)
+            driver.Answer(DialogResult.Yes)
             Assert.True(frame.Dtm.ClosePanel())
+            Assert.False(Fixed())
         End Using
         ' offline: the device is not connected, the panel is disabled and closes
         Using frame As CFrame = CDtmStartTests.StartFrame(), driver As New CUserDriver()
@@ -120,7 +132,12 @@ Public Class CCurrentOutputTests
             CUserDriver.PumpUntil(Function() driver.Messages.Count = 2)
             Assert.Equal("The calibration mode is off.", driver.Messages(1))
             Assert.False(Fixed())
+            ' in calibration mode again, closing with Yes leaves it
+            CUserDriver.Find(Of Button)(panel, "btnSetCalMode").PerformClick()
+            CUserDriver.PumpUntil(Function() Fixed() AndAlso CUserDriver.Find(Of Button)(panel, "btnStoreValue").Enabled)
+            driver.Answer(DialogResult.Yes)
             Assert.True(frame.Dtm.ClosePanel())
+            Assert.False(Fixed())
         End Using
     End Sub
 
@@ -141,6 +158,7 @@ Public Class CCurrentOutputTests
             CUserDriver.PumpUntil(Function() driver.Messages.Count = 2)
             Assert.Equal("The input is not a valid number.", driver.Messages(0))
             Assert.EndsWith("4..8", driver.Messages(1))
+            Assert.Equal(1, CType(panel, JALDETO.GUI.CJaldetoAuxGUIMethod).State)
             entry.Text = "4.1"
             nextButton.PerformClick()
             CUserDriver.PumpUntil(Function() m_Device.Value("LOOP_CURRENT") = "20" AndAlso panel.Enabled)

@@ -108,14 +108,14 @@ Public Class CSetupWizardTests
         End Using
     End Sub
 
-    ''' <summary>Steps a current output setup from its output function page to its summary.</summary>
-    Private Shared Sub StepThroughOutputSetup(ByVal a_Panel As Control)
-        Choose(CUserDriver.Prm(a_Panel, "Output function"), "Volume")
+    ''' <summary>Steps a current output setup from its output function page to its summary, with a_Function from 5 to 50.</summary>
+    Private Shared Sub StepThroughOutputSetup(ByVal a_Panel As Control, ByVal a_Function As String)
+        Choose(CUserDriver.Prm(a_Panel, "Output function"), a_Function)
         Press(a_Panel, "Next")
-        Assert.True(CUserDriver.Prm(a_Panel, "Volume at 20 mA").Visible)
+        Assert.True(CUserDriver.Prm(a_Panel, a_Function & " at 20 mA").Visible)
         Assert.False(CUserDriver.Prm(a_Panel, "Level at 20 mA").Visible)
-        Type(CUserDriver.Prm(a_Panel, "Volume at 4 mA"), "5")
-        Type(CUserDriver.Prm(a_Panel, "Volume at 20 mA"), "50")
+        Type(CUserDriver.Prm(a_Panel, a_Function & " at 4 mA"), "5")
+        Type(CUserDriver.Prm(a_Panel, a_Function & " at 20 mA"), "50")
         Press(a_Panel, "Next")
         Assert.True(CUserDriver.Prm(a_Panel, "Output range").Visible)
         Press(a_Panel, "Next")
@@ -129,15 +129,15 @@ Public Class CSetupWizardTests
         Using frame As CFrame = StartOnline(), driver As New CUserDriver()
             Dim panel As Control = CUserDriver.Open(frame, "CurrentOutputSetup")
             Press(panel, "Next")
-            StepThroughOutputSetup(panel)
-            Assert.Contains("Output function|Volume|", Summary(panel))
+            StepThroughOutputSetup(panel, "Flow")
+            Assert.Contains("Output function|Flow|", Summary(panel))
             Assert.Contains("Error output|Hold last value|", Summary(panel))
-            Assert.StartsWith("Output function:Volume: ;Volume at 4 mA:5.00:m3;Volume at 20 mA:50:m3;", frame.Dtm.Parameter("OUTPUT_SUMMARY").Value)
+            Assert.StartsWith("Output function:Flow: ;Flow at 4 mA:5.00:m3/h;Flow at 20 mA:50:m3/h;", frame.Dtm.Parameter("OUTPUT_SUMMARY").Value)
             driver.Answer(DialogResult.Yes)
             Press(panel, "Next")
-            CUserDriver.PumpUntil(Function() m_Device.Value("SCALE_MAX_VOL") = "50")
-            Assert.Equal("3", m_Device.Value("OUTPUT_FUNCTION"))
-            Assert.Equal("5", m_Device.Value("SCALE_MIN_VOL"))
+            CUserDriver.PumpUntil(Function() m_Device.Value("SCALE_MAX_FLOW") = "50")
+            Assert.Equal("5", m_Device.Value("OUTPUT_FUNCTION"))
+            Assert.Equal("5", m_Device.Value("SCALE_MIN_FLOW"))
             Assert.Equal("2", m_Device.Value("ERROR_OUTPUT"))
         End Using
     End Sub
@@ -147,20 +147,39 @@ Public Class CSetupWizardTests
         Using frame As CFrame = StartOnline(), driver As New CUserDriver()
             Dim panel As Control = CUserDriver.Open(frame, "CurrentOutputSetup2")
             m_Device.Value("TANK_HEIGHT") = "13"
+            m_Device.Value("SCALE_MAX_MASS") = "77"
             Press(panel, "Next")
             Dim upload As PrFunc_ha45d001.CProgressBar = CUserDriver.Find(Of PrFunc_ha45d001.CProgressBar)(panel, "UploadProgressBar")
             Assert.True(upload.Visible)
             CUserDriver.PumpUntil(Function() upload.Value = 100)
             Assert.Equal("13", frame.Dtm.Parameter("TANK_HEIGHT").Value)
             Press(panel, "Next")
-            StepThroughOutputSetup(panel)
-            Assert.Contains("Output function|Volume|", Summary(panel))
+            ' the upload reads every value the pages show
+            Choose(CUserDriver.Prm(panel, "Output function"), "Mass")
+            Press(panel, "Next")
+            Assert.Equal("77.00", CUserDriver.Find(Of TextBox)(CUserDriver.Prm(panel, "Mass at 20 mA"), "TextBox1").Text)
+            Press(panel, "Back")
+            StepThroughOutputSetup(panel, "Flow")
+            Assert.Contains("Flow at 4 mA|5.00|m3/h", Summary(panel))
             m_Device.Value("WRITE_PROTECTION") = "1"
             driver.Answer(DialogResult.Yes)
             Press(panel, "Next")
             CUserDriver.PumpUntil(Function() driver.Messages.Count = 2)
             Assert.Equal(CUserDriver.Translated(frame, "msg_WriteProtectModeSupervisor"), driver.Messages(1))
-            Assert.Equal("10", m_Device.Value("SCALE_MAX_VOL"))
+            Assert.Equal("10", m_Device.Value("SCALE_MAX_FLOW"))
+            ' again, and Cancel after the upload: the start values are back and the wizard closes
+            Assert.True(frame.Dtm.ClosePanel())
+            panel = CUserDriver.Open(frame, "CurrentOutputSetup2")
+            Press(panel, "Next")
+            upload = CUserDriver.Find(Of PrFunc_ha45d001.CProgressBar)(panel, "UploadProgressBar")
+            CUserDriver.PumpUntil(Function() upload.Value = 100)
+            Press(panel, "Next")
+            Press(panel, "Next")
+            Type(CUserDriver.Prm(panel, "Level at 4 mA"), "3")
+            Assert.Equal("3", frame.Dtm.Parameter("SCALE_MIN").Value)
+            Press(panel, "Cancel")
+            Assert.Equal("0", frame.Dtm.Parameter("SCALE_MIN").Value)
+            Assert.True(frame.Dtm.ClosePanel())
         End Using
     End Sub
 
@@ -178,7 +197,7 @@ Public Class CSetupWizardTests
             Press(panel, "Next")
             CUserDriver.PumpUntil(Function() m_Device.Value("TANK_HEIGHT") = "15" AndAlso CUserDriver.Prm(panel, "Output function") IsNot Nothing)
             Press(panel, "Next")
-            StepThroughOutputSetup(panel)
+            StepThroughOutputSetup(panel, "Volume")
             driver.Answer(DialogResult.Yes)
             Press(panel, "Next")
             CUserDriver.PumpUntil(Function() m_Device.Value("SCALE_MAX_VOL") = "50" AndAlso panel.Controls.Find("lblHeader", True).Length = 2)
@@ -189,6 +208,12 @@ Public Class CSetupWizardTests
             Assert.Contains(CUserDriver.Translated(frame, "InstallationSetupSummary"), headers)
             Assert.Contains(CUserDriver.Translated(frame, "OutputSetupSummary"), headers)
             Assert.Equal(12, Summary(panel).Count)
+            Assert.True(frame.Dtm.ClosePanel())
+            ' Cancel in a wizard ends the complete setup
+            panel = CUserDriver.Open(frame, "CompleteSetup")
+            Press(panel, "Next")
+            Press(panel, "Cancel")
+            CUserDriver.PumpUntil(Function() panel.Controls.Find("lblHeader", True).Length = 2)
             Assert.True(frame.Dtm.ClosePanel())
         End Using
     End Sub

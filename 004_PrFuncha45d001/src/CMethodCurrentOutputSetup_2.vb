@@ -323,7 +323,7 @@ Friend Class CMethodCurrentOutputSetup_2
             AddToSummaryInfo(m_ActualStateInfo(STATE_OUTPUT_FUNCTION).Prm(0), summary)
 
             Dim currentOutputFuncIdx As Integer = FunctionArguments(3).IntValue
-            ' Output function 1 to 4 selects range pair 0 to 3. Any other value leaves pair 0.
+            ' Output function 1 to 5 selects range pair 0 to 4. Any other value leaves pair 0.
             Select Case currentOutputFuncIdx
                 Case 1
                     lowerIdx = 0
@@ -333,6 +333,8 @@ Friend Class CMethodCurrentOutputSetup_2
                     lowerIdx = 2
                 Case 4
                     lowerIdx = 3
+                Case 5
+                    lowerIdx = 4
             End Select
 
             ' The pair is element k and k + 5, as built in InitStatesInfo.
@@ -410,6 +412,8 @@ Friend Class CMethodCurrentOutputSetup_2
                         rowToUpdate = 2
                     Case 4
                         rowToUpdate = 3
+                    Case 5
+                        rowToUpdate = 4
                 End Select
 
                 stcInfo.Prm(rowToUpdate).Visible = True
@@ -535,7 +539,7 @@ Friend Class CMethodCurrentOutputSetup_2
             If strTag = "Cancel" Then
                 ' restore all values to the start value
                 Dim s As Integer
-                For s = STATE_COMPLETE_UPLOAD To (m_ActualStateInfo.Length - 2) ' CAUTION: In this code, does not happen anything, because, m_ActualStateInfo.Length is 7 ... because the STATE_SUMMARY_INFO is 6 and the lenght of the array is 6+1=7, so... "7 - 2" = 5 = STATE_OUTPUT_ERROR ... DO NOT CHANGE!
+                For s = STATE_OUTPUT_FUNCTION To (m_ActualStateInfo.Length - 2)
                     ' Every argument is set back to the value its control held when created,
                     ' before the cancel is reported.
                     For Each param As CParameter In m_ActualStateInfo(s).Prm
@@ -654,10 +658,6 @@ Friend Class CMethodCurrentOutputSetup_2
         ' Progress is in percent, matching the 0 to 100 range the bar is given in
         ' UploadConfigData.
         UploadProgressBar.Value = a_nProgressPercent
-        ' Past 50 percent, all pending asynchronous transfers are aborted.
-        If a_nProgressPercent > 50 Then
-            m_Comm.abortAllAsync()
-        End If
     End Sub
 
     Public Sub UploadConfigData()
