@@ -66,6 +66,8 @@ Public Class CEngineTests
     <InlineData("", "GLOBAL_RW_ACTIVE", "access level")>
     Public Sub RefusedWriteShowsItsMessageAndDoesNotWrite(ByVal a_DeviceItem As String, ByVal a_Parameter As String, ByVal a_Message As String)
         If a_DeviceItem <> "" Then m_Device.Value(a_DeviceItem) = "1"
+        ' a WHG device would ask its question after each refusal
+        m_Device.Value("DEVICE_ID") = "RLT-45D00WHG-4711"
         Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
             If a_Parameter <> "" Then frame.Dtm.Parameter(a_Parameter).Value = "1"
             frame.Dtm.Parameter("TANK_HEIGHT").Value = "3"
@@ -73,7 +75,7 @@ Public Class CEngineTests
             frame.Dtm.WriteToDevice()
             CUserDriver.PumpUntil(Function() driver.Messages.Count > 0)
             CUserDriver.Pump(200)
-            Assert.Contains(a_Message, driver.Messages(0).ToLower())
+            Assert.Contains(a_Message, Assert.Single(driver.Messages).ToLower())
             Assert.Equal("12.5", m_Device.Value("TANK_HEIGHT"))
         End Using
     End Sub

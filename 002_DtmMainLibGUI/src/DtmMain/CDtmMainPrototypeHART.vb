@@ -231,7 +231,7 @@ Namespace Global.DtmMainLib.DtmMain
         ''' <summary>
         ''' Calls the module functions declared for a moment (and trigger). A String result becomes
         ''' the range, default or value of the function's target parameter; the result is False when
-        ''' a Boolean function refused.
+        ''' a Boolean function refused (the write checks stop at the first refusal).
         ''' </summary>
         Public Function RunCalls(ByVal a_Call As String, Optional ByVal a_Trigger As String = "") As Boolean
             Dim result As Boolean = True
@@ -240,6 +240,7 @@ Namespace Global.DtmMainLib.DtmMain
                 Dim answer As Object = CallFunction(fct, Arguments(fct))
                 If TypeOf answer Is Boolean Then
                     result = result And CBool(answer)
+                    If Not result AndAlso a_Call = CALL_BEFORE_WRITE Then Exit For
                 ElseIf TypeOf answer Is String AndAlso Field(fct, "Target") <> "" Then
                     Dim target As CFunctionArgument = m_Parameters(Field(fct, "Target"))
                     Select Case a_Call
