@@ -87,6 +87,11 @@ Public Class CEngineTests
             Assert.Equal(SystemColors.GrayText, TreeNode(frame, "Conversion").ForeColor)
             Assert.NotEqual(SystemColors.GrayText, TreeNode(frame, "Dielectric").ForeColor)
             Assert.Equal(SystemColors.GrayText, TreeNode(frame, "LocalOperator").ForeColor)
+            ' a node under a disabled node is disabled too, and does not open
+            Assert.Equal(SystemColors.GrayText, TreeNode(frame, "Thresholds").ForeColor)
+            Assert.Equal(SystemColors.GrayText, TreeNode(frame, "ConversionSetup").ForeColor)
+            frame.Dtm.OpenFunction("Thresholds")
+            Assert.Null(frame.Dtm.OpenPanel)
         End Using
         ' a WHG device: product configuration, conversion and user alarms off, local operator on
         m_Device.Value("APPLICATION_MODE") = "1"
@@ -95,6 +100,9 @@ Public Class CEngineTests
             Assert.Equal(SystemColors.GrayText, TreeNode(frame, "Conversion").ForeColor)
             Assert.NotEqual(SystemColors.GrayText, TreeNode(frame, "LocalOperator").ForeColor)
             Assert.Equal(TTreeItemFlags.TIF_ENABLED Or CType(FTreeItemFlags.ReadOnly, TTreeItemFlags), frame.Dtm.Parameter("TI_CONFIGURATION").TreeItemFlags)
+            ' a panel under a read-only node opens locked
+            CUserDriver.Open(frame, "InstallationSetup")
+            Assert.True(frame.Dtm.OpenPanel.Locked)
         End Using
     End Sub
 
