@@ -21,13 +21,21 @@ Public Class CEngineTests
 
     <Fact>
     Public Sub ReadsTheDeviceAndWritesAChangedParameterBackOnline()
-        Using frame As CFrame = CDtmStartTests.StartOnline(m_Device)
+        m_Device.Value("DIAG_2") = "-10.26"
+        Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
             Assert.Equal("TANK-7", frame.Dtm.Parameter("TAG").Value)
             Assert.Equal("TANK-7", frame.DtmGUI.IdentificationArea.Controls(0).Controls(0).Controls(0).Controls(2).Controls(1).Text)
-            frame.Dtm.Parameter("TANK_HEIGHT").Value = "14"
-            frame.Dtm.Parameter("TANK_HEIGHT").ParameterFlags = TParameterFlags.Modified
+            ' neither a value only the device sets, nor a command, nor a command item is sent
+            For Each change As String() In New String()() {New String() {"TANK_HEIGHT", "14"}, New String() {"DIAG_2", "-10.3"}, New String() {"FIXED_CURRENT", "16"}, New String() {"ERROR_DELETE", "0"}}
+                frame.Dtm.Parameter(change(0)).Value = change(1)
+                frame.Dtm.Parameter(change(0)).ParameterFlags = TParameterFlags.Modified
+            Next
             frame.Dtm.WriteToDevice()
             CUserDriver.PumpUntil(Function() m_Device.Value("TANK_HEIGHT") = "14")
+            CUserDriver.Pump(200)
+            Assert.Equal("-10.26", m_Device.Value("DIAG_2"))
+            Assert.Equal(0, m_Device.Status And CHartDevice.STATUS_CURRENT_FIXED)
+            Assert.Empty(driver.Messages)
         End Using
     End Sub
 

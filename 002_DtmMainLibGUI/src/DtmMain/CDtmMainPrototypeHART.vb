@@ -36,6 +36,8 @@ Namespace Global.DtmMainLib.DtmMain
         Private m_Parameters As New Dictionary(Of String, CFunctionArgument)
         Private m_Communication As CCommunication
         Private m_CommandItems As New HashSet(Of String)
+        ' the items Write to device never sends: command items, and values only the device sets (column Write 0)
+        Private m_UnwrittenItems As New HashSet(Of String)
         Private m_PendingReads As New HashSet(Of String)
         Private m_PendingWrites As New HashSet(Of String)
         Private m_FailedItems As New List(Of String)
@@ -84,6 +86,7 @@ Namespace Global.DtmMainLib.DtmMain
                 Dim flags As Integer = 0
                 Integer.TryParse(Field(row, "Flags"), flags)
                 If Field(row, "Read") = "0" Then m_CommandItems.Add(Field(row, "Item"))
+                If Field(row, "Read") = "0" OrElse Field(row, "Write") = "0" Then m_UnwrittenItems.Add(Field(row, "Item"))
                 m_Parameters(Field(row, "Id")) = New CFunctionArgument(Field(row, "Id"), Field(row, "Name"), Field(row, "Default"), Field(row, "Range"), Field(row, "Unit"), Field(row, "Item"), CType(flags, TTreeItemFlags), Field(row, "Comment"))
             Next
         End Sub
@@ -191,7 +194,7 @@ Namespace Global.DtmMainLib.DtmMain
             Dim items As New List(Of String)
             Dim values As New List(Of String)
             For Each prm As CFunctionArgument In m_Parameters.Values
-                If prm.CommunicationItem <> "" AndAlso (prm.ParameterFlags And TParameterFlags.Modified) <> 0 Then
+                If prm.CommunicationItem <> "" AndAlso Not m_UnwrittenItems.Contains(prm.CommunicationItem) AndAlso (prm.ParameterFlags And TParameterFlags.Modified) <> 0 Then
                     items.Add(prm.CommunicationItem)
                     values.Add(prm.Value)
                 End If
