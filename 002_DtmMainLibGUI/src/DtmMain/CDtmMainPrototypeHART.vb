@@ -48,6 +48,8 @@ Namespace Global.DtmMainLib.DtmMain
         Private m_PanelFunction As String
         ' the panel's argument values as the DTM last had them: a panel changes its arguments before it raises its update
         Private m_PanelValues() As String
+        ' the value of each item as the device last gave it (read) or took it (written)
+        Private m_DeviceValues As New Dictionary(Of String, String)
         Private m_FillingTree As Boolean
 
 #End Region
@@ -304,6 +306,7 @@ Namespace Global.DtmMainLib.DtmMain
         ''' </summary>
         Private Sub DeviceAnswered(ByVal a_args As ICommunicationItemEventArgs)
             Dim own As Boolean = m_PendingReads.Contains(a_args.Item) OrElse m_PendingWrites.Contains(a_args.Item)
+            If a_args.ResponseCodeClass <= TResponseCodeClass.tiWarning Then m_DeviceValues(a_args.Item) = CType(a_args, IReadItemEventArgs).Value
             For Each prm As CFunctionArgument In m_Parameters.Values
                 If prm.DeviceItem <> a_args.Item Then Continue For
                 If a_args.ResponseCodeClass <= TResponseCodeClass.tiWarning Then
@@ -447,6 +450,8 @@ Namespace Global.DtmMainLib.DtmMain
                 End If
                 If prm.Value <> m_PanelValues(i) Then
                     prm.ParameterFlags = prm.ParameterFlags Or TParameterFlags.Modified
+                    ' a value set back to what the device last gave is not modified
+                    If m_DeviceValues.ContainsKey(prm.DeviceItem) AndAlso m_DeviceValues(prm.DeviceItem) = prm.Value Then prm.ParameterFlags = prm.ParameterFlags And Not TParameterFlags.Modified
                     ids.Add(prm.Id)
                 End If
             Next
