@@ -84,11 +84,12 @@ Public Class CCurrentOutputTests
             CUserDriver.PumpUntil(Function() start.Text = "Start simulation" AndAlso start.Enabled)
             Assert.False(Fixed())
             Assert.Equal(2, driver.Messages.Count)
-            ' the device refuses: its message, and back to not running
+            ' the device refuses: the panel's one message, and back to not running
             m_Device.Value("WRITE_PROTECTION") = "1"
             start.PerformClick()
             CUserDriver.PumpUntil(Function() driver.Messages.Contains("Unable to enter the simulation mode.") AndAlso start.Enabled)
-            Assert.Contains("In write protect mode", String.Join("|", driver.Messages))
+            CUserDriver.Pump(200)
+            Assert.Equal(3, driver.Messages.Count)
             Assert.Equal("Simulation inactive", CUserDriver.Find(Of Label)(panel, "lbl_State").Text)
             Assert.True(frame.Dtm.ClosePanel())
         End Using
