@@ -59,8 +59,15 @@ Public Class CErrorTests
             frame.Dtm.ReadFromDevice()
             CUserDriver.PumpUntil(Function() frame.Dtm.Parameter("DEVICE_ACCESS_LEVEL").Value = "2")
             CType(CUserDriver.Find(Of Control)(frame, "cbxSelector"), ComboBox).SelectedIndex = 1
+            ' a clear the device refuses (its level dropped since the read) is told once, as failed
+            m_Device.Value("DEVICE_ACCESS_LEVEL") = "0"
             Click(frame, "btnClearErrors", driver, 2)
-            Assert.Equal("The errors were cleared.", driver.Messages(1))
+            Assert.Equal(2, driver.Messages.Count)
+            Assert.StartsWith("Clearing the errors failed.", driver.Messages(1))
+            Assert.Equal(5, m_Device.ErrorRecordCount)
+            m_Device.Value("DEVICE_ACCESS_LEVEL") = "2"
+            Click(frame, "btnClearErrors", driver, 3)
+            Assert.Equal("The errors were cleared.", driver.Messages(2))
             Assert.Equal(3, m_Device.ErrorRecordCount)
         End Using
     End Sub

@@ -34,7 +34,8 @@ Namespace Global.MIDETRA.DTM.PrivateFunctions
                 If m_ResponseCode.Length = 0 Then Return TResponseCodeClass.tiLocalError
                 Select Case m_ResponseCode(0)
                     Case 0 : Return TResponseCodeClass.tiSuccess
-                    Case 8 : Return TResponseCodeClass.tiWarning
+                    ' a wrong password (31) answers the write, as the password panel expects, not an error
+                    Case 8, 31 : Return TResponseCodeClass.tiWarning
                     Case Else : Return TResponseCodeClass.tiDeviceError
                 End Select
             End Get
@@ -189,14 +190,14 @@ Namespace Global.MIDETRA.DTM.PrivateFunctions
 
 #Region "Events"
 
-        ''' <summary>Raises the item's event on the UI thread once the caller has returned, unless aborted by then.</summary>
+        ''' <summary>Raises the item's event on the UI thread once the caller has returned, unless aborted by then; a write the device answered with an error comes as an error.</summary>
         Private Sub Post(ByVal a_Item As String, ByVal a_Value As String, ByVal a_Code As Byte(), ByVal a_Write As Boolean)
             Dim generation As Integer = m_Generation
             Dim args As New CItemEventArgs(a_Item, a_Value, a_Code)
             Dim target As Control = If(m_InvokeControl IsNot Nothing AndAlso m_InvokeControl.IsHandleCreated, m_InvokeControl, m_Marshal)
             target.BeginInvoke(New MethodInvoker(Sub()
                                                      If generation <> m_Generation Then Return
-                                                     If args.ResponseCodeClass = TResponseCodeClass.tiLocalError Then
+                                                     If args.ResponseCodeClass = TResponseCodeClass.tiLocalError OrElse (a_Write AndAlso args.ResponseCodeClass = TResponseCodeClass.tiDeviceError) Then
                                                          RaiseEvent ErrorAsyncEvent(args)
                                                      ElseIf a_Write Then
                                                          RaiseEvent WriteAsyncEvent(args)
