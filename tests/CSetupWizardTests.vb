@@ -101,6 +101,11 @@ Public Class CSetupWizardTests
         Using frame As CFrame = StartOnline()
             Dim panel As Control = CUserDriver.Open(frame, "InstallationSetup")
             Press(panel, "Next")
+            ' the frame's start size shows the picture and the wizard buttons without scrolling
+            Dim area As Control = frame.DtmGUI.ApplicationArea
+            For Each shown As Control In New Control() {CUserDriver.Find(Of PictureBox)(panel, "PictureBox1"), CUserDriver.WizardButton(panel, "Cancel")}
+                Assert.True(area.ClientRectangle.Contains(area.RectangleToClient(shown.RectangleToScreen(shown.ClientRectangle))))
+            Next
             Type(CUserDriver.Prm(panel, "Tank height"), "20")
             Assert.Equal("20", frame.Dtm.Parameter("TANK_HEIGHT").Value)
             Press(panel, "Cancel")

@@ -61,7 +61,8 @@ Namespace Global.Frame
             Text = "FDT frame"
             m_Dtm.RTContext = New CRTContext(m_Channel)
             m_Dtm.AttachGUI(m_DtmGUI)
-            ClientSize = New Size(m_DtmGUI.Width, m_DtmGUI.Height + 24)
+            ' wide enough that the widest panel (the installation setup: picture and wizard buttons) shows beside the tree
+            ClientSize = New Size(1000, m_DtmGUI.Height + 24)
             m_DtmGUI.Dock = DockStyle.Fill
             Controls.Add(m_DtmGUI)
             Dim menu As New MenuStrip()
