@@ -1,4 +1,3 @@
-Imports MIDETRA.DTM.PrivateFunctions
 Imports HartDevice
 Imports Frame
 
@@ -110,7 +109,7 @@ Public Class CSetupWizardTests
             Assert.Equal("20", frame.Dtm.Parameter("TANK_HEIGHT").Value)
             Press(panel, "Cancel")
             Assert.Equal("12.5", frame.Dtm.Parameter("TANK_HEIGHT").Value)
-            Assert.Equal(TParameterFlags.None, frame.Dtm.Parameter("TANK_HEIGHT").ParameterFlags And TParameterFlags.Modified)
+            Assert.False(frame.Dtm.Parameter("TANK_HEIGHT").ParameterFlags.HasFlag(MIDETRA.DTM.PrivateFunctions.TParameterFlags.Modified))
             Assert.True(frame.Dtm.ClosePanel())
         End Using
     End Sub
