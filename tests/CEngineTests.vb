@@ -21,13 +21,21 @@ Public Class CEngineTests
 
     <Fact>
     Public Sub ReadsTheDeviceAndWritesAChangedParameterBackOnline()
-        Using frame As CFrame = CDtmStartTests.StartOnline(m_Device)
+        m_Device.Value("DIAG_2") = "-10.26"
+        Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
             Assert.Equal("TANK-7", frame.Dtm.Parameter("TAG").Value)
             Assert.Equal("TANK-7", frame.DtmGUI.IdentificationArea.Controls(0).Controls(0).Controls(0).Controls(2).Controls(1).Text)
-            frame.Dtm.Parameter("TANK_HEIGHT").Value = "14"
-            frame.Dtm.Parameter("TANK_HEIGHT").ParameterFlags = TParameterFlags.Modified
+            ' neither a value only the device sets, nor a command, nor a command item is sent
+            For Each change As String() In New String()() {New String() {"TANK_HEIGHT", "14"}, New String() {"DIAG_2", "-10.3"}, New String() {"FIXED_CURRENT", "16"}, New String() {"ERROR_DELETE", "0"}}
+                frame.Dtm.Parameter(change(0)).Value = change(1)
+                frame.Dtm.Parameter(change(0)).ParameterFlags = TParameterFlags.Modified
+            Next
             frame.Dtm.WriteToDevice()
             CUserDriver.PumpUntil(Function() m_Device.Value("TANK_HEIGHT") = "14")
+            CUserDriver.Pump(200)
+            Assert.Equal("-10.26", m_Device.Value("DIAG_2"))
+            Assert.Equal(0, m_Device.Status And CHartDevice.STATUS_CURRENT_FIXED)
+            Assert.Empty(driver.Messages)
         End Using
     End Sub
 
@@ -66,6 +74,8 @@ Public Class CEngineTests
     <InlineData("", "GLOBAL_RW_ACTIVE", "access level")>
     Public Sub RefusedWriteShowsItsMessageAndDoesNotWrite(ByVal a_DeviceItem As String, ByVal a_Parameter As String, ByVal a_Message As String)
         If a_DeviceItem <> "" Then m_Device.Value(a_DeviceItem) = "1"
+        ' a WHG device would ask its question after each refusal
+        m_Device.Value("DEVICE_ID") = "RLT-45D00WHG-4711"
         Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
             If a_Parameter <> "" Then frame.Dtm.Parameter(a_Parameter).Value = "1"
             frame.Dtm.Parameter("TANK_HEIGHT").Value = "3"
@@ -73,7 +83,7 @@ Public Class CEngineTests
             frame.Dtm.WriteToDevice()
             CUserDriver.PumpUntil(Function() driver.Messages.Count > 0)
             CUserDriver.Pump(200)
-            Assert.Contains(a_Message, driver.Messages(0).ToLower())
+            Assert.Contains(a_Message, Assert.Single(driver.Messages).ToLower())
             Assert.Equal("12.5", m_Device.Value("TANK_HEIGHT"))
         End Using
     End Sub
@@ -85,6 +95,11 @@ Public Class CEngineTests
             Assert.Equal(SystemColors.GrayText, TreeNode(frame, "Conversion").ForeColor)
             Assert.NotEqual(SystemColors.GrayText, TreeNode(frame, "Dielectric").ForeColor)
             Assert.Equal(SystemColors.GrayText, TreeNode(frame, "LocalOperator").ForeColor)
+            ' a node under a disabled node is disabled too, and does not open
+            Assert.Equal(SystemColors.GrayText, TreeNode(frame, "Thresholds").ForeColor)
+            Assert.Equal(SystemColors.GrayText, TreeNode(frame, "ConversionSetup").ForeColor)
+            frame.Dtm.OpenFunction("Thresholds")
+            Assert.Null(frame.Dtm.OpenPanel)
         End Using
         ' a WHG device: product configuration, conversion and user alarms off, local operator on
         m_Device.Value("APPLICATION_MODE") = "1"
@@ -93,6 +108,9 @@ Public Class CEngineTests
             Assert.Equal(SystemColors.GrayText, TreeNode(frame, "Conversion").ForeColor)
             Assert.NotEqual(SystemColors.GrayText, TreeNode(frame, "LocalOperator").ForeColor)
             Assert.Equal(TTreeItemFlags.TIF_ENABLED Or CType(FTreeItemFlags.ReadOnly, TTreeItemFlags), frame.Dtm.Parameter("TI_CONFIGURATION").TreeItemFlags)
+            ' a panel under a read-only node opens locked
+            CUserDriver.Open(frame, "InstallationSetup")
+            Assert.True(frame.Dtm.OpenPanel.Locked)
         End Using
     End Sub
 

@@ -36,6 +36,8 @@ Namespace Global.DtmMainLib.DtmMain
         Private m_Parameters As New Dictionary(Of String, CFunctionArgument)
         Private m_Communication As CCommunication
         Private m_CommandItems As New HashSet(Of String)
+        ' the items Write to device never sends: command items, and values only the device sets (column Write 0)
+        Private m_UnwrittenItems As New HashSet(Of String)
         Private m_PendingReads As New HashSet(Of String)
         Private m_PendingWrites As New HashSet(Of String)
         Private m_FailedItems As New List(Of String)
@@ -46,6 +48,8 @@ Namespace Global.DtmMainLib.DtmMain
         Private m_PanelFunction As String
         ' the panel's argument values as the DTM last had them: a panel changes its arguments before it raises its update
         Private m_PanelValues() As String
+        ' the value of each item as the device last gave it (read) or took it (written)
+        Private m_DeviceValues As New Dictionary(Of String, String)
         Private m_FillingTree As Boolean
 
 #End Region
@@ -79,6 +83,7 @@ Namespace Global.DtmMainLib.DtmMain
                 Dim flags As Integer = 0
                 Integer.TryParse(Field(row, "Flags"), flags)
                 If Field(row, "Read") = "0" Then m_CommandItems.Add(Field(row, "Item"))
+                If Field(row, "Read") = "0" OrElse Field(row, "Write") = "0" Then m_UnwrittenItems.Add(Field(row, "Item"))
                 m_Parameters(Field(row, "Id")) = New CFunctionArgument(Field(row, "Id"), Field(row, "Name"), Field(row, "Default"), Field(row, "Range"), Field(row, "Unit"), Field(row, "Item"), CType(flags, TTreeItemFlags), Field(row, "Comment"))
             Next
         End Sub
@@ -175,7 +180,7 @@ Namespace Global.DtmMainLib.DtmMain
             Dim items As New List(Of String)
             Dim values As New List(Of String)
             For Each prm As CFunctionArgument In m_Parameters.Values
-                If prm.CommunicationItem <> "" AndAlso (prm.ParameterFlags And TParameterFlags.Modified) <> 0 Then
+                If prm.CommunicationItem <> "" AndAlso Not m_UnwrittenItems.Contains(prm.CommunicationItem) AndAlso (prm.ParameterFlags And TParameterFlags.Modified) <> 0 Then
                     items.Add(prm.CommunicationItem)
                     values.Add(prm.Value)
                 End If
@@ -215,7 +220,7 @@ Namespace Global.DtmMainLib.DtmMain
         ''' <summary>
         ''' Calls the module functions declared for a moment (and trigger). A String result becomes
         ''' the range, default or value of the function's target parameter; the result is False when
-        ''' a Boolean function refused.
+        ''' a Boolean function refused (the write checks stop at the first refusal).
         ''' </summary>
         Public Function RunCalls(ByVal a_Call As String, Optional ByVal a_Trigger As String = "") As Boolean
             Dim result As Boolean = True
@@ -224,6 +229,7 @@ Namespace Global.DtmMainLib.DtmMain
                 Dim answer As Object = CallFunction(fct, Arguments(fct))
                 If TypeOf answer Is Boolean Then
                     result = result And CBool(answer)
+                    If Not result AndAlso a_Call = CALL_BEFORE_WRITE Then Exit For
                 ElseIf TypeOf answer Is String AndAlso Field(fct, "Target") <> "" Then
                     Dim target As CFunctionArgument = m_Parameters(Field(fct, "Target"))
                     Select Case a_Call
@@ -284,6 +290,7 @@ Namespace Global.DtmMainLib.DtmMain
         ''' </summary>
         Private Sub DeviceAnswered(ByVal a_args As ICommunicationItemEventArgs)
             Dim own As Boolean = m_PendingReads.Contains(a_args.Item) OrElse m_PendingWrites.Contains(a_args.Item)
+            If a_args.ResponseCodeClass <= TResponseCodeClass.tiWarning Then m_DeviceValues(a_args.Item) = CType(a_args, IReadItemEventArgs).Value
             For Each prm As CFunctionArgument In m_Parameters.Values
                 If prm.DeviceItem <> a_args.Item Then Continue For
                 If a_args.ResponseCodeClass <= TResponseCodeClass.tiWarning Then
@@ -427,6 +434,8 @@ Namespace Global.DtmMainLib.DtmMain
                 End If
                 If prm.Value <> m_PanelValues(i) Then
                     prm.ParameterFlags = prm.ParameterFlags Or TParameterFlags.Modified
+                    ' a value set back to what the device last gave is not modified
+                    If m_DeviceValues.ContainsKey(prm.DeviceItem) AndAlso m_DeviceValues(prm.DeviceItem) = prm.Value Then prm.ParameterFlags = prm.ParameterFlags And Not TParameterFlags.Modified
                     ids.Add(prm.Id)
                 End If
             Next
