@@ -47,8 +47,11 @@ Public Class CEngineTests
 
     <Fact>
     Public Sub HartDateOutsideItsRangeIsRefused()
-        Using frame As CFrame = CDtmStartTests.StartFrame()
+        m_Device.Value("DATE") = "Tue, 01 Jan 1850 00:00:00 GMT"
+        Using frame As CFrame = CDtmStartTests.StartOnline(m_Device)
             Dim dateArg As CFunctionArgument = frame.Dtm.Parameter("DEVICE_DATE")
+            ' a date read from the device is checked
+            Assert.Equal(TParameterFlags.Invalid, dateArg.ParameterFlags And TParameterFlags.Invalid)
             dateArg.Value = "Thu, 01 Jan 2156 00:00:00 GMT"
             frame.Dtm.RunCalls("Change", "DEVICE_DATE")
             Assert.Equal(TParameterFlags.Invalid, dateArg.ParameterFlags And TParameterFlags.Invalid)

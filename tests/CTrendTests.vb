@@ -101,12 +101,15 @@ Public Class CTrendTests
     End Sub
 
     <Fact>
-    Public Sub EachViewOpensFromTheTrendMenuAndShowsTheCurrentBlock()
+    Public Sub EachViewOpensFromTheTrendMenuAndShowsAValueOfTheRecordedBlocks()
+        m_Device.Value("REFLECTION") = "65"
         Using frame As CFrame = StartTrend(), driver As New CUserDriver()
             driver.AnswerFile(Path.Combine(m_Dir, "views.dat"))
-            Record(frame, 2)
+            Record(frame, 3)
             driver.AnswerFile(Path.Combine(m_Dir, "views.dat"))
             CUserDriver.Find(Of Button)(frame, "btn_LoadFile").PerformClick()
+            ' the views open on the first block and take the others in as the cursor goes to the last
+            CUserDriver.Find(Of Button)(frame, "btn_First").PerformClick()
             Dim container As Object = frame.Dtm.OpenPanel
             Dim menu As ContextMenu = CType(container.GetType().GetProperty("ctm_TrendSelection", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(container), ContextMenu)
             For Each entry As MenuItem In menu.MenuItems
@@ -115,14 +118,33 @@ Public Class CTrendTests
                     Assert.False(item.Enabled)
                 Next
             Next
-            CUserDriver.Find(Of Button)(frame, "btn_First").PerformClick()
+            CUserDriver.Find(Of Button)(frame, "btn_Last").PerformClick()
             CUserDriver.Pump(300)
+            Dim trend As PrFunc_ha45d001.IDeviceTrendContainer = CType(container, PrFunc_ha45d001.IDeviceTrendContainer)
+            Dim last As PrFunc_ha45d001.CDeviceTrendStructures.SNumericalData = trend.GetNumericalData(trend.Count - 1)
+            ' the device measures from its own state: 3.2 m of 12.5 m at 10 m³ per m (32 m³, ullage 93 m³, in l), its reflection and loop current
+            Assert.Equal(New Double() {32000, 93000, 65, 12}, New Double() {last.valVolume, last.valUllage, last.valReflection, last.valCurrent})
+            Dim signal() As Byte = trend.GetAnalogSignal(trend.Count - 1).sigField
+            Dim es() As Byte = trend.EmptySpectrum.EmptySpectrumData
+            Dim peak As Func(Of Byte(), Double) = Function(a) Enumerable.Range(0, a.Length \ 2).Max(Function(i) BitConverter.ToUInt16(a, i * 2))
             Dim views = CUserDriver.Find(Of Panel)(frame, "pnl_TrendArea").Controls.OfType(Of Form)().ToList()
-            Assert.Equal(8, views.Count)
-            ' each shows block 1 (the measured values its time in the chart header)
-            Assert.Equal("1", CUserDriver.Find(Of TextBox)(frame, "tbx_ActualBlock").Text)
-            Dim stamp As String = Convert.ToString(CType(container, PrFunc_ha45d001.IDeviceTrendContainer).GetTimeStamp(0))
-            Assert.Equal(stamp, CType(views.First(Function(v) v.Text = "Measured values").Controls.Find("C1Chart1", True)(0), C1.Win.C1Chart.C1Chart).Header.Text)
+            Dim checkedViews As New List(Of String)
+            For Each view As Form In views
+                Dim chart As C1.Win.C1Chart.C1Chart = CType(view.Controls.Find("C1Chart1", True)(0), C1.Win.C1Chart.C1Chart)
+                Dim y As C1.Win.C1Chart.ChartDataArray = chart.ChartGroups(0).ChartData.SeriesList(0).Y
+                Dim name As String = view.Controls.Find("pnl_TrendControl", True)(0).Controls(0).GetType().Name
+                Select Case name
+                    Case "CMeasurementValues" : Assert.Equal("Volume [" & (CDbl(last.valVolume) * 0.001).ToString("0.###") & " m3]", chart.ChartLabels.LabelsCollection(2).Text)
+                    Case "CLvlDistTrend" : Assert.Equal(Of Object)({CDbl(last.valLevel), "[mm]"}, {y(y.Length - 1), chart.ChartArea.AxisY.Text.Substring(chart.ChartArea.AxisY.Text.IndexOf("["c))})
+                    Case "CConversionTrend" : Assert.Equal(Of Object)({CDbl(last.valVolume) / 1000, "[m3]"}, {y(y.Length - 1), chart.ChartArea.AxisY.Text.Substring(chart.ChartArea.AxisY.Text.IndexOf("["c))})
+                    Case "CReflectionTrend" : Assert.Equal(last.valReflection, y(y.Length - 1))
+                    Case "CCurrentOutputTrend" : Assert.Equal(last.valCurrent, y(y.Length - 1))
+                    Case "CTankOverview", "CTimeSignal" : Assert.Equal(peak(signal), y.Cast(Of Double)().Max())
+                    Case "CEmptySpectrum" : Assert.Equal(peak(es), y.Cast(Of Double)().Max())
+                End Select
+                checkedViews.Add(name)
+            Next
+            Assert.Equal(8, checkedViews.Distinct().Count())
             Assert.Empty(driver.Messages)
         End Using
     End Sub
@@ -131,19 +153,26 @@ Public Class CTrendTests
     Public Sub ExportImport_WritesTheDtmDataToAFileAndReadsItBack()
         Using frame As CFrame = CDtmStartTests.StartFrame(m_Device), driver As New CUserDriver()
             frame.SetOnline(False)
+            Dim file As String = Path.Combine(m_Dir, "export.dat")
+            Dim es As String = m_Device.Value("EMPTY_SPECTRUM")
             frame.Dtm.Parameter("TANK_HEIGHT").Value = "7.5"
-            frame.Dtm.Parameter("ES_DATA").Value = m_Device.Value("EMPTY_SPECTRUM")
+            frame.Dtm.Parameter("ES_DATA").Value = es
             frame.Dtm.OpenFunction("ExportImport")
-            driver.AnswerFile(Path.Combine(m_Dir, "export.dat"))
+            driver.AnswerFile(file)
             CUserDriver.Find(Of Button)(frame, "btn_Export").PerformClick()
+            ' a file from elsewhere: a correction factor of 1.02 in its configuration (78 bytes after the tag)
+            Dim bytes() As Byte = IO.File.ReadAllBytes(file)
+            BitConverter.GetBytes(1.02F).CopyTo(bytes, Text.Encoding.ASCII.GetString(bytes).IndexOf("LT-101") + 78)
+            IO.File.WriteAllBytes(file, bytes)
             frame.Dtm.Parameter("TANK_HEIGHT").Value = "3"
-            frame.Dtm.Parameter("ES_DATA").Value = ""
-            driver.AnswerFile(Path.Combine(m_Dir, "export.dat"))
+            frame.Dtm.Parameter("ES_DATA").Value = es.Substring(0, es.Length - 4) & "0102"
+            driver.AnswerFile(file)
             CUserDriver.Find(Of Button)(frame, "btn_Import").PerformClick()
             Assert.Equal("7.5", frame.Dtm.Parameter("TANK_HEIGHT").Value)
-            ' the file keeps the spectrum from its 5th byte on: size and data come back, source and type as 0
-            Dim es As String = m_Device.Value("EMPTY_SPECTRUM")
-            Assert.Equal(es.Substring(0, 4) & "0000" & es.Substring(8), frame.Dtm.Parameter("ES_DATA").Value)
+            ' the file keeps the spectrum from its 5th byte on: the DTM's spectrum keeps its source and type
+            Assert.Equal(es, frame.Dtm.Parameter("ES_DATA").Value)
+            ' the DTM's constants stay
+            Assert.Equal(New String() {"0", "1"}, New String() {frame.Dtm.Parameter("CONST_0").Value, frame.Dtm.Parameter("CONST_1").Value})
             Assert.Equal(2, driver.Messages.Count)
         End Using
     End Sub

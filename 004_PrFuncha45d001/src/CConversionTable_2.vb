@@ -7,7 +7,7 @@ Imports PrFunc_ha45d001.Functions
 Friend Class CConversionTable_2
 
 #Region "Constants"
-    Private Const CURRENT_OUTPUT_FUNCTION_IDX As Integer = 69 ' process function
+    Private Const CURRENT_OUTPUT_FUNCTION_IDX As Integer = 71 ' process function, after the table
     Private Const LEVEL_COLUMN_IDX As Integer = 1 ' Table column with Level values
     Private Const VOLUME_COLUMN_IDX As Integer = 2   ' Table column with Volume values
 

@@ -4,7 +4,8 @@ Imports System.Reflection
 ''' Exports the DTM's configuration, conversion table and empty spectrum into a records file
 ''' (CRecordsFile.ExportData) and imports them back from such a file. The arguments follow the
 ''' records file layout: 0-3 file header, 4-45 configuration (CRecordsDataBlock.eCfgData), 46-108
-''' conversion (points, level unit, volume unit, 30 levels, 30 volumes), 137 empty spectrum.
+''' conversion (points, level unit, volume unit, 30 levels, 30 volumes), 137 empty spectrum. The import
+' leaves read-only arguments (the DTM's constants) as they are.
 ''' </summary>
 <CLSCompliant(False)> _
 Public Class CExportImport_3
@@ -66,7 +67,8 @@ Public Class CExportImport_3
             End If
             For Each name As String In [Enum].GetNames(GetType(CRecordsDataBlock.eCfgData))
                 Dim value As Object = GetType(CDeviceTrendStructures.SConfiguration).GetField(name).GetValue(configs(0))
-                FunctionArguments(CFG_PRMS_OFFSET + CInt([Enum].Parse(GetType(CRecordsDataBlock.eCfgData), name))).Value = Convert.ToString(value, Globalization.CultureInfo.InvariantCulture).Trim()
+                Dim arg As IKS.DTM.PrivateFunctions.IFunctionArgument = FunctionArguments(CFG_PRMS_OFFSET + CInt([Enum].Parse(GetType(CRecordsDataBlock.eCfgData), name)))
+                If (arg.TreeItemFlags And CType(IKS.DTM.PrivateFunctions.FTreeItemFlags.ReadOnly, IKS.DTM.PrivateFunctions.TTreeItemFlags)) = 0 Then arg.Value = Convert.ToString(value, Globalization.CultureInfo.InvariantCulture).Trim()
             Next
             Dim conv As CDeviceTrendStructures.SConversion = file.Conversion()
             FunctionArguments(CONVERSION_PRMS_OFFSET).Value = conv.PointsNum.ToString()
@@ -76,12 +78,13 @@ Public Class CExportImport_3
                 FunctionArguments(CONVERSION_PRMS_OFFSET + 3 + i).Value = conv.Level(i).ToString(Globalization.CultureInfo.InvariantCulture)
                 FunctionArguments(CONVERSION_PRMS_OFFSET + 3 + MAXI_POINTS + i).Value = conv.Volume(i).ToString(Globalization.CultureInfo.InvariantCulture)
             Next
-            ' The block keeps the spectrum from its 5th byte on; the total size, source and type
-            ' (absolute: the block holds 2 bytes per point) go in front again.
+            ' The block keeps the spectrum from its 5th byte on; the total size goes in front again,
+            ' and the source and type of the DTM's spectrum (none: 0, and absolute, 2 bytes per point).
             Dim block() As Byte = Nothing
             If file.EmptySpectrum(block) Then
                 Dim data As Integer = block.Length - 16
-                Dim es As New Text.StringBuilder(BitConverter.ToString(BitConverter.GetBytes(CUShort(data + 4))).Replace("-", "") & "0000")
+                Dim sourceType As String = If(FunctionArguments(ES_STRING).Value.Length >= 8, FunctionArguments(ES_STRING).Value.Substring(4, 4), "0000")
+                Dim es As New Text.StringBuilder(BitConverter.ToString(BitConverter.GetBytes(CUShort(data + 4))).Replace("-", "") & sourceType)
                 es.Append(BitConverter.ToString(block, 16, data).Replace("-", ""))
                 FunctionArguments(ES_STRING).Value = es.ToString()
             End If

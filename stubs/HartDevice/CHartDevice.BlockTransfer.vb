@@ -1,6 +1,7 @@
 ' Stand-in for the device's HART block transfer over commands 111 (open, reset, close a port) and 112
 ' (segments of the port's data, as many bytes as the segment length given at opening allows): port
 ' 128 its empty spectrum, 129 writes one (kept until the store command), 130 analysis data made fresh from its level on each read.
+' The device holds a conversion table (CONV_* items, levels in m, volumes in m³) for the volumes of the analysis data.
 ' Opening a port while one is open answers 10 (port must be reset). Multi-byte data is LSB first, the
 ' offset fields of command 112 MSB first (as the DTM's CHBT_2 and CRecordsDataBlock decode them).
 Imports System.Globalization
@@ -31,6 +32,14 @@ Namespace Global.HartDevice
 
         Private Sub RegisterBlockTransfer()
             Value("LEVEL") = "3.2"
+            Value("REFLECTION") = "80"
+            For n As Integer = 1 To 30
+                Value("CONV_LEVEL_" & n) = "0"
+                Value("CONV_VOLUME_" & n) = "0"
+            Next
+            ' 10 m³ per m of the 12.5 m tank
+            Value("CONV_TABLE_SIZE") = "2" : Value("CONV_LEVEL_2") = "12.5" : Value("CONV_VOLUME_2") = "125"
+            Value("CONV_LENGTH_UNIT") = "45" : Value("CONV_VOLUME_UNIT") = "43" : Value("CONV_HMI_UNIT") = "0"
             Value("EMPTY_SPECTRUM") = MakeEmptySpectrum()
             Register("BT_111_REQ", AddressOf Command111)
             Register("BT_111_RES", AddressOf BlockResponse)
@@ -162,7 +171,7 @@ Namespace Global.HartDevice
             Return BytesToHex(es.ToArray())
         End Function
 
-        ''' <summary>Analysis data: size, no signal, then level, distance (mm), reflection, volume, ullage, current and percentage from the device's values and a time stamp.</summary>
+        ''' <summary>Analysis data: size, no signal, then level, distance (mm), reflection, volume, ullage (l), loop current and percentage from the device's values and a time stamp.</summary>
         Private Function MakeAnalysisData() As Byte()
             Dim data(SIZE_ANALYSIS_DATA - 1) As Byte
             Dim level As Double = DoubleOf("LEVEL")
@@ -176,12 +185,26 @@ Namespace Global.HartDevice
                 BitConverter.GetBytes(CUShort(If(Math.Abs(i - CInt((height - level) / height * 512)) < 4, 4000, 200))).CopyTo(data, 144 + i * 2)
             Next
             ' lengths in mm, as the views read them
-            Dim values() As Double = {level * 1000, (height - level) * 1000, 80, 0, 0, 4 + 16 * level / height, 100 * level / height}
+            Dim volume As Double = VolumeAt(level)
+            Dim values() As Double = {level * 1000, (height - level) * 1000, DoubleOf("REFLECTION"), volume, VolumeAt(height) - volume, DoubleOf("LOOP_CURRENT"), 100 * level / height}
             For i As Integer = 0 To values.Length - 1
                 BitConverter.GetBytes(CSng(values(i))).CopyTo(data, 6 + i * 4)
             Next
             BitConverter.GetBytes(CInt(DateTime.Now.TimeOfDay.TotalSeconds)).CopyTo(data, 6 + 34)
             Return data
+        End Function
+
+        ''' <summary>The volume in l at a level in m, from the conversion table (held at its ends; 0 without a table).</summary>
+        Private Function VolumeAt(ByVal a_Level As Double) As Double
+            Dim size As Integer = CInt(Value("CONV_TABLE_SIZE"))
+            If size < 2 Then Return 0
+            Dim n As Integer = 2
+            While n < size AndAlso DoubleOf("CONV_LEVEL_" & n) < a_Level
+                n += 1
+            End While
+            Dim x0 As Double = DoubleOf("CONV_LEVEL_" & (n - 1)), x1 As Double = DoubleOf("CONV_LEVEL_" & n)
+            Dim y0 As Double = DoubleOf("CONV_VOLUME_" & (n - 1)), y1 As Double = DoubleOf("CONV_VOLUME_" & n)
+            Return 1000 * (y0 + (y1 - y0) * If(x1 > x0, Math.Max(0, Math.Min(1, (a_Level - x0) / (x1 - x0))), 1))
         End Function
 
         Private Shared Function HexToBytes(ByVal a_Hex As String) As Byte()

@@ -72,7 +72,7 @@ Namespace Global.DtmMainLib.DtmMain
             For Each row As DataRow In texts.Tables(0).Rows
                 translations(Convert.ToString(row(0))) = Convert.ToString(row("Name"))
             Next
-            For Each table As DataTable In New DataTable() {m_DataModel.Tables("Parameter"), m_DataModel.Tables("Function")}
+            For Each table As DataTable In m_DataModel.Tables
                 For Each row As DataRow In table.Rows
                     For Each column As String In New String() {"Name", "Default"}
                         Dim text As String = Field(row, column)
@@ -254,10 +254,22 @@ Namespace Global.DtmMainLib.DtmMain
 
         ''' <summary>Ranges, defaults and the tree's access rules, after the parameter set changed.</summary>
         Private Sub RefreshRules()
+            RefreshUnits()
             RunCalls(CALL_RANGE)
             RunCalls(CALL_DEFAULT)
             RunCalls(CALL_TREE)
             If m_Tree IsNot Nothing Then FillTree()
+        End Sub
+
+        ''' <summary>A unit "List:Id" is the name of parameter Id's value in the value list List: the unit the value is in.</summary>
+        Private Sub RefreshUnits()
+            For Each row As DataRow In m_DataModel.Tables("Parameter").Rows
+                Dim unit() As String = Field(row, "Unit").Split(":"c)
+                If unit.Length <> 2 Then Continue For
+                For Each item As DataRow In m_DataModel.Tables(unit(0)).Rows
+                    If Field(item, "Value") = m_Parameters(unit(1)).Value Then m_Parameters(Field(row, "Id")).SetUnit(Field(item, "Name"))
+                Next
+            Next
         End Sub
 
         ''' <summary>The write checks, run before each write to the device; a refused write has said why.</summary>

@@ -78,6 +78,11 @@ Namespace Global.MIDETRA.DTM.PrivateFunctions
             m_DefaultValue = a_DefaultValue
         End Sub
 
+        ''' <summary>Set by the DTM for a unit that follows a unit parameter.</summary>
+        Public Sub SetUnit(ByVal a_Unit As String)
+            m_Unit = a_Unit
+        End Sub
+
         ''' <summary>Copies what a function may change from another argument (one a panel put in its place).</summary>
         Public Sub CopyFrom(ByVal a_Other As IFunctionArgument)
             m_Value = a_Other.Value
