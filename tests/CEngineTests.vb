@@ -103,13 +103,14 @@ Public Class CEngineTests
     Public Sub RangesDefaultsAndOptionLists()
         Using frame As CFrame = CDtmStartTests.StartOnline(m_Device)
             Assert.Equal("0.3..12.5", frame.Dtm.Parameter("BLOCK_DISTANCE").Range)
+            Assert.Equal("0.3", frame.Dtm.Parameter("BLOCK_DISTANCE").DefaultValue)
             Assert.Equal("1..5", frame.Dtm.Parameter("OUTPUT_FUNCTION").Range)
             ' below the antenna extension the block distance is set to it, with a warning
             Using driver As New CUserDriver()
                 frame.Dtm.Parameter("BLOCK_DISTANCE").Value = "0.05"
                 frame.Dtm.RunCalls("Change", "BLOCK_DISTANCE")
                 Assert.Equal(0.1, frame.Dtm.Parameter("BLOCK_DISTANCE").DoubleValue)
-                Assert.Single(driver.Messages)
+                Assert.Contains("antenna extension", driver.Messages.Single())
             End Using
         End Using
         m_Device.Value("DEVICE_ID") = "RLT-45D00WHG-4711"
@@ -120,12 +121,20 @@ Public Class CEngineTests
 
     <Fact>
     Public Sub UnitSynchronisationAndUtilities()
+        m_Device.Value("LENGTH_UNIT") = "44"
+        m_Device.Value("TANK_HEIGHT") = "41"
         Using frame As CFrame = CDtmStartTests.StartOnline(m_Device)
             Assert.Equal("1D  1H  1'  1'' ", frame.Dtm.Parameter("OPERATING_TIME_TEXT").Value)
             Assert.Equal("7", frame.Dtm.Parameter("NAMUR_STATUS").Value)
+            ' the window shows them beside the device's identification
+            Dim lines As Control = frame.DtmGUI.IdentificationArea.Controls(0).Controls(0).Controls(0)
+            Assert.Equal("HART, NAMUR status 7", lines.Controls(1).Controls(0).Text)
+            Assert.Equal("Operating time 1D  1H  1'  1'' ", lines.Controls(0).Controls(0).Text)
+            ' the device's lengths are in feet, and a change converts from feet
+            Assert.Equal("ft", frame.Dtm.Parameter("TANK_HEIGHT").Unit)
             frame.Dtm.Parameter("LENGTH_UNIT").Value = "49"
             frame.Dtm.RunCalls("Change", "LENGTH_UNIT")
-            Assert.Equal(12500, frame.Dtm.Parameter("TANK_HEIGHT").DoubleValue, 3)
+            Assert.Equal(12496.8, frame.Dtm.Parameter("TANK_HEIGHT").DoubleValue, 3)
         End Using
     End Sub
 
