@@ -7,6 +7,8 @@ Imports Frame
 ''' <summary>The conversion (linearisation) table, its setup wizard and its editor, driven as a user would.</summary>
 Public Class CConversionTableTests
 
+    Private m_Device As New HartDevice.CHartDevice()
+
     ''' <summary>The shown pick list that offers a text (a unit parameter of the wizard).</summary>
     Private Shared Function Combo(ByVal a_Panel As Control, ByVal a_Item As String, Optional ByVal a_NotItem As String = "-") As ComboBox
         For Each ctrl As Control In a_Panel.Controls.Find("ComboBox1", True)
@@ -60,6 +62,7 @@ Public Class CConversionTableTests
             CUserDriver.Find(Of Button)(panel, "TankShapeSelectorBack").PerformClick()
             CUserDriver.Find(Of Button)(panel, "TankShapeSelectorNext").PerformClick()
             Assert.Equal(3, shape.SelectedIndex)
+            Assert.True(CUserDriver.Prm(panel, "Cylinder length").Visible)
             Dim picture As PictureBox = CUserDriver.Find(Of PictureBox)(panel, "PictureBox1")
             Assert.True(picture.Visible AndAlso picture.Image IsNot Nothing)
             ' a vertical cylinder, 2 m high and 2 m wide: 30 points up to 2 pi m³
@@ -100,7 +103,7 @@ Public Class CConversionTableTests
     <Fact>
     Public Sub TableEditorEditsImportsAndStoresTheTable()
         Dim csv As String = Path.Combine(Path.GetTempPath(), "table_import.csv")
-        Using frame As CFrame = CDtmStartTests.StartFrame(), driver As New CUserDriver()
+        Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
             frame.Dtm.Parameter("CONV_TABLE_SIZE").Value = "3"
             For i As Integer = 1 To 3
                 frame.Dtm.Parameter("CONV_LEVEL_" & i).Value = CStr(i)
@@ -131,7 +134,7 @@ Public Class CConversionTableTests
             Assert.Equal(1.5, Cell(grid, 1, 1))
             driver.Answer(DialogResult.No)
             Assert.False(frame.Dtm.ClosePanel())
-            Assert.Equal("The conversion table has not been stored.", driver.Messages.Last())
+            Assert.Equal("The conversion table has not been stored. Close it anyway?", driver.Messages.Last())
             accept.PerformClick()
             Assert.Equal("3", frame.Dtm.Parameter("CONV_TABLE_SIZE").Value)
             ' import: the first line is skipped, rows up to the first one that is not monotonic
@@ -142,6 +145,14 @@ Public Class CConversionTableTests
             Assert.Null(grid(4, 2))
             accept.PerformClick()
             Assert.Equal(250, frame.Dtm.Parameter("CONV_VOLUME_3").DoubleValue)
+            ' a table of 30 points: the 29th volume is its own, the output function stays; the table goes to the device
+            File.WriteAllLines(csv, New String() {"Level;Volume"}.Concat(Enumerable.Range(1, 30).Select(Function(i) i & ";" & 10 * i)).ToArray())
+            driver.AnswerFile(csv)
+            CUserDriver.Find(Of Button)(panel, "ButtonImport").PerformClick()
+            accept.PerformClick()
+            Assert.Equal(New String() {"290", "1"}, New String() {frame.Dtm.Parameter("CONV_VOLUME_29").Value, frame.Dtm.Parameter("OUTPUT_FUNCTION").Value})
+            frame.Dtm.WriteToDevice()
+            CUserDriver.PumpUntil(Function() m_Device.Value("CONV_TABLE_SIZE") = "30" AndAlso m_Device.Value("CONV_VOLUME_29") = "290")
             ' deleting the table of a volume output warns and sets the output function to level
             frame.Dtm.Parameter("OUTPUT_FUNCTION").Value = "3"
             CUserDriver.Find(Of Button)(panel, "btn_DeleteTable").PerformClick()
