@@ -43,6 +43,7 @@ Public Class CDiagnosisAccessTests
             Dim tree As TreeView = CUserDriver.Find(Of TreeView)(frame, "tvw_ActiveDiagnosisValues")
             CUserDriver.PumpUntil(Function() tree.Nodes.Count = 2)
             Assert.Equal(New String() {"Failure", "Maintenance required"}, {tree.Nodes(0).Text, tree.Nodes(1).Text})
+            Assert.Equal("Status read from the device. Active statuses: 2", CUserDriver.Find(Of Label)(frame, "lbl_StatusUpdated").Text)
             Assert.Equal(New Integer() {2, 2, 0}, {tree.Nodes(0).ImageIndex, tree.Nodes(0).Nodes(0).ImageIndex, tree.Nodes(1).Nodes(0).ImageIndex})
             Assert.Equal(3, tree.ImageList.Images.Count)
             tree.SelectedNode = tree.Nodes(0).Nodes(0)
@@ -96,6 +97,7 @@ Public Class CDiagnosisAccessTests
             Assert.False(m_Device.PasswordActive)
             ChangePassword(frame, "000000", "231102", "231102")
             CUserDriver.PumpUntil(Function() driver.Messages.Contains(CUserDriver.Translated(frame, "msg_NewPasswordAccepted")))
+            Assert.Contains("The new passwords match. The new password is sent to the device.", driver.Messages)
             Assert.True(m_Device.PasswordActive)
             ' a wrong old code is refused by the device
             ChangePassword(frame, "333333", "120033", "120033")

@@ -68,6 +68,8 @@ Public Class CEmptySpectrumTests
     <Fact>
     Public Sub SetupRecordsTheSpectrumOfTheEmptyVessel()
         Using frame As CFrame = StartPanel("EmptySpectrumSetup"), driver As New CUserDriver()
+            ' the store command is not read with the device's values
+            Assert.Equal("1", frame.Dtm.Parameter("ES_STORE").Value)
             Dim old As String = m_Device.Value("EMPTY_SPECTRUM")
             m_Device.Value("LEVEL") = "0.4"
             driver.Answer(DialogResult.Yes)
