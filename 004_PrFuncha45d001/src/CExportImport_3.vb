@@ -4,8 +4,10 @@ Imports System.Reflection
 ''' Exports the DTM's configuration, conversion table and empty spectrum into a records file
 ''' (CRecordsFile.ExportData) and imports them back from such a file. The arguments follow the
 ''' records file layout: 0-3 file header, 4-45 configuration (CRecordsDataBlock.eCfgData), 46-108
-''' conversion (points, level unit, volume unit, 30 levels, 30 volumes), 137 empty spectrum. The import
-' leaves read-only arguments (the DTM's constants) as they are.
+''' conversion (points, level unit, volume unit, 30 levels, 30 volumes), 137 empty spectrum, 138 and 139
+' the units the lengths and the levels are in. The import takes the file's values as they are (138 and
+' 139 get the file's units, so they are not converted again) and leaves read-only arguments (the DTM's
+' constants) as they are.
 ''' </summary>
 <CLSCompliant(False)> _
 Public Class CExportImport_3
@@ -16,6 +18,7 @@ Public Class CExportImport_3
     Private Const CONVERSION_PRMS_OFFSET As Integer = 46
     Private Const MAXI_POINTS As Integer = 30
     Private Const ES_STRING As Integer = 137
+    Private Const UNITS_OLD As Integer = 138
 
     Friend WithEvents btn_Export As New Button()
     Friend WithEvents btn_Import As New Button()
@@ -70,9 +73,11 @@ Public Class CExportImport_3
                 Dim arg As IKS.DTM.PrivateFunctions.IFunctionArgument = FunctionArguments(CFG_PRMS_OFFSET + CInt([Enum].Parse(GetType(CRecordsDataBlock.eCfgData), name)))
                 If (arg.TreeItemFlags And CType(IKS.DTM.PrivateFunctions.FTreeItemFlags.ReadOnly, IKS.DTM.PrivateFunctions.TTreeItemFlags)) = 0 Then arg.Value = Convert.ToString(value, Globalization.CultureInfo.InvariantCulture).Trim()
             Next
+            FunctionArguments(UNITS_OLD).Value = FunctionArguments(CFG_PRMS_OFFSET + CRecordsDataBlock.eCfgData.LengthUnit).Value
             Dim conv As CDeviceTrendStructures.SConversion = file.Conversion()
             FunctionArguments(CONVERSION_PRMS_OFFSET).Value = conv.PointsNum.ToString()
             FunctionArguments(CONVERSION_PRMS_OFFSET + 1).Value = conv.LengthUnit.ToString()
+            FunctionArguments(UNITS_OLD + 1).Value = conv.LengthUnit.ToString()
             FunctionArguments(CONVERSION_PRMS_OFFSET + 2).Value = conv.VolumeUnit.ToString()
             For i As Integer = 0 To conv.PointsNum - 1
                 FunctionArguments(CONVERSION_PRMS_OFFSET + 3 + i).Value = conv.Level(i).ToString(Globalization.CultureInfo.InvariantCulture)
