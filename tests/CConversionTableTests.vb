@@ -146,13 +146,15 @@ Public Class CConversionTableTests
             accept.PerformClick()
             Assert.Equal(250, frame.Dtm.Parameter("CONV_VOLUME_3").DoubleValue)
             ' a table of 30 points: the 29th volume is its own, the output function stays; the table goes to the device
-            File.WriteAllLines(csv, New String() {"Level;Volume"}.Concat(Enumerable.Range(1, 30).Select(Function(i) i & ";" & 10 * i)).ToArray())
-            driver.AnswerFile(csv)
+            Dim csv30 As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".csv")
+            File.WriteAllLines(csv30, New String() {"Level;Volume"}.Concat(Enumerable.Range(1, 30).Select(Function(i) i & ";" & 10 * i)).ToArray())
+            driver.AnswerFile(csv30)
             CUserDriver.Find(Of Button)(panel, "ButtonImport").PerformClick()
             accept.PerformClick()
             Assert.Equal(New String() {"290", "1"}, New String() {frame.Dtm.Parameter("CONV_VOLUME_29").Value, frame.Dtm.Parameter("OUTPUT_FUNCTION").Value})
             frame.Dtm.WriteToDevice()
             CUserDriver.PumpUntil(Function() m_Device.Value("CONV_TABLE_SIZE") = "30" AndAlso m_Device.Value("CONV_VOLUME_29") = "290")
+            File.Delete(csv30)
             ' deleting the table of a volume output warns and sets the output function to level
             frame.Dtm.Parameter("OUTPUT_FUNCTION").Value = "3"
             CUserDriver.Find(Of Button)(panel, "btn_DeleteTable").PerformClick()
