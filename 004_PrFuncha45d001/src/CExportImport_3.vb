@@ -5,9 +5,9 @@ Imports System.Reflection
 ''' (CRecordsFile.ExportData) and imports them back from such a file. The arguments follow the
 ''' records file layout: 0-3 file header, 4-45 configuration (CRecordsDataBlock.eCfgData), 46-108
 ''' conversion (points, level unit, volume unit, 30 levels, 30 volumes), 137 empty spectrum, 138 and 139
-' the units the lengths and the levels are in. The import takes the file's values as they are (138 and
-' 139 get the file's units, so they are not converted again) and leaves read-only arguments (the DTM's
-' constants) as they are.
+''' the units the lengths and the levels are in. The import takes the file's values as they are (138 and
+''' 139 get the file's units, so they are not converted again) and leaves read-only arguments (the DTM's
+''' constants) as they are.
 ''' </summary>
 <CLSCompliant(False)> _
 Public Class CExportImport_3
@@ -84,7 +84,7 @@ Public Class CExportImport_3
                 FunctionArguments(CONVERSION_PRMS_OFFSET + 3 + MAXI_POINTS + i).Value = conv.Volume(i).ToString(Globalization.CultureInfo.InvariantCulture)
             Next
             ' The block keeps the spectrum from its 5th byte on; the total size goes in front again,
-            ' and the source and type of the DTM's spectrum (none: 0, and absolute, 2 bytes per point).
+            ' with the source and type of the DTM's spectrum (without one 0 and 0: absolute, 2 bytes per point).
             Dim block() As Byte = Nothing
             If file.EmptySpectrum(block) Then
                 Dim data As Integer = block.Length - 16
