@@ -132,6 +132,7 @@ Public Class CEngineTests
             Assert.Equal("Operating time 1D  1H  1'  1'' ", lines.Controls(0).Controls(0).Text)
             ' the device's lengths are in feet, and a change converts from feet
             Assert.Equal("ft", frame.Dtm.Parameter("TANK_HEIGHT").Unit)
+            Assert.Equal(0.3 / 0.3048, Double.Parse(frame.Dtm.Parameter("BLOCK_DISTANCE").DefaultValue, Globalization.CultureInfo.InvariantCulture), 9)
             frame.Dtm.Parameter("LENGTH_UNIT").Value = "49"
             frame.Dtm.RunCalls("Change", "LENGTH_UNIT")
             Assert.Equal(12496.8, frame.Dtm.Parameter("TANK_HEIGHT").DoubleValue, 3)
