@@ -141,6 +141,7 @@ Public Class CTrendTests
                     Case "CCurrentOutputTrend" : Assert.Equal(last.valCurrent, y(y.Length - 1))
                     Case "CTankOverview", "CTimeSignal" : Assert.Equal(peak(signal), y.Cast(Of Double)().Max())
                     Case "CEmptySpectrum" : Assert.Equal(peak(es), y.Cast(Of Double)().Max())
+                    Case Else : Assert.Fail(name)
                 End Select
                 checkedViews.Add(name)
             Next
