@@ -1,7 +1,8 @@
 ' Stand-in for the HART radar level transmitter behind the frame's HART channel. It answers each
 ' communication item from its own table of values (Device.xml, beside the assembly), with HART
-' response codes: 0 success, 7 a write in write protect mode, 64 an item it does not know, and no
-' answer at all while it is disconnected. What the panels drive beyond plain reads and writes is
+' response codes: 0 success, 7 a write in write protect mode, 23 a reset (DEVICE_RESET written: the
+' table goes back to Device.xml's values), 64 an item it does not know, and no answer at all while it
+' is disconnected. What the panels drive beyond plain reads and writes is
 ' added by the partial files beside this one, each registering the items it handles.
 Imports System.Globalization
 Imports System.IO
@@ -17,6 +18,7 @@ Namespace Global.HartDevice
 
         Public Const RC_SUCCESS As Byte = 0
         Public Const RC_WRITE_PROTECTED As Byte = 7
+        Public Const RC_NO_COMMAND_SPECIFIC_ERROR As Byte = 23
         Public Const RC_NOT_IMPLEMENTED As Byte = 64
 
         ''' <summary>Answers an item instead of the table: a_WriteValue is Nothing for a read.</summary>
@@ -34,16 +36,29 @@ Namespace Global.HartDevice
 #Region "Constructor"
 
         Public Sub New()
-            Dim doc As New XmlDocument()
-            doc.Load(Path.Combine(Path.GetDirectoryName(New Uri(GetType(CHartDevice).Assembly.CodeBase).LocalPath), "Device.xml"))
-            For Each node As XmlNode In doc.DocumentElement.SelectNodes("Item")
-                m_Values(node.Attributes("Id").Value) = node.InnerText
-            Next
+            LoadTable()
+            Register("DEVICE_RESET", AddressOf Reset)
             RegisterCurrentOutput()
             RegisterDiagnosis()
             RegisterAccess()
             RegisterBlockTransfer()
         End Sub
+
+        Private Sub LoadTable()
+            Dim doc As New XmlDocument()
+            doc.Load(Path.Combine(Path.GetDirectoryName(New Uri(GetType(CHartDevice).Assembly.CodeBase).LocalPath), "Device.xml"))
+            For Each node As XmlNode In doc.DocumentElement.SelectNodes("Item")
+                m_Values(node.Attributes("Id").Value) = node.InnerText
+            Next
+        End Sub
+
+        ''' <summary>A write resets the device's table; the answer says no more than that.</summary>
+        Private Function Reset(ByVal a_WriteValue As String, ByRef a_Value As String) As Byte
+            a_Value = "0"
+            If a_WriteValue Is Nothing Then Return RC_SUCCESS
+            LoadTable()
+            Return RC_NO_COMMAND_SPECIFIC_ERROR
+        End Function
 
         Partial Private Sub RegisterCurrentOutput()
         End Sub

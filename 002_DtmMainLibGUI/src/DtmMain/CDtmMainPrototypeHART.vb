@@ -23,6 +23,7 @@ Namespace Global.DtmMainLib.DtmMain
         Public Const CALL_TREE As String = "Tree"
         Public Const CALL_BEFORE_WRITE As String = "BeforeWrite"
         Public Const CALL_AFTER_READ As String = "AfterRead"
+        Public Const CALL_AFTER_WRITE As String = "AfterWrite"
         Public Const CALL_CHANGE As String = "Change"
         Public Const CALL_RANGE As String = "Range"
         Public Const CALL_DEFAULT As String = "Default"
@@ -236,7 +237,7 @@ Namespace Global.DtmMainLib.DtmMain
         Public Function RunCalls(ByVal a_Call As String, Optional ByVal a_Trigger As String = "") As Boolean
             Dim result As Boolean = True
             For Each fct As DataRow In m_DataModel.Tables("Function").Rows
-                If Field(fct, "Call") <> a_Call OrElse (a_Trigger <> "" AndAlso Field(fct, "Trigger") <> a_Trigger) Then Continue For
+                If Field(fct, "Call") <> a_Call OrElse Field(fct, "Trigger") <> a_Trigger Then Continue For
                 Dim answer As Object = CallFunction(fct, Arguments(fct))
                 If TypeOf answer Is Boolean Then
                     result = result And CBool(answer)
@@ -264,6 +265,9 @@ Namespace Global.DtmMainLib.DtmMain
         Private Function CheckWrite(ByVal a_Items() As String) As Boolean
             m_Env.SetCurrentAction(TCurrentAction.Write_Device)
             Dim allowed As Boolean = RunCalls(CALL_BEFORE_WRITE)
+            For Each prm As CFunctionArgument In m_Parameters.Values
+                If allowed AndAlso Array.IndexOf(a_Items, prm.DeviceItem) >= 0 Then allowed = RunCalls(CALL_BEFORE_WRITE, prm.Id)
+            Next
             m_Env.SetCurrentAction(TCurrentAction.None)
             If Not allowed Then m_PendingWrites.ExceptWith(a_Items)
             Return allowed
@@ -309,6 +313,7 @@ Namespace Global.DtmMainLib.DtmMain
                     prm.ErrorMessage = a_args.ResponseCodeText
                     m_FailedItems.Add(prm.Name & ": " & a_args.ResponseCodeText)
                 End If
+                If m_PendingWrites.Contains(a_args.Item) Then RunCalls(CALL_AFTER_WRITE, prm.Id)
             Next
             If Not own Then Return
             Dim readDone As Boolean = m_PendingReads.Remove(a_args.Item) AndAlso m_PendingReads.Count = 0
@@ -400,7 +405,7 @@ Namespace Global.DtmMainLib.DtmMain
         Public Sub OpenFunction(ByVal a_Id As String)
             Dim fct As DataRow = FindFunction(a_Id)
             If Not ClosePanel() OrElse fct Is Nothing OrElse Field(fct, "Class") = "" OrElse (NodeFlags(fct) And TTreeItemFlags.TIF_ENABLED) = 0 Then Return
-            RunCalls(CALL_OPEN, a_Id)
+            If Not RunCalls(CALL_OPEN, a_Id) Then Return
             m_PanelArgs = Arguments(fct)
             m_PanelValues = Array.ConvertAll(m_PanelArgs, Function(a) a.Value)
             m_Panel = TryCast(CallFunction(fct, m_PanelArgs), IExternGUIControl)

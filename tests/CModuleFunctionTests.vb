@@ -1,0 +1,40 @@
+Imports MIDETRA.DTM.PrivateFunctions
+Imports HartDevice
+Imports Frame
+
+''' <summary>The data model's module functions at their moments: write checks, tree rules, ranges and value changes, utilities.</summary>
+Public Class CModuleFunctionTests
+
+    Private m_Device As New CHartDevice()
+
+    ''' <summary>Sets a parameter as a panel would have changed it, and writes the changes to the device.</summary>
+    Private Shared Sub Write(ByVal a_Frame As CFrame, ByVal a_Id As String, ByVal a_Value As String)
+        a_Frame.Dtm.Parameter(a_Id).Value = a_Value
+        a_Frame.Dtm.Parameter(a_Id).ParameterFlags = TParameterFlags.Modified
+        a_Frame.Dtm.WriteToDevice()
+    End Sub
+
+    <Fact>
+    Public Sub ResetIsAskedForAndAsksForACompleteReadAndLogInLiftsTheWriteProtection()
+        Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
+            m_Device.Value("TAG") = "CHANGED"
+            Write(frame, "DEVICE_RESET", "1")
+            CUserDriver.PumpUntil(Function() driver.Messages.Count >= 4)
+            Assert.Equal("Reset the device to its factory settings?", driver.Messages(0))
+            Assert.Equal("Are you sure?", driver.Messages(1))
+            Assert.Equal("The device was reset. Please read the complete device.", driver.Messages(2))
+            Assert.Equal("TANK-7", m_Device.Value("TAG"))
+            ' the log-in writes past the write protection and the parameter tree's protection while it is open
+            Dim tree As CFunctionArgument = frame.Dtm.Parameter("TI_PARAMETERS")
+            Dim protectedTree As TTreeItemFlags = TTreeItemFlags.TIF_ENABLED Or TTreeItemFlags.Param_flags_write_protected
+            tree.TreeItemFlags = protectedTree
+            frame.Dtm.OpenFunction("LogInOut")
+            Assert.Equal("1", frame.Dtm.Parameter("WP_EXCEPTIONS").Value)
+            Assert.Equal(TTreeItemFlags.TIF_ENABLED, tree.TreeItemFlags)
+            Assert.True(frame.Dtm.ClosePanel())
+            Assert.Equal("0", frame.Dtm.Parameter("WP_EXCEPTIONS").Value)
+            Assert.Equal(protectedTree, tree.TreeItemFlags)
+        End Using
+    End Sub
+
+End Class
