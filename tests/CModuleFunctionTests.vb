@@ -37,4 +37,25 @@ Public Class CModuleFunctionTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub InterfacePipeAndProductDielectricItemsFollowTheDevice()
+        m_Device.Value("LOCAL_INTERFACE") = "0"
+        m_Device.Value("APPLICATION_MODE") = "0"
+        m_Device.Value("DIELECTRIC_CALCULATED") = "0"
+        Using frame As CFrame = CDtmStartTests.StartOnline(m_Device)
+            Dim enabled As Func(Of String, Boolean) = Function(id) (frame.Dtm.Parameter(id).TreeItemFlags And TTreeItemFlags.TIF_ENABLED) <> 0
+            Dim shown As Func(Of String, Boolean) = Function(id) frame.DtmGUI.NavigationArea.TreeView.Nodes.Find(id, True)(0).ForeColor <> SystemColors.GrayText
+            Assert.False(enabled("TI_LOCAL_SERVICE"))
+            Assert.False(enabled("TI_PRODUCT_CONFIG"))
+            Assert.False(shown("DielectricDisplay"))
+            m_Device.Value("LOCAL_INTERFACE") = "1"
+            m_Device.Value("APPLICATION_MODE") = "2"
+            m_Device.Value("DIELECTRIC_CALCULATED") = "1"
+            frame.Dtm.ReadFromDevice()
+            CUserDriver.PumpUntil(Function() shown("DielectricDisplay"))
+            Assert.True(enabled("TI_LOCAL_SERVICE"))
+            Assert.True(enabled("TI_PRODUCT_CONFIG"))
+        End Using
+    End Sub
+
 End Class
