@@ -14,6 +14,11 @@ Public Class CModuleFunctionTests
         a_Frame.Dtm.WriteToDevice()
     End Sub
 
+    Private Shared Sub Change(ByVal a_Frame As CFrame, ByVal a_Id As String, ByVal a_Value As String)
+        a_Frame.Dtm.Parameter(a_Id).Value = a_Value
+        a_Frame.Dtm.RunCalls("Change", a_Id)
+    End Sub
+
     <Fact>
     Public Sub ResetIsAskedForAndAsksForACompleteReadAndLogInLiftsTheWriteProtection()
         Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
@@ -55,6 +60,24 @@ Public Class CModuleFunctionTests
             CUserDriver.PumpUntil(Function() shown("DielectricDisplay"))
             Assert.True(enabled("TI_LOCAL_SERVICE"))
             Assert.True(enabled("TI_PRODUCT_CONFIG"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AntennaAndFrequencyRangesSpectrumTypeAndTableSize()
+        Using frame As CFrame = CDtmStartTests.StartOnline(m_Device)
+            Assert.Equal("0..0.5", frame.Dtm.Parameter("ANTENNA_EXTENSION").Range)
+            Assert.Equal("8.525..9.9", frame.Dtm.Parameter("FREQUENCY_MIN").Range)
+            Assert.Equal("9.1..10.475", frame.Dtm.Parameter("FREQUENCY_MAX").Range)
+            Change(frame, "SPECTRUM_TYPE_BASE", "1")
+            Assert.Equal("1", frame.Dtm.Parameter("SPECTRUM_TYPE").Value)
+            Change(frame, "SPECTRUM_TYPE_OPTION", "2")
+            Assert.Equal("3", frame.Dtm.Parameter("SPECTRUM_TYPE").Value)
+            ' a conversion table is written with two points at least
+            frame.Dtm.Parameter("CONV_TABLE_SIZE").Value = "1"
+            Assert.False(frame.Dtm.RunCalls("BeforeWrite", "CONV_TABLE_SIZE"))
+            frame.Dtm.Parameter("CONV_TABLE_SIZE").Value = "3"
+            Assert.True(frame.Dtm.RunCalls("BeforeWrite", "CONV_TABLE_SIZE"))
         End Using
     End Sub
 
