@@ -81,4 +81,43 @@ Public Class CModuleFunctionTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ConfirmationConnectionCheckAndUnitConversions()
+        Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
+            ' "No" to the second question: no reset
+            m_Device.Value("TAG") = "CHANGED"
+            driver.Answer(DialogResult.Yes)
+            driver.Answer(DialogResult.No)
+            Write(frame, "DEVICE_RESET", "1")
+            CUserDriver.PumpUntil(Function() driver.Messages.Count >= 2)
+            CUserDriver.Pump(200)
+            Assert.Equal("Are you sure?", driver.Messages(1))
+            Assert.Equal("CHANGED", m_Device.Value("TAG"))
+            ' offline the empty spectrum setup says why it does not open
+            frame.SetOnline(False)
+            driver.Messages.Clear()
+            frame.Dtm.OpenFunction("ExportImport")
+            frame.Dtm.OpenFunction("EmptySpectrumSetup")
+            Assert.Equal(New String() {"The device is not connected."}, driver.Messages.ToArray())
+            Assert.Null(frame.Dtm.OpenPanel)
+            ' the length unit of an import leaves its tank height and block distance as they came, and converts the rest
+            Change(frame, "LENGTH_UNIT", "49")
+            Assert.Equal(12.5, frame.Dtm.Parameter("TANK_HEIGHT").DoubleValue)
+            Assert.Equal(0.5, frame.Dtm.Parameter("BLOCK_DISTANCE").DoubleValue)
+            Assert.Equal(100, frame.Dtm.Parameter("ANTENNA_EXTENSION").DoubleValue, 6)
+            Assert.Equal(12500, frame.Dtm.Parameter("SCALE_MAX").DoubleValue, 6)
+            Assert.Equal(8000, frame.Dtm.Parameter("THRESHOLD_2").DoubleValue, 6)
+            Assert.Equal("0", frame.Dtm.Parameter("UNIT_EXCLUSION").Value)
+            ' the conversion unit: the table always, the volume scale only with a volume output
+            frame.Dtm.Parameter("CONV_VOLUME_1").Value = "2"
+            Change(frame, "CONV_VOLUME_UNIT", "41")
+            Assert.Equal(2000, frame.Dtm.Parameter("CONV_VOLUME_1").DoubleValue, 6)
+            Assert.Equal(100, frame.Dtm.Parameter("SCALE_MAX_VOL").DoubleValue, 6)
+            frame.Dtm.Parameter("OUTPUT_FUNCTION").Value = "3"
+            Change(frame, "CONV_VOLUME_UNIT", "43")
+            Assert.Equal(2, frame.Dtm.Parameter("CONV_VOLUME_1").DoubleValue, 6)
+            Assert.Equal(0.1, frame.Dtm.Parameter("SCALE_MAX_VOL").DoubleValue, 6)
+        End Using
+    End Sub
+
 End Class
