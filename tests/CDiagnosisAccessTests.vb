@@ -123,13 +123,8 @@ Public Class CDiagnosisAccessTests
             EnterCode(frame, "txtEnterPassword", "333333")
             CUserDriver.PumpUntil(Function() driver.Messages.Contains(CUserDriver.Translated(frame, "msg_IncorrectPassword")))
             Assert.Equal("0", m_Device.Value("DEVICE_ACCESS_LEVEL"))
-            Dim tree As TreeView = frame.DtmGUI.NavigationArea.TreeView
-            For Each id As String In New String() {"EmptySpectrum", "EmptySpectrumSetup", "CurrentCalibration", "CalibrationPoint4", "CalibrationPoint20"}
-                Assert.Equal(SystemColors.GrayText, tree.Nodes.Find(id, True)(0).ForeColor)
-            Next
-            Assert.Empty(tree.Nodes.Find("ChangePassword", True))
-            frame.Dtm.OpenFunction("CurrentCalibration")
-            Assert.Null(frame.Dtm.OpenPanel)
+            CUserDriver.AssertClosed(frame, "EmptySpectrum", "EmptySpectrumSetup", "CurrentCalibration", "CalibrationPoint4", "CalibrationPoint20")
+            Assert.Empty(frame.DtmGUI.NavigationArea.TreeView.Nodes.Find("ChangePassword", True))
         End Using
     End Sub
 

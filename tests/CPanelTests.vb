@@ -105,11 +105,7 @@ Public Class CPanelTests
             Assert.Equal(CUserDriver.Translated(frame, "msg_InvServicePwd"), driver.Messages(0))
             Assert.Equal("0", frame.Dtm.Parameter("SERVICE_UNLOCKED").Value)
             ' the functions behind it stay closed
-            For Each id As String In New String() {"CurrentSimulation", "HartCurrentSimulation", "ExportImport"}
-                Assert.Equal(SystemColors.GrayText, frame.DtmGUI.NavigationArea.TreeView.Nodes.Find(id, True)(0).ForeColor)
-            Next
-            frame.Dtm.OpenFunction("ExportImport")
-            Assert.Null(frame.Dtm.OpenPanel)
+            CUserDriver.AssertClosed(frame, "CurrentSimulation", "HartCurrentSimulation", "ExportImport")
         End Using
     End Sub
 

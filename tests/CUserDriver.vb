@@ -70,6 +70,15 @@ Public Class CUserDriver
         a_Frame.Dtm.RunCalls("Tree")
     End Sub
 
+    ''' <summary>Each function is grey in the tree and opens no panel.</summary>
+    Public Shared Sub AssertClosed(ByVal a_Frame As Frame.CFrame, ByVal ParamArray a_Ids() As String)
+        For Each id As String In a_Ids
+            Assert.Equal(SystemColors.GrayText, a_Frame.DtmGUI.NavigationArea.TreeView.Nodes.Find(id, True)(0).ForeColor)
+            a_Frame.Dtm.OpenFunction(id)
+            Assert.Null(a_Frame.Dtm.OpenPanel)
+        Next
+    End Sub
+
     ''' <summary>A control of a panel by its name.</summary>
     Public Shared Function Find(Of T As Control)(ByVal a_Panel As Control, ByVal a_Name As String) As T
         Return CType(a_Panel.Controls.Find(a_Name, True)(0), T)
