@@ -98,11 +98,11 @@ Public Class CModuleFunctionTests
             driver.Messages.Clear()
             CUserDriver.Grant(frame, "SERVICE_UNLOCKED")
             CUserDriver.Grant(frame, "TI_SERVICE_LEVEL")
-            frame.Dtm.OpenFunction("ExportImport")
             frame.Dtm.OpenFunction("EmptySpectrumSetup")
             Assert.Equal(New String() {"The device is not connected."}, driver.Messages.ToArray())
             Assert.Null(frame.Dtm.OpenPanel)
             ' the length unit of an import leaves its tank height and block distance as they came, and converts the rest
+            frame.Dtm.OpenFunction("ExportImport")
             Change(frame, "LENGTH_UNIT", "49")
             Assert.Equal(12.5, frame.Dtm.Parameter("TANK_HEIGHT").DoubleValue)
             Assert.Equal(0.5, frame.Dtm.Parameter("BLOCK_DISTANCE").DoubleValue)

@@ -173,9 +173,11 @@ Public Class CSetupWizardTests
             CUserDriver.PumpUntil(Function() driver.Messages.Count = 2)
             Assert.Equal(CUserDriver.Translated(frame, "msg_WriteProtectModeSupervisor"), driver.Messages(1))
             Assert.Equal("10", m_Device.Value("SCALE_MAX_FLOW"))
-            ' again, and Cancel after the upload: the start values are back and the wizard closes
+            ' again, and Cancel after the upload: the values the upload read are back and the wizard closes
             Assert.True(frame.Dtm.ClosePanel())
             panel = CUserDriver.Open(frame, "CurrentOutputSetup2")
+            m_Device.Value("OUTPUT_FUNCTION") = "2"
+            m_Device.Value("SCALE_MAX_DIST") = "11"
             Press(panel, "Next")
             upload = CUserDriver.Find(Of PrFunc_ha45d001.CProgressBar)(panel, "UploadProgressBar")
             CUserDriver.PumpUntil(Function() upload.Value = 100)
@@ -185,6 +187,8 @@ Public Class CSetupWizardTests
             Assert.Equal("3", frame.Dtm.Parameter("SCALE_MIN").Value)
             Press(panel, "Cancel")
             Assert.Equal("0", frame.Dtm.Parameter("SCALE_MIN").Value)
+            Assert.Equal(New String() {"2", "11"}, New String() {frame.Dtm.Parameter("OUTPUT_FUNCTION").Value, frame.Dtm.Parameter("SCALE_MAX_DIST").Value})
+            Assert.False(frame.Dtm.Parameter("OUTPUT_FUNCTION").ParameterFlags.HasFlag(MIDETRA.DTM.PrivateFunctions.TParameterFlags.Modified))
             Assert.True(frame.Dtm.ClosePanel())
         End Using
     End Sub

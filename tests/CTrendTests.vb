@@ -166,16 +166,21 @@ Public Class CTrendTests
             Dim bytes() As Byte = IO.File.ReadAllBytes(file)
             BitConverter.GetBytes(1.02F).CopyTo(bytes, Text.Encoding.ASCII.GetString(bytes).IndexOf("LT-101") + 78)
             IO.File.WriteAllBytes(file, bytes)
-            ' into a DTM in feet: the file's lengths in metres come as they are
+            ' into a DTM in feet: the file's lengths in metres come as they are, the others are converted once
             Assert.True(frame.Dtm.ClosePanel())
+            Assert.Equal("0", frame.Dtm.Parameter("UNIT_EXCLUSION").Value)
             frame.Dtm.Parameter("LENGTH_UNIT").Value = "44"
             frame.Dtm.Parameter("LENGTH_UNIT_OLD").Value = "44"
+            frame.Dtm.Parameter("LENGTH_SCALE_UNIT").Value = "44"
+            frame.Dtm.Parameter("ANTENNA_EXTENSION").Value = "1"
+            frame.Dtm.Parameter("SCALE_MAX_DIST").Value = "1"
             frame.Dtm.Parameter("TANK_HEIGHT").Value = "3"
             frame.Dtm.Parameter("ES_DATA").Value = es.Substring(0, es.Length - 4) & "0102"
             frame.Dtm.OpenFunction("ExportImport")
             driver.AnswerFile(file)
             CUserDriver.Find(Of Button)(frame, "btn_Import").PerformClick()
             Assert.Equal(New String() {"45", "7.5", "m"}, New String() {frame.Dtm.Parameter("LENGTH_UNIT").Value, frame.Dtm.Parameter("TANK_HEIGHT").Value, frame.Dtm.Parameter("TANK_HEIGHT").Unit})
+            Assert.Equal(New Double() {10, 0.3048, 0.3048}, New Double() {frame.Dtm.Parameter("SCALE_MAX").DoubleValue, frame.Dtm.Parameter("ANTENNA_EXTENSION").DoubleValue, frame.Dtm.Parameter("SCALE_MAX_DIST").DoubleValue})
             ' the file keeps the spectrum from its 5th byte on: the DTM's spectrum keeps its source and type
             Assert.Equal(es, frame.Dtm.Parameter("ES_DATA").Value)
             ' the DTM's constants stay

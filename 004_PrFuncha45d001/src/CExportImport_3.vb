@@ -3,8 +3,9 @@
 ''' (CRecordsFile.ExportData) and imports them back from such a file. The arguments follow the
 ''' records file layout: 0-3 file header, 4-45 configuration (CRecordsDataBlock.eCfgData), 46-108
 ''' conversion (points, level unit, volume unit, 30 levels, 30 volumes), 137 empty spectrum, 138 and 139
-''' the units the lengths and the levels are in. The import takes the file's values as they are (138 and
-''' 139 get the file's units, so they are not converted again) and leaves read-only arguments (the DTM's
+''' the units the lengths and the levels are in. The import takes the file's values as they are (the length
+''' unit goes in first, so that only the lengths the file does not hold are converted; 139 gets the file's
+''' level unit, so the levels are not converted again) and leaves read-only arguments (the DTM's
 ''' constants) as they are.
 ''' </summary>
 <CLSCompliant(False)> _
@@ -66,12 +67,14 @@ Public Class CExportImport_3
                 Inform("msg_ImportFailed", MessageBoxIcon.Exclamation)
                 Return
             End If
+            ' the file's length unit first: the DTM converts its lengths into it once, then the file's lengths replace theirs
+            FunctionArguments(CFG_PRMS_OFFSET + CRecordsDataBlock.eCfgData.LengthUnit).Value = configs(0).LengthUnit.ToString()
+            RaiseUpdateDataEvent()
             For Each name As String In [Enum].GetNames(GetType(CRecordsDataBlock.eCfgData))
                 Dim value As Object = GetType(CDeviceTrendStructures.SConfiguration).GetField(name).GetValue(configs(0))
                 Dim arg As IKS.DTM.PrivateFunctions.IFunctionArgument = FunctionArguments(CFG_PRMS_OFFSET + CInt([Enum].Parse(GetType(CRecordsDataBlock.eCfgData), name)))
                 If (arg.TreeItemFlags And CType(IKS.DTM.PrivateFunctions.FTreeItemFlags.ReadOnly, IKS.DTM.PrivateFunctions.TTreeItemFlags)) = 0 Then arg.Value = Convert.ToString(value, Globalization.CultureInfo.InvariantCulture).Trim()
             Next
-            FunctionArguments(UNITS_OLD).Value = FunctionArguments(CFG_PRMS_OFFSET + CRecordsDataBlock.eCfgData.LengthUnit).Value
             Dim conv As CDeviceTrendStructures.SConversion = file.Conversion()
             FunctionArguments(CONVERSION_PRMS_OFFSET).Value = conv.PointsNum.ToString()
             FunctionArguments(CONVERSION_PRMS_OFFSET + 1).Value = conv.LengthUnit.ToString()

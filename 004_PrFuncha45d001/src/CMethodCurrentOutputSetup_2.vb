@@ -49,6 +49,8 @@ Friend Class CMethodCurrentOutputSetup_2
     ''' </summary>
     Private m_DataFromExternalControlUpdated As Boolean
     Private m_DoNotExecuteSetupAnyMore As Boolean
+    ''' <summary>The arguments' values as the upload read them, which Cancel restores; Nothing before the upload.</summary>
+    Private m_UploadedValues() As String
 
     ''' <summary>
     ''' Row tops for the STATE_RANGE step. The first pair member sits on the upper row, the second
@@ -540,10 +542,10 @@ Friend Class CMethodCurrentOutputSetup_2
                 ' restore all values to the start value
                 Dim s As Integer
                 For s = STATE_OUTPUT_FUNCTION To (m_ActualStateInfo.Length - 2)
-                    ' Every argument is set back to the value its control held when created,
-                    ' before the cancel is reported.
+                    ' Every argument is set back to what the upload read (before it, the value its
+                    ' control held when created), before the cancel is reported.
                     For Each param As CParameter In m_ActualStateInfo(s).Prm
-                        FunctionArguments(param.ArgIndex).Value = param.InitialValue
+                        FunctionArguments(param.ArgIndex).Value = If(m_UploadedValues Is Nothing, param.InitialValue, m_UploadedValues(param.ArgIndex))
                     Next param
                 Next s
                 m_ActualState = STATE_INITIAL
@@ -658,6 +660,7 @@ Friend Class CMethodCurrentOutputSetup_2
         ' Progress is in percent, matching the 0 to 100 range the bar is given in
         ' UploadConfigData.
         UploadProgressBar.Value = a_nProgressPercent
+        If a_nProgressPercent = 100 Then m_UploadedValues = Array.ConvertAll(Of IFunctionArgument, String)(FunctionArguments, Function(a) a.Value)
     End Sub
 
     Public Sub UploadConfigData()
