@@ -149,6 +149,14 @@ Public Class CCurrentOutputTests
             Dim panel As Control = CUserDriver.Open(frame, "CurrentCalibration")
             Dim nextButton As Button = CUserDriver.WizardButton(panel, "Next")
             Dim entry As TextBox = CUserDriver.Find(Of TextBox)(panel, "TextBox1")
+            ' write-protected: the device's refusal is told, and the step bar stays on the first step
+            m_Device.Value("WRITE_PROTECTION") = "1"
+            nextButton.PerformClick()
+            CUserDriver.PumpUntil(Function() driver.Messages.Count = 1 AndAlso panel.Enabled)
+            Assert.EndsWith("In write protect mode", driver.Messages(0))
+            Assert.Equal(0, CType(panel, JALDETO.GUI.CJaldetoAuxGUIMethod).State)
+            m_Device.Value("WRITE_PROTECTION") = "0"
+            driver.Messages.Clear()
             nextButton.PerformClick()
             CUserDriver.PumpUntil(Function() entry.Visible AndAlso panel.Enabled)
             Assert.Equal("4", m_Device.Value("LOOP_CURRENT"))

@@ -80,6 +80,13 @@ Public Class CDiagnosisAccessTests
             Assert.Equal(CStr(CHartDevice.TEST_STEPS - 1), frame.Dtm.Parameter("SELF_TEST_COUNTER").Value)
             Assert.Equal(CDbl(CHartDevice.TEST_STEPS), CType(frame.Dtm.OpenPanel.ExternControl.Controls.Find("ProgBar", True)(0), Object).Value)
             Assert.Equal("2", m_Device.Value("STATUS_FAILURE"))
+            ' the device stops answering once the test runs: the panel says so and can be closed
+            CUserDriver.Find(Of Button)(frame, "btnStartTest").PerformClick()
+            m_Device.Connected = False
+            CUserDriver.PumpUntil(Function() driver.Messages.Count = 1)
+            Assert.EndsWith("No answer from the device", driver.Messages(0))
+            Assert.True(frame.Dtm.ClosePanel())
+            frame.Dtm.OpenFunction("InternalTest")
             ' offline it says so
             frame.SetOnline(False)
             Dim shown As Integer = driver.Messages.Count

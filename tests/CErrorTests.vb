@@ -69,6 +69,16 @@ Public Class CErrorTests
             Click(frame, "btnClearErrors", driver, 3)
             Assert.Equal("The errors were cleared.", driver.Messages(2))
             Assert.Equal(3, m_Device.ErrorRecordCount)
+            ' write-protected, clearing all is refused: by the device, and once read by the DTM, each with its code
+            CType(CUserDriver.Find(Of Control)(frame, "cbxSelector"), ComboBox).SelectedIndex = 0
+            m_Device.Value("WRITE_PROTECTION") = "1"
+            Click(frame, "btnClearErrors", driver, 4)
+            Assert.EndsWith("Response code - 7", driver.Messages(3))
+            frame.Dtm.ReadFromDevice()
+            CUserDriver.PumpUntil(Function() frame.Dtm.Parameter("GLOBAL_READWRITE").Value = "1")
+            Click(frame, "btnClearErrors", driver, 6)
+            Assert.EndsWith("Response code - " & MIDETRA.DTM.PrivateFunctions.CItemEventArgs.RC_REFUSED, driver.Messages(5))
+            Assert.Equal(3, m_Device.ErrorRecordCount)
         End Using
     End Sub
 

@@ -97,6 +97,7 @@ Public Class CPanelTests
     <Fact>
     Public Sub AWrongServicePasswordIsRefused()
         Using frame As CFrame = CDtmStartTests.StartFrame(m_Device), driver As New CUserDriver()
+            CUserDriver.Grant(frame, "SERVICE_UNLOCKED")
             Dim panel As Control = CUserDriver.Open(frame, "ServicePassword")
             Dim entry As TextBox = CUserDriver.Find(Of TextBox)(panel, "tbx_ServicePassword")
             entry.Text = "WRONG"
@@ -104,7 +105,7 @@ Public Class CPanelTests
             CUserDriver.PumpUntil(Function() driver.Messages.Count = 1)
             Assert.Equal(CUserDriver.Translated(frame, "msg_InvServicePwd"), driver.Messages(0))
             Assert.Equal("0", frame.Dtm.Parameter("SERVICE_UNLOCKED").Value)
-            ' the functions behind it stay closed
+            ' the functions behind it close, an earlier unlock withdrawn
             CUserDriver.AssertClosed(frame, "CurrentSimulation", "HartCurrentSimulation", "ExportImport")
         End Using
     End Sub

@@ -110,6 +110,7 @@ Partial Class CCalibrationPoint
         Me.Controls.Add(Me.lblHeader)
         Me.Controls.Add(Me.lblHelp)
         Me.Name = "CCalibrationPoint"
+        Me.ShowErrorDlg = False
         Me.Size = New System.Drawing.Size(576, 312)
         Me.ResumeLayout(False)
 

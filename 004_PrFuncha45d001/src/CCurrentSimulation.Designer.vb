@@ -374,6 +374,7 @@ Partial Public Class CCurrentSimulation
 		Me.Controls.Add(Me.tbxProcessVal)
 		Me.Controls.Add(Me.lblHeader)
 		Me.Name = "CCurrentSimulation"
+		Me.ShowErrorDlg = False
 		Me.Size = New System.Drawing.Size(576, 360)
 		Me.Panel1.ResumeLayout(False)
 		CType(Me.TrackBar1, System.ComponentModel.ISupportInitialize).EndInit()

@@ -193,6 +193,9 @@ Friend Class CInternalTest
                 ' result is still read.
                 If a_args.ResponseCode(0) = 8 Then
                     SetState(eState.ReadTestResult)
+                Else
+                    ' any other failure ends the test, so the panel can close
+                    SetState(eState.NoAction)
                 End If
             Case Else
                 SetState(eState.NoAction)

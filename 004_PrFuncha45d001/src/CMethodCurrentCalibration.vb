@@ -226,6 +226,8 @@ Partial Public Class CMethodCurrentCalibration
         ' State and sub-state are kept. Every Next path resets the sub-state to 0, so pressing
         ' Next repeats the current step from its first transaction.
         Me.Enabled = True
+        ' the step bar goes back to the kept step
+        State = m_ActualState
     End Sub
 
     Protected Overrides Sub StateChanged(ByVal Sender As CJaldetoButton, ByVal a_NewState As Integer)

@@ -76,6 +76,7 @@ Partial Public Class CServicePassword
         Else
             ' A wrong entry writes 0, so a failed attempt also withdraws an earlier unlock.
             FunctionArguments(0).IntValue = 0
+            RaiseUpdateDataEvent()
 
             AppEnvironment.ShowMessage(Translator.GetEntry("msg_InvServicePwd"), _
                                     Translator.GetEntry("cap_InvServicePwd"), _

@@ -4,8 +4,8 @@
 ' event code = on/off bit 15, group bits 4-14, event bits 0-3, temperature in 1/100 degC), oldest
 ' first; a record's time below the one before marks a new power-on. The extra byte of the port's
 ' first request gives the number of newest records (0 = all). Writing the delete selector
-' (ERROR_DELETE, from service access level 2) clears the protocol and the counters (0) or only the
-' records of earlier power-ons (1).
+' (ERROR_DELETE, from service access level 2, not while write-protected) clears the protocol and
+' the counters (0) or only the records of earlier power-ons (1).
 Namespace Global.HartDevice
 
     Partial Public Class CHartDevice
@@ -60,6 +60,7 @@ Namespace Global.HartDevice
         Private Function DeleteErrors(ByVal a_WriteValue As String, ByRef a_Value As String) As Byte
             a_Value = If(a_WriteValue, "0")
             If a_WriteValue Is Nothing Then Return RC_SUCCESS
+            If Value("WRITE_PROTECTION") = "1" Then Return RC_WRITE_PROTECTED
             If CInt(Value("DEVICE_ACCESS_LEVEL")) < 2 Then Return RC_ACCESS_RESTRICTED
             If a_WriteValue = "0" Then
                 m_ErrorRecords.Clear()

@@ -131,6 +131,7 @@ Partial Class CHARTCurrentOutputSimulation2
         Me.Controls.Add(Me.tbr_CurrentValue)
         Me.Controls.Add(Me.ctl_CurrentOutputSettings)
         Me.Name = "CHARTCurrentOutputSimulation2"
+        Me.ShowErrorDlg = False
         Me.Size = New System.Drawing.Size(621, 436)
         CType(Me.tbr_CurrentValue, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)

@@ -40,7 +40,7 @@ Namespace Global.JALDETO.GUI
 
 #Region "Public functions"
 
-        ''' <summary>True (the default): a failed transaction is also shown in a message box, unless the panel handles CommTransactionsFinishedWithError.</summary>
+        ''' <summary>True (the default): a failed transaction is also shown in a message box.</summary>
         Public Property ShowErrorDlg() As Boolean
             Get
                 Return m_ShowErrorDlg
@@ -159,7 +159,7 @@ Namespace Global.JALDETO.GUI
                 RaiseEvent CommTransactionsFinished()
                 Return
             End If
-            If m_ShowErrorDlg AndAlso CommTransactionsFinishedWithErrorEvent Is Nothing AndAlso AppEnvironment IsNot Nothing Then
+            If m_ShowErrorDlg AndAlso AppEnvironment IsNot Nothing Then
                 Translator.AddDictionaryFile("HART_Comm_DB")
                 Dim text As String = If(a_args Is Nothing, Translator.GetEntry("RESP_NoConnection"), a_args.Item & ": " & a_args.ResponseCodeText)
                 AppEnvironment.ShowMessage(text, Translator.GetEntry("RESP_CommError"), MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)

@@ -18,10 +18,14 @@ Namespace Global.MIDETRA.DTM.PrivateFunctions
             {10, "RESP_PortMustBeReset"}, {16, "RESP_AccessRestricted"}, {23, "RESP_NoCmdSpecErr"}, {31, "RESP_WrongPassword"},
             {32, "RESP_DeviceBusy"}, {64, "RESP_CmdNotImplemented"}}
 
+        ''' <summary>The codes of a local error, which has no device status: no answer (taken as a broken connection), a write the DTM refused.</summary>
+        Public Const RC_NO_ANSWER As Byte = 0
+        Public Const RC_REFUSED As Byte = 1
+
         Public Sub New(ByVal a_Item As String, ByVal a_Value As String, ByVal a_ResponseCode As Byte())
             m_Item = a_Item
             m_Value = If(a_Value, "")
-            m_ResponseCode = If(a_ResponseCode, New Byte() {})
+            m_ResponseCode = If(a_ResponseCode, New Byte() {RC_NO_ANSWER})
         End Sub
 
         Public ReadOnly Property Item() As String Implements ICommunicationItemEventArgs.Item
@@ -38,7 +42,7 @@ Namespace Global.MIDETRA.DTM.PrivateFunctions
 
         Public ReadOnly Property ResponseCodeClass() As TResponseCodeClass Implements ICommunicationItemEventArgs.ResponseCodeClass
             Get
-                If m_ResponseCode.Length = 0 Then Return TResponseCodeClass.tiLocalError
+                If m_ResponseCode.Length = 1 Then Return TResponseCodeClass.tiLocalError
                 Select Case m_ResponseCode(0)
                     Case 0 : Return TResponseCodeClass.tiSuccess
                     ' a wrong password (31) answers the write, as the password panel expects, not an error
@@ -52,7 +56,7 @@ Namespace Global.MIDETRA.DTM.PrivateFunctions
             Get
                 Dim translator As New JALDETO.GUI.CJaldetoPrivateGUITranslator()
                 translator.AddDictionaryFile("HART_Comm_DB")
-                If m_ResponseCode.Length = 0 Then Return translator.GetEntry("RESP_NoAnswer")
+                If m_ResponseCode.Length = 1 Then Return translator.GetEntry(If(m_ResponseCode(0) = RC_REFUSED, "RESP_Refused", "RESP_NoAnswer"))
                 Dim key As String = Nothing
                 If s_ResponseKeys.TryGetValue(m_ResponseCode(0), key) Then Return translator.GetEntry(key)
                 Return m_ResponseCode(0).ToString() & " - " & translator.GetEntry("RESP_DeviceError")
@@ -154,7 +158,7 @@ Namespace Global.MIDETRA.DTM.PrivateFunctions
             If Not m_WriteCheck(a_Items) Then
                 ' refused by the DTM's write checks: nothing is sent
                 For Each item As String In a_Items
-                    Post(item, Nothing, Nothing, True)
+                    Post(item, Nothing, New Byte() {CItemEventArgs.RC_REFUSED}, True)
                 Next
                 Return
             End If

@@ -29,7 +29,7 @@ Namespace Global.MIDETRA.DTM.PrivateFunctions
 
     Public Interface ICommunicationItemEventArgs
         ReadOnly Property Item() As String
-        ''' <summary>HART response code (0) and device status (1); empty when the channel gave no answer.</summary>
+        ''' <summary>HART response code (0) and device status (1); a local error (no answer, or refused by the DTM) has its code only.</summary>
         ReadOnly Property ResponseCode() As Byte()
         ReadOnly Property ResponseCodeText() As String
         ReadOnly Property ResponseCodeClass() As TResponseCodeClass
