@@ -65,6 +65,9 @@ Public Class CConversionTableTests
             Assert.True(CUserDriver.Prm(panel, "Cylinder length").Visible)
             Dim picture As PictureBox = CUserDriver.Find(Of PictureBox)(panel, "PictureBox1")
             Assert.True(picture.Visible AndAlso picture.Image IsNot Nothing)
+            ' the frame shows the page whole beside the tree expanded whole
+            frame.DtmGUI.NavigationArea.TreeView.ExpandAll()
+            Assert.False(CType(panel, ScrollableControl).HorizontalScroll.Visible)
             ' a vertical cylinder, 2 m high and 2 m wide: 30 points up to 2 pi m³
             nextButton.PerformClick()
             Assert.Equal(0, Cell(grid, 1, 2))

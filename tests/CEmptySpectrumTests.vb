@@ -38,6 +38,7 @@ Public Class CEmptySpectrumTests
     Public Sub CloseAndCancelDuringATransferThenUploadAndDownload()
         Using frame As CFrame = StartPanel("EmptySpectrum"), driver As New CUserDriver()
             Assert.False(CUserDriver.Find(Of Control)(frame, "btnDownload").Enabled)
+            Assert.All({"btnUpload", "btnDownload", "btnCancel"}, Sub(name) Assert.True(CUserDriver.ShowsText(CUserDriver.Find(Of Control)(frame, name))))
             ' closing during a transfer asks (Cancel keeps the panel); Cancel ends the transfer without a
             ' message and leaves the device's port open, so the next upload must reset it (code 10)
             CType(CUserDriver.Find(Of Control)(frame, "btnUpload"), Button).PerformClick()
@@ -71,6 +72,7 @@ Public Class CEmptySpectrumTests
         Using frame As CFrame = StartPanel("EmptySpectrumSetup"), driver As New CUserDriver()
             ' the store command is not read with the device's values
             Assert.Equal("1", frame.Dtm.Parameter("ES_STORE").Value)
+            Assert.True(CUserDriver.ShowsText(CUserDriver.Find(Of Control)(frame, "btnRecord")))
             Dim old As String = m_Device.Value("EMPTY_SPECTRUM")
             m_Device.Value("LEVEL") = "0.4"
             driver.Answer(DialogResult.Yes)

@@ -104,12 +104,7 @@ Public Class CTrendTests
     Public Sub EachViewOpensFromTheTrendMenuAndShowsAValueOfTheRecordedBlocks()
         m_Device.Value("REFLECTION") = "65"
         Using frame As CFrame = StartTrend(), driver As New CUserDriver()
-            driver.AnswerFile(Path.Combine(m_Dir, "views.dat"))
-            Record(frame, 3)
-            driver.AnswerFile(Path.Combine(m_Dir, "views.dat"))
-            CUserDriver.Find(Of Button)(frame, "btn_LoadFile").PerformClick()
-            ' the views open on the first block and take the others in as the cursor goes to the last
-            CUserDriver.Find(Of Button)(frame, "btn_First").PerformClick()
+            ' the views open before any block, take the blocks in as they come and as the cursor goes to the last
             Dim container As Object = frame.Dtm.OpenPanel
             Dim menu As ContextMenu = CType(container.GetType().GetProperty("ctm_TrendSelection", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(container), ContextMenu)
             For Each entry As MenuItem In menu.MenuItems
@@ -118,6 +113,12 @@ Public Class CTrendTests
                     Assert.False(item.Enabled)
                 Next
             Next
+            CUserDriver.Pump(100)
+            driver.AnswerFile(Path.Combine(m_Dir, "views.dat"))
+            Record(frame, 3)
+            driver.AnswerFile(Path.Combine(m_Dir, "views.dat"))
+            CUserDriver.Find(Of Button)(frame, "btn_LoadFile").PerformClick()
+            CUserDriver.Find(Of Button)(frame, "btn_First").PerformClick()
             CUserDriver.Find(Of Button)(frame, "btn_Last").PerformClick()
             CUserDriver.Pump(300)
             Dim trend As PrFunc_ha45d001.IDeviceTrendContainer = CType(container, PrFunc_ha45d001.IDeviceTrendContainer)
@@ -140,6 +141,8 @@ Public Class CTrendTests
                     Case "CReflectionTrend" : Assert.Equal(last.valReflection, y(y.Length - 1))
                     Case "CCurrentOutputTrend" : Assert.Equal(last.valCurrent, y(y.Length - 1))
                     Case "CTankOverview", "CTimeSignal" : Assert.Equal(peak(signal), y.Cast(Of Double)().Max())
+                        ' the tank beside the spectrum shows the measured distance
+                        If name = "CTankOverview" Then Assert.EndsWith(last.valDistance & " mm", CType(view.Controls.Find("TankDiagram1", True)(0), PrFunc_ha45d001.ExternalControls.TankDiagram).TankPix.ToolTipText)
                     Case "CEmptySpectrum" : Assert.Equal(peak(es), y.Cast(Of Double)().Max())
                     Case Else : Assert.Fail(name)
                 End Select

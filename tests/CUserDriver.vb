@@ -113,6 +113,20 @@ Public Class CUserDriver
         a_Ctrl.GetType().GetMethod("On" & a_Event, BindingFlags.Instance Or BindingFlags.NonPublic, Nothing, New Type() {a_Args.GetType()}, Nothing).Invoke(a_Ctrl, New Object() {a_Args})
     End Sub
 
+    ''' <summary>Whether a control shows its text: drawn with it and without it, its pictures differ.</summary>
+    Public Shared Function ShowsText(ByVal a_Ctrl As Control) As Boolean
+        Dim pictures As New List(Of String)
+        For Each text As String In New String() {a_Ctrl.Text, "", a_Ctrl.Text}
+            a_Ctrl.Text = text
+            Using bmp As New Bitmap(a_Ctrl.Width, a_Ctrl.Height), stream As New IO.MemoryStream()
+                a_Ctrl.DrawToBitmap(bmp, a_Ctrl.ClientRectangle)
+                bmp.Save(stream, Imaging.ImageFormat.Bmp)
+                pictures.Add(Convert.ToBase64String(stream.ToArray()))
+            End Using
+        Next
+        Return pictures(0) <> pictures(1)
+    End Function
+
     ''' <summary>The text of a key of the panels' dictionary.</summary>
     Public Shared Function Translated(ByVal a_Frame As Frame.CFrame, ByVal a_Key As String) As String
         Dim translator As New JALDETO.GUI.CJaldetoPrivateGUITranslator(a_Frame.Dtm.Environment)

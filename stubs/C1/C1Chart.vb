@@ -366,7 +366,6 @@ Namespace Global.C1.Win.C1Chart
         For l_I As Integer = 0 To 1
           If m_Groups(l_I).Visible Then DrawGroup(l_G, m_Groups(l_I))
         Next
-        RaiseEvent DrawDataSeries(Me, New DrawDataSeriesEventArgs)
         l_G.ResetClip()
         l_G.DrawRectangle(SystemPens.ControlDark, l_P.X, l_P.Y, l_P.Width, l_P.Height)
         DrawLabels(l_G)
@@ -478,6 +477,8 @@ Namespace Global.C1.Win.C1Chart
       Dim l_Series As New List(Of ChartDataSeries)
       For Each l_S As ChartDataSeries In a_Grp.ChartData.SeriesList
         l_Series.Add(l_S)
+        ' raised for each series about to be drawn, the series as sender
+        If l_S.Display <> SeriesDisplayEnum.Hide AndAlso l_S.Count > 0 Then RaiseEvent DrawDataSeries(l_S, New DrawDataSeriesEventArgs)
       Next
       If a_Grp.m_Type = 1 Then DrawBars(a_G, a_Grp, l_Series) : Return
       For Each l_S As ChartDataSeries In l_Series

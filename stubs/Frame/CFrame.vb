@@ -59,10 +59,13 @@ Namespace Global.Frame
             If m_Dtm Is Nothing Then Throw New InvalidOperationException("No HART DTM is registered.")
 
             Text = "FDT frame"
+            ' Arial for the DTM's window, before its tree is built: Mono's default font (DejaVu Sans
+            ' 8.25) has a taller line than its Font.Height, so Mono draws no caption on 21 px buttons
+            m_DtmGUI.Font = New Font("Arial", 8.25F)
             m_Dtm.RTContext = New CRTContext(m_Channel)
             m_Dtm.AttachGUI(m_DtmGUI)
-            ' wide enough that the widest panel (the installation setup: picture and wizard buttons) shows beside the tree
-            ClientSize = New Size(1000, m_DtmGUI.Height + 24)
+            ' wide enough that the widest page (the conversion setup's tank shape, 897 px) shows beside the splitter and the tree expanded whole
+            ClientSize = New Size(1200, m_DtmGUI.Height + 24)
             m_DtmGUI.Dock = DockStyle.Fill
             Controls.Add(m_DtmGUI)
             Dim menu As New MenuStrip()
