@@ -57,6 +57,10 @@ Public Class CConversionTableTests
             nextButton.PerformClick()
             Dim shape As ComboBox = CUserDriver.Find(Of ComboBox)(panel, "TankShape")
             Assert.Equal(1, shape.SelectedIndex)
+            ' a field its shape hides is not checked on Next
+            shape.SelectedIndex = 7
+            CUserDriver.Find(Of TextBox)(CUserDriver.Prm(panel, "Cap length"), "TextBox1").Text = "2000"
+            shape.SelectedIndex = 1
             CUserDriver.Find(Of Button)(panel, "TankShapeSelectorNext").PerformClick()
             CUserDriver.Find(Of Button)(panel, "TankShapeSelectorNext").PerformClick()
             CUserDriver.Find(Of Button)(panel, "TankShapeSelectorBack").PerformClick()
@@ -90,13 +94,26 @@ Public Class CConversionTableTests
             Assert.Equal("30", frame.Dtm.Parameter("CONV_TABLE_SIZE").Value)
             Assert.Equal(2 * Math.PI, frame.Dtm.Parameter("CONV_VOLUME_30").DoubleValue, 5)
             Assert.True(frame.Dtm.ClosePanel())
-            ' changing a unit converts the stored table
+            ' changing a unit converts the stored table, and the scale of a volume output
+            frame.Dtm.Parameter("OUTPUT_FUNCTION").Value = "3"
             panel = CUserDriver.Open(frame, "ConversionSetup")
             CUserDriver.WizardButton(panel, "Next").PerformClick()
             Combo(panel, "m³").SelectedItem = "l"
             Assert.Equal(2000 * Math.PI, frame.Dtm.Parameter("CONV_VOLUME_30").DoubleValue, 2)
+            Assert.Equal(New Object() {100000.0, "l"}, New Object() {frame.Dtm.Parameter("SCALE_MAX_VOL").DoubleValue, frame.Dtm.Parameter("SCALE_MAX_VOL").Unit})
+            Combo(panel, "m³").SelectedItem = "bbl"
+            Assert.Equal(39.52, frame.Dtm.Parameter("CONV_VOLUME_30").DoubleValue, 2)
             Combo(panel, "cm", "m³").SelectedItem = "cm"
             Assert.Equal(200, frame.Dtm.Parameter("CONV_LEVEL_30").DoubleValue, 5)
+            ' a 1.5 m tank in mm
+            Combo(panel, "cm", "m³").SelectedItem = "mm"
+            CUserDriver.WizardButton(panel, "Next").PerformClick()
+            CUserDriver.Find(Of TextBox)(CUserDriver.Prm(panel, "Cylinder length"), "TextBox1").Text = "1500"
+            CUserDriver.WizardButton(panel, "Next").PerformClick()
+            Assert.True(CUserDriver.Find(Of C1FlexGrid)(panel, "fgTable").Visible)
+            ' Cancel gives the volume scale back as it was
+            CUserDriver.WizardButton(panel, "Cancel").PerformClick()
+            Assert.Equal(New Object() {100.0, "m³"}, New Object() {frame.Dtm.Parameter("SCALE_MAX_VOL").DoubleValue, frame.Dtm.Parameter("SCALE_MAX_VOL").Unit})
         End Using
     End Sub
 

@@ -150,6 +150,8 @@ Public Class CEngineTests
             Assert.Equal("Operating time 1D  1H  1'  1'' ", lines.Controls(0).Controls(0).Text)
             ' the device's lengths are in feet, and a change converts from feet
             Assert.Equal("ft", frame.Dtm.Parameter("TANK_HEIGHT").Unit)
+            Assert.Equal("0.656167979003..131.233595801", frame.Dtm.Parameter("TANK_HEIGHT").Range)
+            Assert.Equal(New String() {"ft", "ft"}, New String() {frame.Dtm.Parameter("SCALE_MAX").Unit, frame.Dtm.Parameter("THRESHOLD_1").Unit})
             Assert.Equal(0.3 / 0.3048, Double.Parse(frame.Dtm.Parameter("BLOCK_DISTANCE").DefaultValue, Globalization.CultureInfo.InvariantCulture), 9)
             frame.Dtm.Parameter("LENGTH_UNIT").Value = "49"
             frame.Dtm.RunCalls("Change", "LENGTH_UNIT")

@@ -1244,11 +1244,11 @@ Partial Friend Class CMethodConversionSetup
             End If
 
             prevState = m_ActualStateInfo(m_ActualState)
-            ' Next is refused while any parameter of the current state is invalid; Back and Cancel
+            ' Next is refused while any shown parameter of the current state is invalid; Back and Cancel
             ' are not checked.
             If (Btn = "Next") AndAlso (Not prevState.Prm Is Nothing) Then
                 For Each prmChanged In prevState.Prm
-                    If (prmChanged.PrmInvalid) Then
+                    If (prmChanged.PrmInvalid) AndAlso prmChanged.Visible Then
                         Me.AppEnvironment.ShowMessage(Me.Translator.GetEntry("msg_InvalidParameter"), Me.Translator.GetEntry("Ctrl_ConversionSetup"), MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
                         ' Puts the progress bar back on the current step, because the refused move
                         ' had already advanced it.
@@ -2350,7 +2350,7 @@ Partial Friend Class CMethodConversionSetup
                 Case "112"                    ' US Barrel
                     volume = volume * 35.31466672
                 Case "46"                     'Tonne                             'ATTENTION: NOT TESTED
-                    volume = volume * 6.29214162
+                    volume = volume * 6.28981077
                 Case "42"
                     volume = volume * 219.9692483299
                 Case "41"                     ' liter

@@ -260,6 +260,12 @@ Namespace Global.DtmMainLib.DtmMain
                 For Each item As DataRow In m_DataModel.Tables(unit(0)).Rows
                     If Field(item, "Value") = m_Parameters(unit(1)).Value Then m_Parameters(Field(row, "Id")).SetUnit(Field(item, "Name"))
                 Next
+                ' its range "min..max" is in the unit of Id's default, and follows Id's value
+                Dim range() As String = Field(row, "Range").Split(New String() {".."}, StringSplitOptions.None)
+                If range.Length <> 2 Then Continue For
+                Dim bound As Func(Of String, IFunctionArgument) = Function(v) New CFunctionArgument("", "", v, "", "", "", Nothing, "")
+                Dim args() As IFunctionArgument = {Nothing, m_Parameters(unit(1)), bound(m_Parameters(unit(1)).DefaultValue), bound(range(0)), bound(range(1))}
+                If JALDETO.Conversion.CUnitConversion.DoUnitConversion(args, m_Env) Then m_Parameters(Field(row, "Id")).SetRange(args(3).Value & ".." & args(4).Value)
             Next
         End Sub
 
