@@ -31,17 +31,18 @@ Public Class CTrendTests
 
     ''' <summary>
     ''' Records until the file holds a_Blocks analysis blocks and stops then, as a user watching the
-    ''' block count would (the device answers at once, so the reads follow one another without a pause).
+    ''' block count would: the click comes from a timer, which the window handles only between the device's answers.
     ''' </summary>
     Private Shared Sub Record(ByVal a_Frame As CFrame, ByVal a_Blocks As Integer)
         Dim count As TextBox = CUserDriver.Find(Of TextBox)(a_Frame, "tbx_NoOfBlocks")
-        Dim stopAt As EventHandler = Sub(sender, e)
-                                         If CInt(count.Text) >= a_Blocks Then CUserDriver.Find(Of Button)(a_Frame, "btn_Stop").PerformClick()
-                                     End Sub
-        AddHandler count.TextChanged, stopAt
-        CUserDriver.Find(Of CheckBox)(a_Frame, "chk_Record").Checked = True
-        CUserDriver.PumpUntil(Function() Not CUserDriver.Find(Of CheckBox)(a_Frame, "chk_Record").Checked, 30000)
-        RemoveHandler count.TextChanged, stopAt
+        Using hand As New Timer() With {.Interval = 50}
+            AddHandler hand.Tick, Sub(sender, e)
+                                      If CInt(count.Text) >= a_Blocks Then CUserDriver.Find(Of Button)(a_Frame, "btn_Stop").PerformClick()
+                                  End Sub
+            hand.Start()
+            CUserDriver.Find(Of CheckBox)(a_Frame, "chk_Record").Checked = True
+            CUserDriver.PumpUntil(Function() Not CUserDriver.Find(Of CheckBox)(a_Frame, "chk_Record").Checked, 30000)
+        End Using
         CUserDriver.Pump(100)
     End Sub
 

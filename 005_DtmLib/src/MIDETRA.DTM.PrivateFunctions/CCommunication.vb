@@ -97,6 +97,9 @@ Namespace Global.MIDETRA.DTM.PrivateFunctions
         Private m_Marshal As New Control()
         Private m_InvokeControl As Control
         Private m_Generation As Integer
+        ''' <summary>Answers come in turn from a timer, so the frame's input and paint are handled between them.</summary>
+        Private m_Answers As New Queue(Of MethodInvoker)
+        Private WithEvents m_AnswerTimer As New Timer() With {.Interval = 1}
 
         Public Event ReadAsyncEvent(ByVal a_args As IReadItemEventArgs) Implements ICommunication.ReadAsyncEvent
         Public Event WriteAsyncEvent(ByVal a_args As ICommunicationItemEventArgs) Implements ICommunication.WriteAsyncEvent
@@ -178,7 +181,7 @@ Namespace Global.MIDETRA.DTM.PrivateFunctions
                 Dim percent As Integer = CInt((i + 1) * 100 / items.Length)
                 Dim errorText As String = If(code Is Nothing, New CItemEventArgs(items(i), Nothing, Nothing).ResponseCodeText, "")
                 ' progress goes on after an abort, as the upload itself does
-                m_Marshal.BeginInvoke(New MethodInvoker(Sub() a_Callback(percent, errorText)))
+                Answer(m_Marshal, Sub() a_Callback(percent, errorText))
                 If code Is Nothing Then Exit For
             Next
         End Sub
@@ -192,7 +195,7 @@ Namespace Global.MIDETRA.DTM.PrivateFunctions
             Dim generation As Integer = m_Generation
             Dim args As New CItemEventArgs(a_Item, a_Value, a_Code)
             Dim target As Control = If(m_InvokeControl IsNot Nothing AndAlso m_InvokeControl.IsHandleCreated, m_InvokeControl, m_Marshal)
-            target.BeginInvoke(New MethodInvoker(Sub()
+            Answer(target, Sub()
                                                      If generation <> m_Generation Then Return
                                                      If args.ResponseCodeClass = TResponseCodeClass.tiLocalError OrElse (a_Write AndAlso args.ResponseCodeClass = TResponseCodeClass.tiDeviceError) Then
                                                          RaiseEvent ErrorAsyncEvent(args)
@@ -201,7 +204,22 @@ Namespace Global.MIDETRA.DTM.PrivateFunctions
                                                      Else
                                                          RaiseEvent ReadAsyncEvent(args)
                                                      End If
-                                                 End Sub))
+                                                 End Sub)
+        End Sub
+
+        ''' <summary>Queues an answer on the UI thread; the timer raises the queued answers in their order.</summary>
+        Private Sub Answer(ByVal a_Target As Control, ByVal a_Answer As MethodInvoker)
+            a_Target.BeginInvoke(New MethodInvoker(Sub()
+                                                       m_Answers.Enqueue(a_Answer)
+                                                       m_AnswerTimer.Start()
+                                                   End Sub))
+        End Sub
+
+        Private Sub AnswerTimer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles m_AnswerTimer.Tick
+            m_AnswerTimer.Stop()
+            While m_Answers.Count > 0
+                m_Answers.Dequeue()()
+            End While
         End Sub
 
 #End Region
