@@ -79,6 +79,7 @@ Public Class CConversionTableTests
             Assert.Equal(6.28, Cell(grid, 30, 2))
             Dim chart As C1Chart = CUserDriver.Find(Of C1Chart)(panel, "C1Chart1")
             Assert.True(chart.Visible)
+            Assert.InRange(chart.Right, chart.Left, panel.ClientSize.Width)
             Assert.Equal(30, chart.ChartGroups(0).ChartData.SeriesList(0).Y.Length)
             ' refused entries keep the cell
             EditCell(grid, 5, 2, "-1")

@@ -38,6 +38,7 @@ Namespace Global.C1.Win.C1Chart
     Private m_StartRange(5) As Double
     Private m_ZoomRect As Rectangle
     Private m_UpdatingBars As Boolean
+    Private m_HiddenMargin As Size?          ' right and bottom distance to the parent's display area while hidden
     Private Shared s_Measure As Graphics = Graphics.FromImage(New Bitmap(1, 1))
 #End Region
 
@@ -167,6 +168,29 @@ Namespace Global.C1.Win.C1Chart
     ''' <summary>A chart that fills its parent takes the parent's size, also where the parent's own scaling is held by its maximum size.</summary>
     Protected Overrides Sub ScaleControl(a_Factor As SizeF, a_Specified As BoundsSpecified)
       If Dock <> DockStyle.Fill Then MyBase.ScaleControl(a_Factor, a_Specified)
+    End Sub
+
+    ''' <summary>
+    ''' Mono lays out only shown anchored controls, and takes their anchor distances anew from their bounds
+    ''' (ResumeLayout(False), a new parent): a chart hidden while its parent's display area changed would keep
+    ''' its old size in them and show past the parent's edge. So a chart shown again takes the distances it had
+    ''' to the parent's display area when it was hidden, as .NET keeps hidden controls anchored.
+    ''' </summary>
+    Protected Overrides Sub SetVisibleCore(a_Value As Boolean)
+      If Parent IsNot Nothing AndAlso Dock = DockStyle.None AndAlso a_Value = m_HiddenMargin.HasValue Then
+        Dim l_D As Rectangle = Parent.DisplayRectangle, l_R As Rectangle = Bounds
+        If Not a_Value Then
+          m_HiddenMargin = New Size(l_D.Right - l_R.Right, l_D.Bottom - l_R.Bottom)
+        Else
+          Dim l_Right As Integer = l_D.Right - m_HiddenMargin.Value.Width, l_Bottom As Integer = l_D.Bottom - m_HiddenMargin.Value.Height
+          If (Anchor And AnchorStyles.Right) <> 0 Then l_R = Rectangle.FromLTRB(If((Anchor And AnchorStyles.Left) <> 0, l_R.Left, l_Right - l_R.Width), l_R.Top, l_Right, l_R.Bottom)
+          If (Anchor And AnchorStyles.Bottom) <> 0 Then l_R = Rectangle.FromLTRB(l_R.Left, If((Anchor And AnchorStyles.Top) <> 0, l_R.Top, l_Bottom - l_R.Height), l_R.Right, l_Bottom)
+          Bounds = l_R
+          Parent.LayoutEngine.InitLayout(Me, BoundsSpecified.All)
+          m_HiddenMargin = Nothing
+        End If
+      End If
+      MyBase.SetVisibleCore(a_Value)
     End Sub
 #End Region
 
