@@ -115,9 +115,10 @@ Public Class CConversionTableTests
             CUserDriver.Find(Of TextBox)(CUserDriver.Prm(panel, "Cylinder length"), "TextBox1").Text = "1500"
             CUserDriver.WizardButton(panel, "Next").PerformClick()
             Assert.True(CUserDriver.Find(Of C1FlexGrid)(panel, "fgTable").Visible)
-            ' Cancel gives the volume scale back as it was
+            ' Cancel gives the volume scale and the table's levels back as they were
             CUserDriver.WizardButton(panel, "Cancel").PerformClick()
             Assert.Equal(New Object() {100.0, "m³"}, New Object() {frame.Dtm.Parameter("SCALE_MAX_VOL").DoubleValue, frame.Dtm.Parameter("SCALE_MAX_VOL").Unit})
+            Assert.Equal(2, frame.Dtm.Parameter("CONV_LEVEL_30").DoubleValue, 5)
         End Using
     End Sub
 
