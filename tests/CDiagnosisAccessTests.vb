@@ -50,6 +50,7 @@ Public Class CDiagnosisAccessTests
             tree.SelectedNode = tree.Nodes(0).Nodes(0)
             Assert.Equal("Echo lost", CUserDriver.Find(Of Label)(frame, "lbl_ErrorCategoryDetails").Text)
             Assert.Equal("The device receives no level echo.", CUserDriver.Find(Of Label)(frame, "lbl_DetailedStatusDescription").Text)
+            Assert.True(CUserDriver.ShowsText(CUserDriver.Find(Of Label)(frame, "lbl_StatusDescription")))
             Assert.Equal("Check the antenna, the tank height and the installation.", CUserDriver.Find(Of Label)(frame, "lbl_DetailedMeasuresToSolve").Text)
             ' read again: the new status shows
             m_Device.Value("STATUS_CHECK") = "1"

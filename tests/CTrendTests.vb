@@ -95,9 +95,20 @@ Public Class CTrendTests
             ' closing with data asks: No keeps the trend
             driver.Answer(DialogResult.No)
             Assert.False(frame.Dtm.ClosePanel())
+            ' while it records, Yes stops the recording and leaves for the node chosen in the tree
             driver.Answer(DialogResult.Yes)
-            Assert.True(frame.Dtm.ClosePanel())
-            Assert.Equal(3, driver.Messages.Count)
+            CUserDriver.Find(Of CheckBox)(frame, "chk_Record").Checked = True
+            CUserDriver.PumpUntil(Function() Blocks(frame) > n, 30000)
+            driver.Answer(DialogResult.Yes)
+            Dim tree As TreeView = frame.DtmGUI.NavigationArea.TreeView
+            Dim node As TreeNode = tree.Nodes.Find("ServicePassword", True)(0)
+            node.EnsureVisible()
+            Dim click As New MouseEventArgs(MouseButtons.Left, 1, node.Bounds.X + 4, node.Bounds.Y + 4, 0)
+            CUserDriver.Raise(tree, "MouseDown", click)
+            CUserDriver.Raise(tree, "MouseUp", click)
+            CUserDriver.Pump(100)
+            Assert.Equal(New Object() {"ServicePassword", "CServicePassword"}, New Object() {tree.SelectedNode.Name, TypeName(frame.Dtm.OpenPanel)})
+            Assert.Equal(4, driver.Messages.Count)
         End Using
     End Sub
 

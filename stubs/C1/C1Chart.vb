@@ -246,7 +246,10 @@ Namespace Global.C1.Win.C1Chart
         l_Edge(l_S) += l_Dir(l_S) * l_T
       Next
       If Not AxisShown(m_Area.AxisX) OrElse Side(m_Area.AxisX) <> 3 Then l_Edge(3) += 4
-      Dim l_P As Rectangle = Rectangle.FromLTRB(l_Edge(1), l_Edge(3), l_Edge(2) - 6, l_Edge(0))
+      ' room for half the last label of a horizontal X axis, which is centred on the plot area's right edge
+      Dim l_X As Axis = m_Area.AxisX, l_Right As Integer = 6
+      If AxisShown(l_X) AndAlso l_X.IsHorizontal Then l_Right = Math.Max(6, CInt(s_Measure.MeasureString(FormatTick(l_X.m_Max, Nice((l_X.m_Max - l_X.m_Min) / 5)), AxisFont(l_X)).Width / 2))
+      Dim l_P As Rectangle = Rectangle.FromLTRB(l_Edge(1), l_Edge(3), l_Edge(2) - l_Right, l_Edge(0))
       If l_P.Width < 1 Then l_P.Width = 1
       If l_P.Height < 1 Then l_P.Height = 1
       m_Area.PlotArea.m_Rect = l_P

@@ -62,6 +62,7 @@ Namespace Global.Frame
             ' Arial for the DTM's window, before its tree is built: Mono's default font (DejaVu Sans
             ' 8.25) has a taller line than its Font.Height, so Mono draws no caption on 21 px buttons
             m_DtmGUI.Font = New Font("Arial", 8.25F)
+            SubstituteFont(Me, New ControlEventArgs(m_DtmGUI))
             m_Dtm.RTContext = New CRTContext(m_Channel)
             m_Dtm.AttachGUI(m_DtmGUI)
             ' wide enough that the widest page (the conversion setup's tank shape, 897 px) shows beside the splitter and the tree expanded whole
@@ -75,6 +76,18 @@ Namespace Global.Frame
             menu.Items.Add(m_MenuAbout)
             Controls.Add(menu)
             MainMenuStrip = menu
+        End Sub
+
+        ''' <summary>
+        ''' Arial in place of Microsoft Sans Serif, which Mono lacks: the font it takes instead draws no text
+        ''' on the panels' 13 px labels. Follows every control added to the DTM's window.
+        ''' </summary>
+        Private Sub SubstituteFont(ByVal sender As Object, ByVal e As ControlEventArgs)
+            If e.Control.Font.OriginalFontName = "Microsoft Sans Serif" Then e.Control.Font = New Font("Arial", e.Control.Font.Size, e.Control.Font.Style)
+            AddHandler e.Control.ControlAdded, AddressOf SubstituteFont
+            For Each child As Control In e.Control.Controls
+                SubstituteFont(e.Control, New ControlEventArgs(child))
+            Next
         End Sub
 
 #End Region

@@ -492,7 +492,14 @@ Namespace Global.DtmMainLib.DtmMain
 
         Private Sub m_Tree_BeforeSelect(ByVal sender As Object, ByVal e As TreeViewCancelEventArgs) Handles m_Tree.BeforeSelect
             If m_FillingTree Then Return
-            If e.Node.ForeColor = SystemColors.GrayText OrElse Not ClosePanel() Then e.Cancel = True
+            If e.Node.ForeColor = SystemColors.GrayText OrElse Not ClosePanel() Then
+                e.Cancel = True
+            ElseIf e.Node.TreeView Is Nothing Then
+                ' the panel's last update rebuilt the tree: the chosen node is selected anew
+                e.Cancel = True
+                Dim id As String = CStr(e.Node.Tag)
+                m_Tree.BeginInvoke(New MethodInvoker(Sub() m_Tree.SelectedNode = m_Tree.Nodes.Find(id, True).FirstOrDefault()))
+            End If
         End Sub
 
         Private Sub m_Tree_AfterSelect(ByVal sender As Object, ByVal e As TreeViewEventArgs) Handles m_Tree.AfterSelect
