@@ -59,9 +59,7 @@ Namespace Global.Frame
             If m_Dtm Is Nothing Then Throw New InvalidOperationException("No HART DTM is registered.")
 
             Text = "FDT frame"
-            ' Arial for the DTM's window, before its tree is built: Mono's default font (DejaVu Sans
-            ' 8.25) has a taller line than its Font.Height, so Mono draws no caption on 21 px buttons
-            m_DtmGUI.Font = New Font("Arial", 8.25F)
+            ' Arial for the DTM's window, before its tree is built
             SubstituteFont(Me, New ControlEventArgs(m_DtmGUI))
             m_Dtm.RTContext = New CRTContext(m_Channel)
             m_Dtm.AttachGUI(m_DtmGUI)
@@ -79,8 +77,9 @@ Namespace Global.Frame
         End Sub
 
         ''' <summary>
-        ''' Arial in place of Microsoft Sans Serif, which Mono lacks: the font it takes instead draws no text
-        ''' on the panels' 13 px labels. Follows every control added to the DTM's window.
+        ''' Arial in place of Microsoft Sans Serif (also the name of Mono's default font), which Mono lacks: the
+        ''' font it takes instead (DejaVu Sans) has a taller line than its Font.Height, so Mono draws no text on the
+        ''' panels' 13 px labels and 21 px buttons. Follows every control added to the DTM's window.
         ''' </summary>
         Private Sub SubstituteFont(ByVal sender As Object, ByVal e As ControlEventArgs)
             If e.Control.Font.OriginalFontName = "Microsoft Sans Serif" Then e.Control.Font = New Font("Arial", e.Control.Font.Size, e.Control.Font.Style)
