@@ -116,7 +116,8 @@ Public Class CUserDriver
     ''' <summary>Whether a control shows its text: drawn with it and without it, its pictures differ.</summary>
     Public Shared Function ShowsText(ByVal a_Ctrl As Control) As Boolean
         Dim pictures As New List(Of String)
-        For Each text As String In New String() {a_Ctrl.Text, "", a_Ctrl.Text}
+        Dim shown As String = a_Ctrl.Text
+        For Each text As String In New String() {shown, ""}
             a_Ctrl.Text = text
             Using bmp As New Bitmap(a_Ctrl.Width, a_Ctrl.Height), stream As New IO.MemoryStream()
                 a_Ctrl.DrawToBitmap(bmp, a_Ctrl.ClientRectangle)
@@ -124,6 +125,7 @@ Public Class CUserDriver
                 pictures.Add(Convert.ToBase64String(stream.ToArray()))
             End Using
         Next
+        a_Ctrl.Text = shown
         Return pictures(0) <> pictures(1)
     End Function
 
