@@ -104,7 +104,7 @@ Public Class CConversionTableTests
             CUserDriver.WizardButton(panel, "Next").PerformClick()
             Combo(panel, "m³").SelectedItem = "l"
             Assert.Equal(2000 * Math.PI, frame.Dtm.Parameter("CONV_VOLUME_30").DoubleValue, 2)
-            Assert.Equal(New Object() {100000.0, "l"}, New Object() {frame.Dtm.Parameter("SCALE_MAX_VOL").DoubleValue, frame.Dtm.Parameter("SCALE_MAX_VOL").Unit})
+            Assert.Equal(New Object() {100000.0, "l", MIDETRA.DTM.PrivateFunctions.TParameterFlags.Modified}, New Object() {frame.Dtm.Parameter("SCALE_MAX_VOL").DoubleValue, frame.Dtm.Parameter("SCALE_MAX_VOL").Unit, frame.Dtm.Parameter("SCALE_MAX_VOL").ParameterFlags})
             Combo(panel, "m³").SelectedItem = "bbl"
             Assert.Equal(39.52, frame.Dtm.Parameter("CONV_VOLUME_30").DoubleValue, 2)
             Combo(panel, "cm", "m³").SelectedItem = "cm"
@@ -184,6 +184,9 @@ Public Class CConversionTableTests
             Assert.Equal("1", frame.Dtm.Parameter("OUTPUT_FUNCTION").Value)
             Assert.Equal("0", frame.Dtm.Parameter("CONV_TABLE_SIZE").Value)
             Assert.True(frame.Dtm.ClosePanel())
+            ' the empty table is written with the rest
+            frame.Dtm.WriteToDevice()
+            CUserDriver.PumpUntil(Function() m_Device.Value("CONV_TABLE_SIZE") = "0" AndAlso m_Device.Value("OUTPUT_FUNCTION") = "1")
         End Using
     End Sub
 

@@ -153,6 +153,7 @@ Public Class CEngineTests
             Assert.Equal("0.656167979003..131.233595801", frame.Dtm.Parameter("TANK_HEIGHT").Range)
             Assert.Equal(New String() {"ft", "ft"}, New String() {frame.Dtm.Parameter("SCALE_MAX").Unit, frame.Dtm.Parameter("THRESHOLD_1").Unit})
             Assert.Equal(0.3 / 0.3048, Double.Parse(frame.Dtm.Parameter("BLOCK_DISTANCE").DefaultValue, Globalization.CultureInfo.InvariantCulture), 9)
+            Assert.Equal(10 / 0.3048, Double.Parse(frame.Dtm.Parameter("TANK_HEIGHT").DefaultValue, Globalization.CultureInfo.InvariantCulture), 9)
             frame.Dtm.Parameter("LENGTH_UNIT").Value = "49"
             frame.Dtm.RunCalls("Change", "LENGTH_UNIT")
             Assert.Equal(12496.8, frame.Dtm.Parameter("TANK_HEIGHT").DoubleValue, 3)

@@ -110,15 +110,20 @@ Public Class CModuleFunctionTests
             Assert.Equal(12500, frame.Dtm.Parameter("SCALE_MAX").DoubleValue, 6)
             Assert.Equal(8000, frame.Dtm.Parameter("THRESHOLD_2").DoubleValue, 6)
             Assert.Equal("0", frame.Dtm.Parameter("UNIT_EXCLUSION").Value)
-            ' the conversion unit: the table always, the volume scale only with a volume output
+            ' the conversion unit converts the table and the volume scale, whatever the output function
             frame.Dtm.Parameter("CONV_VOLUME_1").Value = "2"
             Change(frame, "CONV_VOLUME_UNIT", "41")
             Assert.Equal(2000, frame.Dtm.Parameter("CONV_VOLUME_1").DoubleValue, 6)
-            Assert.Equal(100, frame.Dtm.Parameter("SCALE_MAX_VOL").DoubleValue, 6)
-            frame.Dtm.Parameter("OUTPUT_FUNCTION").Value = "3"
-            Change(frame, "CONV_VOLUME_UNIT", "43")
-            Assert.Equal(2, frame.Dtm.Parameter("CONV_VOLUME_1").DoubleValue, 6)
-            Assert.Equal(0.1, frame.Dtm.Parameter("SCALE_MAX_VOL").DoubleValue, 6)
+            Assert.Equal(100000, frame.Dtm.Parameter("SCALE_MAX_VOL").DoubleValue, 6)
+            ' a read while the import is open converts every length, and leaves the import's exclusions
+            Assert.True(frame.Dtm.ClosePanel())
+            frame.Dtm.OpenFunction("ExportImport")
+            m_Device.Value("LENGTH_UNIT") = "44"
+            frame.SetOnline(True)
+            frame.Dtm.ReadFromDevice()
+            CUserDriver.PumpUntil(Function() frame.Dtm.Parameter("BD_MIN").Unit = "ft")
+            Assert.Equal(0.3 / 0.3048, frame.Dtm.Parameter("BD_MIN").DoubleValue, 9)
+            Assert.Equal("3", frame.Dtm.Parameter("UNIT_EXCLUSION").Value)
         End Using
     End Sub
 

@@ -110,7 +110,13 @@ Public Class CSetupWizardTests
             Press(panel, "Cancel")
             Assert.Equal("12.5", frame.Dtm.Parameter("TANK_HEIGHT").Value)
             Assert.False(frame.Dtm.Parameter("TANK_HEIGHT").ParameterFlags.HasFlag(MIDETRA.DTM.PrivateFunctions.TParameterFlags.Modified))
+            ' a value left invalid through Back is checked again when the device is read
+            Press(panel, "Next")
+            Type(CUserDriver.Prm(panel, "Tank height"), "41")
+            Press(panel, "Back")
             Assert.True(frame.Dtm.ClosePanel())
+            frame.Dtm.ReadFromDevice()
+            CUserDriver.PumpUntil(Function() frame.Dtm.Parameter("TANK_HEIGHT").ParameterFlags = MIDETRA.DTM.PrivateFunctions.TParameterFlags.None)
         End Using
     End Sub
 

@@ -196,6 +196,7 @@ Public Class CTrendTests
             CUserDriver.Find(Of Button)(frame, "btn_Import").PerformClick()
             Assert.Equal(New String() {"45", "7.5", "m"}, New String() {frame.Dtm.Parameter("LENGTH_UNIT").Value, frame.Dtm.Parameter("TANK_HEIGHT").Value, frame.Dtm.Parameter("TANK_HEIGHT").Unit})
             Assert.Equal(New Double() {10, 0.3048, 0.3048}, New Double() {frame.Dtm.Parameter("SCALE_MAX").DoubleValue, frame.Dtm.Parameter("ANTENNA_EXTENSION").DoubleValue, frame.Dtm.Parameter("SCALE_MAX_DIST").DoubleValue})
+            Assert.Equal(MIDETRA.DTM.PrivateFunctions.TParameterFlags.Modified, frame.Dtm.Parameter("ANTENNA_EXTENSION").ParameterFlags)
             ' the file keeps the spectrum from its 5th byte on: the DTM's spectrum keeps its source and type
             Assert.Equal(es, frame.Dtm.Parameter("ES_DATA").Value)
             ' the DTM's constants stay

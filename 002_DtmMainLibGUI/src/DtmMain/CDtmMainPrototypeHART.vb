@@ -260,12 +260,13 @@ Namespace Global.DtmMainLib.DtmMain
                 For Each item As DataRow In m_DataModel.Tables(unit(0)).Rows
                     If Field(item, "Value") = m_Parameters(unit(1)).Value Then m_Parameters(Field(row, "Id")).SetUnit(Field(item, "Name"))
                 Next
-                ' its range "min..max" is in the unit of Id's default, and follows Id's value
+                ' its default and range "min..max" are in the unit of Id's default, and follow Id's value
                 Dim range() As String = Field(row, "Range").Split(New String() {".."}, StringSplitOptions.None)
-                If range.Length <> 2 Then Continue For
                 Dim bound As Func(Of String, IFunctionArgument) = Function(v) New CFunctionArgument("", "", v, "", "", "", Nothing, "")
-                Dim args() As IFunctionArgument = {Nothing, m_Parameters(unit(1)), bound(m_Parameters(unit(1)).DefaultValue), bound(range(0)), bound(range(1))}
-                If JALDETO.Conversion.CUnitConversion.DoUnitConversion(args, m_Env) Then m_Parameters(Field(row, "Id")).SetRange(args(3).Value & ".." & args(4).Value)
+                Dim args() As IFunctionArgument = {Nothing, m_Parameters(unit(1)), bound(m_Parameters(unit(1)).DefaultValue), bound(Field(row, "Default")), bound(range(0)), bound(range(range.Length - 1))}
+                If Not JALDETO.Conversion.CUnitConversion.DoUnitConversion(args, m_Env) Then Continue For
+                m_Parameters(Field(row, "Id")).SetDefaultValue(args(3).Value)
+                If range.Length = 2 Then m_Parameters(Field(row, "Id")).SetRange(args(4).Value & ".." & args(5).Value)
             Next
         End Sub
 
@@ -274,7 +275,8 @@ Namespace Global.DtmMainLib.DtmMain
             m_Env.SetCurrentAction(TCurrentAction.Write_Device)
             Dim allowed As Boolean = RunCalls(CALL_BEFORE_WRITE)
             For Each prm As CFunctionArgument In m_Parameters.Values
-                If allowed AndAlso Array.IndexOf(a_Items, prm.DeviceItem) >= 0 Then allowed = RunCalls(CALL_BEFORE_WRITE, prm.Id)
+                ' a value back at its default (no table) needs no check of its own
+                If allowed AndAlso Array.IndexOf(a_Items, prm.DeviceItem) >= 0 AndAlso prm.Value <> prm.DefaultValue Then allowed = RunCalls(CALL_BEFORE_WRITE, prm.Id)
             Next
             m_Env.SetCurrentAction(TCurrentAction.None)
             If Not allowed Then m_PendingWrites.ExceptWith(a_Items)
@@ -339,6 +341,9 @@ Namespace Global.DtmMainLib.DtmMain
                 m_Env.SetCurrentAction(TCurrentAction.None)
                 RefreshRules()
                 ShowIdentification()
+                For Each prm As CFunctionArgument In m_Parameters.Values
+                    If prm.DeviceItem <> "" Then CheckRange(prm)
+                Next
             End If
         End Sub
 
@@ -462,8 +467,13 @@ Namespace Global.DtmMainLib.DtmMain
                     ids.Add(prm.Id)
                 End If
             Next
+            Dim before As Dictionary(Of String, String) = m_Parameters.ToDictionary(Function(p) p.Key, Function(p) p.Value.Value)
             For Each id As String In ids
                 RunCalls(CALL_CHANGE, id)
+            Next
+            ' a value with a device item that a rule changed is modified as the panel's own are
+            For Each prm As CFunctionArgument In m_Parameters.Values
+                If prm.DeviceItem <> "" AndAlso prm.Value <> before(prm.Id) Then prm.ParameterFlags = If(m_DeviceValues.ContainsKey(prm.DeviceItem) AndAlso m_DeviceValues(prm.DeviceItem) = prm.Value, prm.ParameterFlags And Not TParameterFlags.Modified, prm.ParameterFlags Or TParameterFlags.Modified)
             Next
             If ids.Count > 0 Then
                 RefreshRules()
