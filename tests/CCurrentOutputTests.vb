@@ -80,7 +80,7 @@ Public Class CCurrentOutputTests
             Dim slider As TrackBar = CUserDriver.Find(Of TrackBar)(panel, "tbr_CurrentValue")
             Dim errorCurrent As CheckBox = CUserDriver.Find(Of CheckBox)(panel, "cbx_SimulateErrorCurrent")
             start.PerformClick()
-            CUserDriver.PumpUntil(Function() CUserDriver.Find(Of Label)(panel, "lbl_State").Text = "Simulation active")
+            CUserDriver.PumpUntil(Function() CUserDriver.Find(Of Label)(panel, "lbl_State").Text = "active")
             Assert.True(Fixed())
             Assert.Equal("4", m_Device.Value("LOOP_CURRENT"))
             ' moving the slider asks; No puts it back, Yes sets the value
@@ -105,7 +105,7 @@ Public Class CCurrentOutputTests
             CUserDriver.PumpUntil(Function() driver.Messages.Contains("Unable to enter the simulation mode.") AndAlso start.Enabled)
             CUserDriver.Pump(200)
             Assert.Equal(3, driver.Messages.Count)
-            Assert.Equal("Simulation inactive", CUserDriver.Find(Of Label)(panel, "lbl_State").Text)
+            Assert.Equal("inactive", CUserDriver.Find(Of Label)(panel, "lbl_State").Text)
             Assert.True(frame.Dtm.ClosePanel())
         End Using
     End Sub
@@ -125,13 +125,21 @@ Public Class CCurrentOutputTests
             CUserDriver.Find(Of Button)(panel, "btnStoreValue").PerformClick()
             CUserDriver.PumpUntil(Function() driver.Messages.Count = 1)
             Assert.Equal("The parameter is invalid.", driver.Messages(0))
+            ' write-protected, not yet known to the DTM: the device refuses the value
+            m_Device.Value("WRITE_PROTECTION") = "1"
+            measured.Text = "4.2"
+            CUserDriver.Find(Of Button)(panel, "btnStoreValue").PerformClick()
+            CUserDriver.PumpUntil(Function() driver.Messages.Count = 2)
+            Assert.Equal("Saving the calibration value failed.", driver.Messages(1))
+            Assert.Equal("4", m_Device.Value("CAL_MEASURED_LOW"))
+            m_Device.Value("WRITE_PROTECTION") = "0"
             measured.Text = "4.02"
             CUserDriver.Find(Of Button)(panel, "btnStoreValue").PerformClick()
             CUserDriver.PumpUntil(Function() m_Device.Value("CAL_MEASURED_LOW") = "4.02")
             CUserDriver.PumpUntil(Function() CUserDriver.Find(Of Button)(panel, "btnExitCal").Enabled)
             CUserDriver.Find(Of Button)(panel, "btnExitCal").PerformClick()
-            CUserDriver.PumpUntil(Function() driver.Messages.Count = 2)
-            Assert.Equal("The calibration mode is off.", driver.Messages(1))
+            CUserDriver.PumpUntil(Function() driver.Messages.Count = 3)
+            Assert.Equal("The calibration mode is off.", driver.Messages(2))
             Assert.False(Fixed())
             ' in calibration mode again, closing with Yes leaves it
             CUserDriver.Find(Of Button)(panel, "btnSetCalMode").PerformClick()
@@ -168,6 +176,19 @@ Public Class CCurrentOutputTests
             Assert.Equal("The input is not a valid number.", driver.Messages(0))
             Assert.EndsWith("4..8", driver.Messages(1))
             Assert.Equal(1, CType(panel, JALDETO.GUI.CJaldetoAuxGUIMethod).State)
+            ' write-protected, once read by the DTM: the value is refused and told once, by the check
+            m_Device.Value("WRITE_PROTECTION") = "1"
+            frame.Dtm.ReadFromDevice()
+            CUserDriver.PumpUntil(Function() frame.Dtm.Parameter("GLOBAL_READWRITE").Value = "1")
+            entry.Text = "4.48"
+            nextButton.PerformClick()
+            CUserDriver.PumpUntil(Function() driver.Messages.Count >= 3 AndAlso panel.Enabled)
+            CUserDriver.Pump(200)
+            Assert.Equal(3, driver.Messages.Count)
+            Assert.Equal("The device is write protected.", driver.Messages(2))
+            m_Device.Value("WRITE_PROTECTION") = "0"
+            frame.Dtm.ReadFromDevice()
+            CUserDriver.PumpUntil(Function() frame.Dtm.Parameter("GLOBAL_READWRITE").Value = "0")
             entry.Text = "4.1"
             nextButton.PerformClick()
             CUserDriver.PumpUntil(Function() m_Device.Value("LOOP_CURRENT") = "20" AndAlso panel.Enabled)

@@ -63,8 +63,9 @@ Namespace Global.Frame
             SubstituteFont(Me, New ControlEventArgs(m_DtmGUI))
             m_Dtm.RTContext = New CRTContext(m_Channel)
             m_Dtm.AttachGUI(m_DtmGUI)
-            ' wide enough that the widest page (the conversion setup's tank shape, 897 px) shows beside the splitter and the tree expanded whole
-            ClientSize = New Size(1200, m_DtmGUI.Height + 24)
+            ' wide enough that the widest page (the conversion setup's tank shape, 897 px) shows beside the splitter and the tree expanded whole;
+            ' high enough that the tree expanded whole (39 nodes of 17 px) shows without scrolling, and with it the tallest page (579 px)
+            ClientSize = New Size(1200, 830)
             m_DtmGUI.Dock = DockStyle.Fill
             Controls.Add(m_DtmGUI)
             Dim menu As New MenuStrip()

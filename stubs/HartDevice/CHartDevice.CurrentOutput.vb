@@ -70,9 +70,10 @@ Namespace Global.HartDevice
             Return StoreMeasured("CAL_MEASURED_HIGH", a_WriteValue, a_Value)
         End Function
 
-        ''' <summary>The measured value of a calibration point is taken only while the current is fixed.</summary>
+        ''' <summary>The measured value of a calibration point is taken only while the current is fixed and the device is not write-protected.</summary>
         Private Function StoreMeasured(ByVal a_Item As String, ByVal a_WriteValue As String, ByRef a_Value As String) As Byte
             If a_WriteValue IsNot Nothing Then
+                If Value("WRITE_PROTECTION") = "1" Then Return RC_WRITE_PROTECTED
                 If (Status And STATUS_CURRENT_FIXED) = 0 Then Return RC_WRONG_MODE
                 Value(a_Item) = a_WriteValue
             End If

@@ -159,7 +159,8 @@ Namespace Global.JALDETO.GUI
                 RaiseEvent CommTransactionsFinished()
                 Return
             End If
-            If m_ShowErrorDlg AndAlso AppEnvironment IsNot Nothing Then
+            ' a write the DTM refused: its check has told why
+            If m_ShowErrorDlg AndAlso AppEnvironment IsNot Nothing AndAlso (a_args Is Nothing OrElse a_args.ResponseCode.Length > 1 OrElse a_args.ResponseCode(0) <> CItemEventArgs.RC_REFUSED) Then
                 Translator.AddDictionaryFile("HART_Comm_DB")
                 Dim text As String = If(a_args Is Nothing, Translator.GetEntry("RESP_NoConnection"), a_args.Item & ": " & a_args.ResponseCodeText)
                 AppEnvironment.ShowMessage(text, Translator.GetEntry("RESP_CommError"), MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)

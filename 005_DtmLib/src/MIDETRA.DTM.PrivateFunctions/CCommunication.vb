@@ -218,7 +218,11 @@ Namespace Global.MIDETRA.DTM.PrivateFunctions
         Private Sub AnswerTimer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles m_AnswerTimer.Tick
             m_AnswerTimer.Stop()
             While m_Answers.Count > 0
-                m_Answers.Dequeue()()
+                Try
+                    m_Answers.Dequeue()()
+                Catch ex As Exception
+                    Application.OnThreadException(ex)
+                End Try
             End While
         End Sub
 
