@@ -15,11 +15,11 @@ Public Class CUserDriver
 
     Public Sub New()
         m_Timer.Start()
-        AddHandler Application.ThreadException, AddressOf m_ThreadException
+        AddHandler Application.ThreadException, AddressOf Application_ThreadException
     End Sub
 
-    ''' <summary>An unhandled exception of the window (Application.OnThreadException) is told as a message box, as .NET's default tells it; Mono's default would end the program.</summary>
-    Private Sub m_ThreadException(ByVal sender As Object, ByVal e As ThreadExceptionEventArgs)
+    ''' <summary>An unhandled exception of the window (Application.OnThreadException) is told as a message box, as the frame tells it.</summary>
+    Private Sub Application_ThreadException(ByVal sender As Object, ByVal e As ThreadExceptionEventArgs)
         m_Messages.Add(e.Exception.Message)
     End Sub
 
@@ -167,7 +167,7 @@ Public Class CUserDriver
 
     Public Sub Dispose() Implements IDisposable.Dispose
         m_Timer.Dispose()
-        RemoveHandler Application.ThreadException, AddressOf m_ThreadException
+        RemoveHandler Application.ThreadException, AddressOf Application_ThreadException
     End Sub
 
 End Class

@@ -31,6 +31,8 @@ Namespace Global.Frame
         <STAThread()> _
         Public Shared Sub Main(ByVal a_Args() As String)
             Application.EnableVisualStyles()
+            ' an unhandled exception of the window is shown and the window goes on, as .NET's own dialog lets it (Mono would end the program)
+            AddHandler Application.ThreadException, Sub(s, e) MessageBox.Show(e.Exception.Message, "Frame", MessageBoxButtons.OK, MessageBoxIcon.Error)
             RegisterAssembly(GetType(ha45d001_1_00.CDtmMain).Assembly, True)
             Application.Run(New CFrame(New HartDevice.CHartDevice()))
         End Sub
