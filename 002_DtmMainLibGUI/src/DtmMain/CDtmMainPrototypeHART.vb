@@ -461,9 +461,7 @@ Namespace Global.DtmMainLib.DtmMain
                     args(i) = prm
                 End If
                 If prm.Value <> m_PanelValues(i) Then
-                    prm.ParameterFlags = prm.ParameterFlags Or TParameterFlags.Modified
-                    ' a value set back to what the device last gave is not modified
-                    If m_DeviceValues.ContainsKey(prm.DeviceItem) AndAlso m_DeviceValues(prm.DeviceItem) = prm.Value Then prm.ParameterFlags = prm.ParameterFlags And Not TParameterFlags.Modified
+                    MarkChanged(prm)
                     ids.Add(prm.Id)
                 End If
             Next
@@ -473,7 +471,7 @@ Namespace Global.DtmMainLib.DtmMain
             Next
             ' a value with a device item that a rule changed is modified as the panel's own are
             For Each prm As CFunctionArgument In m_Parameters.Values
-                If prm.DeviceItem <> "" AndAlso prm.Value <> before(prm.Id) Then prm.ParameterFlags = If(m_DeviceValues.ContainsKey(prm.DeviceItem) AndAlso m_DeviceValues(prm.DeviceItem) = prm.Value, prm.ParameterFlags And Not TParameterFlags.Modified, prm.ParameterFlags Or TParameterFlags.Modified)
+                If prm.DeviceItem <> "" AndAlso prm.Value <> before(prm.Id) Then MarkChanged(prm)
             Next
             If ids.Count > 0 Then
                 RefreshRules()
@@ -484,6 +482,12 @@ Namespace Global.DtmMainLib.DtmMain
             Next
             m_PanelValues = Array.ConvertAll(args, Function(a) a.Value)
             If m_Panel Is panel Then panel.UpdateDataToExternalControl(args, m_Env)
+        End Sub
+
+        ''' <summary>A changed value is modified, unless it is set back to what the device last gave.</summary>
+        Private Sub MarkChanged(ByVal a_Prm As CFunctionArgument)
+            a_Prm.ParameterFlags = a_Prm.ParameterFlags Or TParameterFlags.Modified
+            If m_DeviceValues.ContainsKey(a_Prm.DeviceItem) AndAlso m_DeviceValues(a_Prm.DeviceItem) = a_Prm.Value Then a_Prm.ParameterFlags = a_Prm.ParameterFlags And Not TParameterFlags.Modified
         End Sub
 
         ''' <summary>A number outside the parameter's range "min..max" marks it invalid.</summary>
