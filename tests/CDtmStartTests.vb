@@ -54,6 +54,26 @@ Public Class CDtmStartTests
             gui.NavigationArea.TreeView.SelectedNode = gui.NavigationArea.TreeView.Nodes(0)
             CUserDriver.Pump(100)
             Assert.InRange(gui.Splitter.SplitPosition, 150, gui.Width \ 3)
+            ' a click on the minus glyph of an expanded node collapses it, a click on its text expands it
+            Dim tree As TreeView = gui.NavigationArea.TreeView
+            Dim node As TreeNode = tree.Nodes(0)
+            node.Expand()
+            CUserDriver.Pump(100)
+            Dim x As Integer = 0
+            Dim y As Integer = node.Bounds.Y + node.Bounds.Height \ 2
+            While tree.HitTest(x, y).Location <> TreeViewHitTestLocations.PlusMinus
+                x += 1
+            End While
+            Dim click As New MouseEventArgs(MouseButtons.Left, 1, x, y, 0)
+            CUserDriver.Raise(tree, "MouseDown", click)
+            CUserDriver.Raise(tree, "MouseUp", click)
+            CUserDriver.Pump(100)
+            Assert.False(node.IsExpanded)
+            click = New MouseEventArgs(MouseButtons.Left, 1, node.Bounds.X + 4, y, 0)
+            CUserDriver.Raise(tree, "MouseDown", click)
+            CUserDriver.Raise(tree, "MouseUp", click)
+            CUserDriver.Pump(100)
+            Assert.True(node.IsExpanded)
         End Using
         ' automatic width off: the stored initial width
         Dim common As String = Path.Combine(DtmMainLib.Tools.CXML.InstallPath, "XMLData", "DTMCommon.xml")

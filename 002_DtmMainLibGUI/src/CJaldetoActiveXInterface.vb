@@ -371,10 +371,10 @@ Public Class CJaldetoActiveXInterface
     End Function
 
     Private Function calculateLevelSize(ByVal node As TreeNode) As Integer
-        ' The indent per level is estimated as the right edge of the top visible node minus
-        ' the text width of the first root node. Both depend on the current scroll position
-        ' and font. An empty tree throws here, and MaximumTreeViewWide catches it.
-        Dim tempMyLevelSize As Integer = Me.m_Tree.TopNode.Bounds.Right - (System.Windows.Forms.TextRenderer.MeasureText(m_Tree.Nodes.Item(0).Text, m_Tree.Font).Width)
+        ' The indent per level is estimated as the right edge of the first root node minus
+        ' its text width. This depends on the font. An empty tree throws here, and
+        ' MaximumTreeViewWide catches it.
+        Dim tempMyLevelSize As Integer = Me.m_Tree.Nodes.Item(0).Bounds.Right - (System.Windows.Forms.TextRenderer.MeasureText(m_Tree.Nodes.Item(0).Text, m_Tree.Font).Width)
         Return tempMyLevelSize
 
     End Function
@@ -469,7 +469,7 @@ Public Class CJaldetoActiveXInterface
             ' A left click expands a collapsed node that has children, and never collapses
             ' one. When automatic sizing is on, the expansion raises AfterExpand and triggers
             ' a width recalculation.
-            If e.Node.Nodes.Count > 0 And Not e.Node.IsExpanded Then
+            If e.Node.Nodes.Count > 0 And Not e.Node.IsExpanded And m_Tree.HitTest(e.Location).Location <> TreeViewHitTestLocations.PlusMinus Then
                 e.Node.Expand()
             End If
         End If
