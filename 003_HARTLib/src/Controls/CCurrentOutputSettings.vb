@@ -66,6 +66,7 @@ Public Class CCurrentOutputSettings
 
         ' InitializeChart colors the chart itself, so only the base control is set here.
         MyBase.BackColor = DEFAULT_BACKCOLOR
+        Me.m_ErrorCurrentBlinkTimer.SynchronizingObject = Me
         ' The series must exist before the setters below run, since each of them writes into the
         ' series.
         Me.InitializeChart()
@@ -437,10 +438,8 @@ Public Class CCurrentOutputSettings
         Set(ByVal value As Boolean)
             If value = True Then
                 Me.m_ActualCurrentSeries.Y(0) = Me.m_ActualCurrent
-                Me.m_ActualCurrentSeries.Y(1) = Me.m_ActualCurrent
             Else
                 Me.m_ActualCurrentSeries.Y(0) = -1
-                Me.m_ActualCurrentSeries.Y(1) = -1
             End If
         End Set
     End Property
@@ -527,7 +526,7 @@ Public Class CCurrentOutputSettings
 
     Private Sub m_ErrorCurrentBlinkTimer_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles m_ErrorCurrentBlinkTimer.Elapsed
         ' Toggles between 1 and 3 on each Elapsed event. System.Timers.Timer raises Elapsed on a
-        ' thread-pool thread unless a SynchronizingObject is set, and none is set here.
+        ' thread-pool thread unless a SynchronizingObject is set; MyInitialize sets this control.
         If Me.m_ErrorCurrentSeries.LineStyle.Thickness > 1 Then
             Me.m_ErrorCurrentSeries.LineStyle.Thickness = 1
         Else
