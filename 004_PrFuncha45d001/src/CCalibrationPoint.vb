@@ -97,7 +97,9 @@ Public Class CCalibrationPoint
         MyBase.New()
 
         InitializeComponent()
-        m_Prms(0).TextBox1.Text = FunctionArguments(IDX_CMD_SAVE_CAL_VALUE).DefaultValue
+        If Not m_Prms(0) Is Nothing Then
+            m_Prms(0).TextBox1.Text = FunctionArguments(IDX_CMD_SAVE_CAL_VALUE).DefaultValue
+        End If
 
     End Sub
 #End Region
