@@ -150,6 +150,11 @@ Public Class CConversionTableTests
             Assert.Equal("4", frame.Dtm.Parameter("CONV_TABLE_SIZE").Value)
             Assert.Equal(15, frame.Dtm.Parameter("CONV_VOLUME_2").DoubleValue)
             Assert.Equal(30, frame.Dtm.Parameter("CONV_VOLUME_4").DoubleValue)
+            ' a later change of the accepted table counts, also in the point the load did not have
+            EditCell(grid, 4, 2, "35")
+            driver.Answer(DialogResult.No)
+            Assert.False(frame.Dtm.ClosePanel())
+            Assert.Equal("The conversion table has not been stored. Close it anyway?", driver.Messages.Last())
             ' delete row 1; closing with the table not stored asks
             grid.Select(1, 1)
             CUserDriver.Find(Of Button)(panel, "btnDelete").PerformClick()

@@ -323,7 +323,7 @@ Friend Class CConversionTable_2
         End If
 
         Dim i As Integer
-        For i = 0 To (m_InitialTable.TableSize - 1)
+        For i = 0 To (m_ActualTable.TableSize - 1)
 
             If (FunctionArguments(i + TABLE_HEADER_SIZE).DoubleValue <> m_ActualTable.X(i)) Then
                 IsTableModified = True
@@ -727,6 +727,7 @@ Friend Class CConversionTable_2
             FunctionArguments(i + TABLE_HEADER_SIZE).DoubleValue = m_ActualTable.X(i)
             FunctionArguments(i + TABLE_HEADER_SIZE + MAX_TABLE_SIZE).DoubleValue = m_ActualTable.Y(i)
         Next
+        CreateTable(m_InitialTable, FunctionArguments, AppEnvironment)
 
         UpdateDB(True) ' WithUploadFromDB
     End Sub
@@ -767,6 +768,7 @@ Friend Class CConversionTable_2
         Dim FName As String = ""
         Dim Fsize As Integer
         Dim readerStream As System.IO.FileStream = Nothing
+        Dim sr As System.IO.StreamReader = Nothing
         Dim ValueString As String
         Dim row As Integer
 
@@ -794,7 +796,7 @@ Friend Class CConversionTable_2
                         If Fsize > 0 Then
 
                             ' Create a StreamReader for the FileStream.
-                            Dim sr As New System.IO.StreamReader(FName)
+                            sr = New System.IO.StreamReader(FName)
                             Dim line As String
                             Dim tbl() As String
 
@@ -813,7 +815,7 @@ Friend Class CConversionTable_2
                                 tbl = line.Split(";"c)
                                 ' Both "." and "," become the current culture separator so that
                                 ' CDbl reads either form. A line with fewer than two fields
-                                ' throws, and the catch below ends the import without a message.
+                                ' throws, and the catch below ends the import with a message.
                                 tbl(0) = tbl(0).Replace(".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator)
                                 tbl(0) = tbl(0).Replace(",", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator)
 
@@ -881,6 +883,14 @@ Friend Class CConversionTable_2
                 End If
 
             Catch ex As Exception
+                AppEnvironment.ShowMessage(ex.Message, _
+                                            Translator.GetEntry("Ctrl_ExportImport"), _
+                                            MessageBoxButtons.OK, _
+                                            MessageBoxIcon.Exclamation, _
+                                            MessageBoxDefaultButton.Button1)
+            Finally
+                If sr IsNot Nothing Then sr.Close()
+                If readerStream IsNot Nothing Then readerStream.Close()
             End Try
         Else
             AppEnvironment.ShowMessage(Translator.GetEntry("msg_PrivateDialogDisabled"), _
