@@ -33,14 +33,15 @@ Public Class CPanelTests
         For i As Integer = 1 To 10
             m_Device.Value("DIAG_" & i) = (i + 0.12345).ToString(Globalization.CultureInfo.InvariantCulture)
         Next
-        ' a negative low limit: the panel's rounding fails in the answers' handler, each failure is told
+        ' a negative low limit is rounded like any other
         m_Device.Value("DIAG_5") = "-0.25"
         Using frame As CFrame = CDtmStartTests.StartFrame(m_Device), driver As New CUserDriver()
             Dim panel As Control = CUserDriver.Open(frame, "DiagnosticValues")
             CUserDriver.Find(Of Button)(panel, "btnUpdate").PerformClick()
             CUserDriver.PumpUntil(Function() frame.Dtm.Parameter("DIAG_10").Value = "10.12345")
-            Assert.Contains("overflow", driver.Messages(0))
-            ' the later answers still come: a later read shows the new low limit, rounded
+            Assert.Empty(driver.Messages)
+            Assert.Equal("-0.25", Shown(CUserDriver.Prm(panel, "Low limit")))
+            ' a later read shows the new low limit, rounded
             m_Device.Value("DIAG_5") = "5.12345"
             CUserDriver.Find(Of Button)(panel, "btnUpdate").PerformClick()
             CUserDriver.PumpUntil(Function() Shown(CUserDriver.Prm(panel, "Low limit")) = "5.123")

@@ -218,6 +218,7 @@ Imports DtmLib.LibTypesPrivate
     ''' <remarks>IKS.DTM.PrivateFunctions.InterfacesFunction interface definition.</remarks>
     Public Overrides Sub UpdateDataFromExternalControl(ByVal a_args() As IKS.DTM.PrivateFunctions.IFunctionArgument, ByVal a_env As IKS.DTM.PrivateFunctions.IAppEnvironment)
         Call MyBase.UpdateDataFromExternalControl(a_args, a_env)
+        m_DataFromExternalControlUpdated = True
     End Sub
     ''' <summary>
     ''' Send data from control to IsControlDB.
@@ -260,24 +261,21 @@ Imports DtmLib.LibTypesPrivate
         l_varDbl = a_args(2).DoubleValue
         ' Three decimals kept, e.g. 0.1234 * 1000 = 123.4 -> 123 -> 0.123.
         l_varDbl = l_varDbl * 1000
-        l_varUInt = CType(l_varDbl, UInt32)
-        l_varDbl = CType(l_varUInt, Double)
+        l_varDbl = Math.Round(l_varDbl)
         l_varDbl = l_varDbl / 1000
         a_args(2).DoubleValue = l_varDbl
 
         'LowLimit (0,13111=131)
         l_varDbl = a_args(4).DoubleValue
         l_varDbl = l_varDbl * 1000
-        l_varUInt = CType(l_varDbl, UInt32)
-        l_varDbl = CType(l_varUInt, Double)
+        l_varDbl = Math.Round(l_varDbl)
         l_varDbl = l_varDbl / 1000
         a_args(4).DoubleValue = l_varDbl
 
         'HighLimit(0,13111=131)
         l_varDbl = a_args(5).DoubleValue
         l_varDbl = l_varDbl * 1000
-        l_varUInt = CType(l_varDbl, UInt32)
-        l_varDbl = CType(l_varUInt, Double)
+        l_varDbl = Math.Round(l_varDbl)
         l_varDbl = l_varDbl / 1000
         a_args(5).DoubleValue = l_varDbl
 
@@ -285,8 +283,7 @@ Imports DtmLib.LibTypesPrivate
         l_varDbl = a_args(8).DoubleValue
         ' Two decimals kept, e.g. 2.834 * 100 = 283.4 -> 283 -> 2.83.
         l_varDbl = l_varDbl * 100
-        l_varUInt = CType(l_varDbl, UInt32)
-        l_varDbl = CType(l_varUInt, Double)
+        l_varDbl = Math.Round(l_varDbl)
         l_varDbl = l_varDbl / 100
         a_args(8).DoubleValue = l_varDbl
 
