@@ -68,6 +68,7 @@ Public Class CDielectric
     Private m_Prms(5) As CParameter
     Private m_SrcRaiseUpdate As CParameter
     Private m_DataFromExternalControlUpdated As Boolean
+    Private m_UploadPending As Boolean
 
     ''' <summary>
     ''' On failure the exception is swallowed and the slot stays Nothing, which SetLanguage
@@ -139,11 +140,13 @@ Public Class CDielectric
 
         If a_WithUploadFromDB Then
             'When UpdateDataFromExternalControl is called, the flag will be true!
-            Do
-            Loop Until m_DataFromExternalControlUpdated
-            ' The flag is now True, so the next UpdateDataFromExternalControl call takes the
-            ' Else branch and refreshes the parameters.
-            RaiseUpdateDataEvent()
+            If m_DataFromExternalControlUpdated Then
+                ' The flag is now True, so the next UpdateDataFromExternalControl call takes the
+                ' Else branch and refreshes the parameters.
+                RaiseUpdateDataEvent()
+            Else
+                m_UploadPending = True
+            End If
         Else
             UpdateGUI()
         End If
@@ -161,6 +164,10 @@ Public Class CDielectric
         If Not (m_DataFromExternalControlUpdated) Then
             MyBase.UpdateDataFromExternalControl(a_args, a_env)
             m_DataFromExternalControlUpdated = True
+            If m_UploadPending Then
+                m_UploadPending = False
+                RaiseUpdateDataEvent()
+            End If
         Else
             MyBase.UpdateDataToExternalControl(a_args, a_env)
             UpdateGUI()
