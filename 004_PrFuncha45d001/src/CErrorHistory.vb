@@ -324,7 +324,7 @@ Imports IKS.DTM.PrivateFunctions
         If a_WithUploadFromDB = True Then
 
             ' This blocks the calling thread until m_DataFromExternalControlUpdated becomes True.
-            ' Nothing in this class sets it, so it can only be released from outside.
+            ' It is set when the external control calls UpdateDataFromExternalControl.
             Do
                 'external event
             Loop Until m_DataFromExternalControlUpdated = True
@@ -354,6 +354,8 @@ Imports IKS.DTM.PrivateFunctions
     Public Overrides Sub UpdateDataFromExternalControl(ByVal a_args() As IKS.DTM.PrivateFunctions.IFunctionArgument, ByVal a_env As IKS.DTM.PrivateFunctions.IAppEnvironment)
 
         MyBase.UpdateDataFromExternalControl(a_args, a_env)
+
+        m_DataFromExternalControlUpdated = True
 
     End Sub
 
@@ -580,6 +582,8 @@ Imports IKS.DTM.PrivateFunctions
                 Me.FunctionArguments(25).Value = a_args.Value
             ElseIf strItem = Me.FunctionArguments(27).CommunicationItem Then
                 Me.FunctionArguments(27).Value = a_args.Value
+            ElseIf strItem = Me.FunctionArguments(29).CommunicationItem Then
+                Me.FunctionArguments(29).Value = a_args.Value
             End If
 
         Catch
