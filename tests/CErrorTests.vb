@@ -48,6 +48,8 @@ Public Class CErrorTests
             ' the transfer and the panel each report the failed read
             Click(frame, "btnUpdate", driver, 2)
             Assert.Equal(New String() {"Reading the error records failed.", "Reading the error records failed."}, driver.Messages.ToArray())
+            ' the last read stays shown after the failed one
+            Assert.True(CUserDriver.Find(Of Control)(frame, "FG").Visible)
             driver.Messages.Clear()
             m_Device.Connected = True
             ' below the service access level the DTM asks for the service password

@@ -19,6 +19,7 @@ Friend Class CErrorRecords
     Private m_EventsInfo As T_EventInfo
     Private m_TimeStamp As DateTime
     Private m_TelDataLen As Byte
+    Private m_GridWasVisible As Boolean
 
     Private Structure T_EventInfo
         Dim PowerOnTime As DateTime
@@ -367,6 +368,7 @@ Friend Class CErrorRecords
 
                 LastGroup = a_EventData(i).TimeGroup
                 Me.FG.Rows.Count += 1
+                Me.FG.Rows(i + a_TabRowIdx).Item(0) = ""
                 Me.FG.Rows(i + a_TabRowIdx).Item(1) = EmptyLine
                 Me.FG.Rows(i + a_TabRowIdx).Item(2) = EmptyLine
                 Me.FG.Rows(i + a_TabRowIdx).Item(3) = EmptyLine
@@ -454,6 +456,7 @@ Friend Class CErrorRecords
     End Sub
     Private Sub btnUpdate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUpdate.Click
         Dim MaxNumber As Byte
+        m_GridWasVisible = Me.FG.Visible
         Me.FG.Visible = False
         HBT_1.Init(Me.FunctionArguments, Me.AppEnvironment, 0)
 
@@ -476,6 +479,8 @@ Friend Class CErrorRecords
             HBT_1.Visible = True
             btnCancel.Visible = True
             SetButtonsState(False)
+        Else
+            Me.FG.Visible = m_GridWasVisible
         End If
     End Sub
 
@@ -506,6 +511,7 @@ Friend Class CErrorRecords
         HBT_1.Visible = False
         btnCancel.Visible = False
         SetButtonsState(True)
+        If a_Reason <> CHartBlockTransfer.eJobFinishedReason.Success Then Me.FG.Visible = m_GridWasVisible
 
         If a_Reason = CHartBlockTransfer.eJobFinishedReason.Success Then
             ' Raw data and timestamp are stored in the function arguments before parsing, so the
