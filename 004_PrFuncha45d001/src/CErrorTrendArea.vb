@@ -30,6 +30,7 @@ Partial Public Class CErrorTrendArea
     Private Const x_ValueLabelHeight As Integer = 15
     Private m_ErrorTrendItems() As CErrorTrendItem = New CErrorTrendItem() {}
     Private m_Blocknumber As Integer = 0
+    Private m_RecordBlocknumber As Integer = 0
     Private m_Mode As MConst.eAxisMode
     Private m_Blockalign As MConst.eBlockAlign = MConst.eBlockAlign.eba_AlignNumbersMiddle
     Private m_ValueLabelsTime As New ValueLabelsCollection
@@ -54,6 +55,7 @@ Partial Public Class CErrorTrendArea
         End Get
         Set(ByVal Value As MConst.eBlockAlign)
             Dim trendItem As CErrorTrendItem
+            m_Blockalign = Value
             For Each trendItem In m_ErrorTrendItems
                 trendItem.setBlockAlign(Value)
             Next
@@ -152,8 +154,8 @@ Partial Public Class CErrorTrendArea
 
 
         m_Blocknumber += 1
-        ' Max was set to 5 at start, so it only grows once more than five blocks exist.
-        If m_Blocknumber > 5 Then
+        ' Max was set to 5 at start, so it only grows once the block count passes it.
+        If m_Blocknumber > C1Chart1.ChartArea.AxisY.ScrollBar.Max Then
             C1Chart1.ChartArea.AxisY.ScrollBar.Max = m_Blocknumber
         End If
     End Sub
@@ -179,6 +181,7 @@ Partial Public Class CErrorTrendArea
             C1Chart1.ChartArea.AxisX.ValueLabels(i).Text = m_ErrorTrendItems(i).Name & " [0]"
         Next
         m_Blocknumber = 0
+        m_RecordBlocknumber = 0
     End Sub
 
     Public Sub setMode(ByVal a_Mode As MConst.eAxisMode) Implements IErrorTrend.setMode
@@ -255,20 +258,19 @@ Partial Public Class CErrorTrendArea
     End Sub
 
     Public Sub startNewRecord() Implements IErrorTrend.startNewRecord
-        Static s_Blocknumber As Integer = 0
         Dim trendItem As CErrorTrendItem
 
         ' At block 0 the records start in place. Later calls skip one block as a gap. For
         ' example, after three adds m_Blocknumber is 3, so records start at 4 and block 3 gets
-        ' no data or label. s_Blocknumber makes a repeated call without an add in between do
+        ' no data or label. m_RecordBlocknumber makes a repeated call without an add in between do
         ' nothing.
         If m_Blocknumber = 0 Then
             For Each trendItem In m_ErrorTrendItems
                 trendItem.StartNewRecord(m_Blocknumber)
             Next
-        ElseIf (m_Blocknumber <> s_Blocknumber) Then
+        ElseIf (m_Blocknumber <> m_RecordBlocknumber) Then
             m_Blocknumber += 1
-            s_Blocknumber = m_Blocknumber
+            m_RecordBlocknumber = m_Blocknumber
             For Each trendItem In m_ErrorTrendItems
                 trendItem.StartNewRecord(m_Blocknumber)
             Next
@@ -423,14 +425,16 @@ Partial Public Class CErrorTrendArea
         ' nothing.
         Static s_Scale As Double = 1
         Static s_Value As Double = 0
+        Dim l_ScaleChanged As Boolean = False
 
         If s_Scale <> C1Chart1.ChartArea.AxisY.ScrollBar.Scale Then
             s_Scale = C1Chart1.ChartArea.AxisY.ScrollBar.Scale
+            l_ScaleChanged = True
             RedrawValueLabels()
             CErrorTrendArea_Resize(Nothing, New System.EventArgs)
             C1Chart1.ChartArea.AxisX.ScrollBar.Scale = m_LeftScale
         End If
-        If (s_Scale <> C1Chart1.ChartArea.AxisY.ScrollBar.Scale) Or _
+        If l_ScaleChanged Or _
            (s_Value <> C1Chart1.ChartArea.AxisY.ScrollBar.Value) Then
             s_Value = C1Chart1.ChartArea.AxisY.ScrollBar.Value
             RaiseEvent ScaleChanged(C1Chart1.ChartArea.AxisY.ScrollBar.Scale, C1Chart1.ChartArea.AxisY.ScrollBar.Value)
