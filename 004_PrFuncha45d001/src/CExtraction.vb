@@ -29,7 +29,7 @@ Public Class CExtraction
             a_lng &= ".xml"
             ' The id lookup is done in "<base>_<language>.xml" when that file exists, otherwise in
             ' "<base>_eng.xml".
-            If (IO.File.Exists((a_FileName + "_" + a_lng).Replace("\", "\\"))) Then
+            If (IO.File.Exists(a_FileName + "_" + a_lng)) Then
                 a_FileName = a_FileName + "_" + a_lng
             Else
                 a_FileName += "_eng.xml"
