@@ -464,6 +464,7 @@ Friend Class CHBT_2
                                                   MessageBoxButtons.OK, _
                                                   MessageBoxIcon.Exclamation, _
                                                   MessageBoxDefaultButton.Button1)
+      CancelJob(If(m_JobCtrl.State = eStates.OpenPort, eJobFinishedReason.OpenPortFailed, eJobFinishedReason.TranfserError))
 
 
     End Try
@@ -511,6 +512,7 @@ Friend Class CHBT_2
                                                   MessageBoxButtons.OK, _
                                                   MessageBoxIcon.Exclamation, _
                                                   MessageBoxDefaultButton.Button1)
+      CancelJob(eJobFinishedReason.TranfserError)
     End Try
   End Sub
 
@@ -551,6 +553,7 @@ Friend Class CHBT_2
                                                   MessageBoxButtons.OK, _
                                                   MessageBoxIcon.Exclamation, _
                                                   MessageBoxDefaultButton.Button1)
+      CancelJob(eJobFinishedReason.TranfserError)
     End Try
   End Sub
 
@@ -594,6 +597,7 @@ Friend Class CHBT_2
                                                   MessageBoxButtons.OK, _
                                                   MessageBoxIcon.Exclamation, _
                                                   MessageBoxDefaultButton.Button1)
+      CancelJob(eJobFinishedReason.TranfserError)
     End Try
   End Sub
 
@@ -650,11 +654,11 @@ Friend Class CHBT_2
       m_RC.FromHex(l_len, l_WorkStr, 4)
 
       ' m_Req_Item(0) still holds the item of the last request sent, so a match here means this is
-      ' the reply to the 112.1 telegram and carries no data. Reading then starts at offset 0, and
-      ' the first data reply replaces DataString.
+      ' the reply to the 112.1 telegram and carries no data. Reading then starts at the data start
+      ' offset, and the first data reply replaces DataString.
       If m_Req_Item(0) = m_JobDef.Cmd112_Req1_Item Then
         m_JobCtrl.WaitPortHeader = True
-        SendCommand_112_Read(eFct.TransferData, 0)
+        SendCommand_112_Read(eFct.TransferData, m_JobCtrl.ActualDataOffset)
         Return True
       End If
 
@@ -683,7 +687,8 @@ Friend Class CHBT_2
         Return False
       End If
     Catch ex As Exception
-      Return False
+      CancelJob(eJobFinishedReason.TranfserError)
+      Return True
     End Try
 
     Return True
@@ -695,6 +700,7 @@ Friend Class CHBT_2
     m_JobCtrl.TaskFailed = True
     m_JobCtrl.FinishReason = a_reason
     If (m_Comm Is Nothing) = False Then m_Comm.abortAllAsync()
+    m_JobCtrl.State = eStates.NoAction
     RaiseEvent JobFinished(m_JobCtrl.FinishReason)
   End Sub
 
@@ -814,9 +820,9 @@ Friend Class CHBT_2
       ' The ReadyToClose reply leads to PortClosed. The reply to that raises JobFinished with
       ' FinishReason.
       Case eStates.ClosePort
-        SendCommand_111(m_JobDef.PortNo, eFct.PortClosed, m_JobDef.SegLen, 0S)
         m_JobCtrl.State = eStates.RaiseJobFinishEvent
         m_JobCtrl.FinishReason = eJobFinishedReason.Success
+        SendCommand_111(m_JobDef.PortNo, eFct.PortClosed, m_JobDef.SegLen, 0S)
 
 
       Case eStates.Transfer
@@ -830,12 +836,12 @@ Friend Class CHBT_2
         If NextTransfer(a_args) = False Then
           Select Case m_JobDef.PortNo
             Case 129
-              SendCommand_112_Write(eFct.ReadyToClose, m_JobCtrl.DataString.Length \ 2, m_JobCtrl.DataString)
               m_JobCtrl.State = eStates.ClosePort
+              SendCommand_112_Write(eFct.ReadyToClose, m_JobCtrl.DataString.Length \ 2, m_JobCtrl.DataString)
             Case Else
-              SendCommand_111(m_JobDef.PortNo, eFct.PortClosed, m_JobDef.SegLen, 0S)
               m_JobCtrl.State = eStates.RaiseJobFinishEvent
               m_JobCtrl.FinishReason = eJobFinishedReason.Success
+              SendCommand_111(m_JobDef.PortNo, eFct.PortClosed, m_JobDef.SegLen, 0S)
           End Select
         End If
 
