@@ -705,6 +705,7 @@ Friend Class CHartBlockTransfer
             m_Comm.readAsyncGroup(m_Req_Item, m_Req_Val, m_Res_Item)
         Catch ex As Exception
             m_AppEnv.ShowMessage("Error execution of Cmd 111 " & vbCrLf & ex.Message, "HART Block Transfer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+            CancelJob(eJobFinishedReason.TranfserError)
         End Try
 
     End Sub
@@ -734,6 +735,7 @@ Friend Class CHartBlockTransfer
             m_TimeStamp = Now
         Catch ex As Exception
             m_AppEnv.ShowMessage("Error execution of Cmd 112_1 " & vbCrLf & ex.Message, "HART Block Transfer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+            CancelJob(eJobFinishedReason.TranfserError)
         End Try
 
     End Sub
@@ -757,6 +759,7 @@ Friend Class CHartBlockTransfer
             m_Comm.readAsyncGroup(m_Req_Item, m_Req_Val, m_Res_Item)
         Catch ex As Exception
             m_AppEnv.ShowMessage("Error execution of Cmd 112 " & vbCrLf & ex.Message, "HART Block Transfer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+            CancelJob(eJobFinishedReason.TranfserError)
         End Try
 
     End Sub
@@ -805,6 +808,7 @@ Friend Class CHartBlockTransfer
             m_Comm.readAsyncGroup(m_Req_Item, m_Req_Val, m_Res_Item)
         Catch ex As Exception
             m_AppEnv.ShowMessage("Error execution of Cmd 112 " & vbCrLf & ex.Message, "HART Block Transfer", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+            CancelJob(eJobFinishedReason.TranfserError)
         End Try
 
     End Sub
@@ -848,7 +852,8 @@ Friend Class CHartBlockTransfer
         ' Progress counts hex characters, two per byte.
         ProgBar.SetValue(0, 0, m_JobDef.DataLength * 2)
         SendCommand_111(m_JobDef.PortNo, eFct.OpenPort, m_JobDef.SegLen, 0)
-        Return True
+        ' A failed send has already ended the job through CancelJob.
+        Return m_JobCtrl.State <> eStates.NoAction
 
     End Function
 
@@ -925,6 +930,7 @@ Friend Class CHartBlockTransfer
             End If
 
         Catch ex As Exception
+            m_JobCtrl.TaskFailed = True
             Return False
         End Try
 
@@ -1017,9 +1023,11 @@ Friend Class CHartBlockTransfer
                     ' here, then PortClosed from ReadAsyncEvent.
                     Case eStates.Transfer
                         m_JobCtrl.State = eStates.ClosePort
-                        ' Port 129 sends its close request in the write form.
+                        m_JobCtrl.TaskFailed = True
+                        ' Port 129 gets no ReadyToClose, which would hand the partly written data over:
+                        ' the job ends as after a cancel, and the next open resets the port.
                         If m_JobDef.PortNo = 129 Then
-                            SendCommand_112_Write(eFct.ReadyToClose, 0, "")
+                            CancelJob(eJobFinishedReason.TranfserError)
                             Exit Sub
                         End If
                         SendCommand_112_Read(eFct.ReadyToClose, 0)
@@ -1074,11 +1082,11 @@ Friend Class CHartBlockTransfer
                 m_JobCtrl.State = eStates.Transfer
                 SendCommand_112_1()
             ' Reached after the port-129 ReadyToClose reply or after an error during transfer.
-            ' Success is recorded once PortClosed has been sent.
+            ' Success, or TranfserError after a failed transfer, is recorded before PortClosed is sent.
             Case eStates.ClosePort
-                SendCommand_111(m_JobDef.PortNo, eFct.PortClosed, m_JobDef.SegLen, 0)
                 m_JobCtrl.State = eStates.RaiseJobFinishEvent
-                m_JobCtrl.FinishReason = eJobFinishedReason.Success
+                m_JobCtrl.FinishReason = If(m_JobCtrl.TaskFailed, eJobFinishedReason.TranfserError, eJobFinishedReason.Success)
+                SendCommand_111(m_JobDef.PortNo, eFct.PortClosed, m_JobDef.SegLen, 0)
 
             Case eStates.Transfer
                 ' Gather Read Item data into JobCtrl
@@ -1095,12 +1103,12 @@ Friend Class CHartBlockTransfer
                             ' pulls it back and sends the last TelDataLen bytes again with
                             ' function ReadyToClose. Port 129 then passes through ClosePort, which
                             ' adds one round trip compared with the read ports.
-                            SendCommand_112_Write(eFct.ReadyToClose, m_JobCtrl.DataString.Length \ 2, m_JobCtrl.DataString)
                             m_JobCtrl.State = eStates.ClosePort
+                            SendCommand_112_Write(eFct.ReadyToClose, m_JobCtrl.DataString.Length \ 2, m_JobCtrl.DataString)
                         Case Else
-                            SendCommand_111(m_JobDef.PortNo, eFct.PortClosed, m_JobDef.SegLen, 0)
                             m_JobCtrl.State = eStates.RaiseJobFinishEvent
-                            m_JobCtrl.FinishReason = eJobFinishedReason.Success
+                            m_JobCtrl.FinishReason = If(m_JobCtrl.TaskFailed, eJobFinishedReason.TranfserError, eJobFinishedReason.Success)
+                            SendCommand_111(m_JobDef.PortNo, eFct.PortClosed, m_JobDef.SegLen, 0)
                     End Select
 
                 End If
@@ -1164,14 +1172,14 @@ Friend Class CHartBlockTransfer
 
 
     ''' <summary>
-    ''' Locked reads and writes Enabled directly, so Locked True leaves the control enabled.
+    ''' Locked is the inverse of Enabled, so Locked True disables the control.
     ''' </summary>
     Public Property Locked() As Boolean Implements IExternGUIControl2.Locked
         Get
-            Return Me.Enabled
+            Return Not Me.Enabled
         End Get
         Set(ByVal Value As Boolean)
-            Me.Enabled = Value
+            Me.Enabled = Not Value
         End Set
     End Property
     Protected ReadOnly Property ManufacturerInfo() As JALDETO.GUI.CManufacturerInfo
