@@ -113,6 +113,29 @@ Public Class CTrendTests
     End Sub
 
     <Fact>
+    Public Sub LevelTrendOpenedAfterRecordingShowsMetres()
+        Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
+            frame.Dtm.Parameter("TREND_LENGTH_DISPLAY").Value = "0"
+            frame.Dtm.OpenFunction("DeviceTrend")
+            driver.AnswerFile(Path.Combine(m_Dir, "m.dat"))
+            Record(frame, 2)
+            Dim container As Object = frame.Dtm.OpenPanel
+            Dim menu As ContextMenu = CType(container.GetType().GetProperty("ctm_TrendSelection", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(container), ContextMenu)
+            For Each entry As MenuItem In menu.MenuItems
+                For Each item As MenuItem In If(entry.IsParent, entry.MenuItems.Cast(Of MenuItem)().ToArray(), {entry})
+                    item.PerformClick()
+                Next
+            Next
+            CUserDriver.Pump(300)
+            Dim first As PrFunc_ha45d001.CDeviceTrendStructures.SNumericalData = CType(container, PrFunc_ha45d001.IDeviceTrendContainer).GetNumericalData(0)
+            Dim view As Form = CUserDriver.Find(Of Panel)(frame, "pnl_TrendArea").Controls.OfType(Of Form)().First(Function(f) f.Controls.Find("pnl_TrendControl", True)(0).Controls(0).GetType().Name = "CLvlDistTrend")
+            Dim chart As C1.Win.C1Chart.C1Chart = CType(view.Controls.Find("C1Chart1", True)(0), C1.Win.C1Chart.C1Chart)
+            ' level 3.2 m in a 12.5 m tank, shown in metres
+            Assert.Equal(Of Object)({"[m]", CDbl(first.valLevel) / 1000, 12.5}, {chart.ChartArea.AxisY.Text.Substring(chart.ChartArea.AxisY.Text.IndexOf("["c)), chart.ChartGroups(0).ChartData.SeriesList(0).Y(0), chart.ChartArea.AxisY.ScrollBar.Max})
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub EachViewOpensFromTheTrendMenuAndShowsAValueOfTheRecordedBlocks()
         m_Device.Value("REFLECTION") = "65"
         Using frame As CFrame = StartTrend(), driver As New CUserDriver()

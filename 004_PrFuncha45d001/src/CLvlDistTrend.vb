@@ -146,12 +146,9 @@ Partial Public Class CLvlDistTrend
             m_LengthUnitCode = l_ConfigArray(l_ConfigArray.Length - 1).DisplayLengthUnit
             CTrendControl1.YAxisCaption = m_YAxisTranslation & " [" & GetUnitText(m_LengthUnitCode) & "]"
 
-            ' GetMaxYValue and GetMinYValue give millimetres, which are converted to the display
-            ' unit here. For example, 5000 with display code 0 gives a maximum of 5.
-            m_Trends.YMax = GetTankHeightInDisplayUnit(GetMaxYValue(), l_ConfigArray(l_ConfigArray.Length - 1).LengthUnit, _
-                                                       l_ConfigArray(l_ConfigArray.Length - 1).DisplayLengthUnit)
-            m_Trends.YMin = GetTankHeightInDisplayUnit(GetMinYValue(), l_ConfigArray(l_ConfigArray.Length - 1).LengthUnit, _
-                                                       l_ConfigArray(l_ConfigArray.Length - 1).DisplayLengthUnit)
+            ' GetMaxYValue and GetMinYValue already give values in the display unit.
+            m_Trends.YMax = GetMaxYValue()
+            m_Trends.YMin = GetMinYValue()
         Else
             m_Trends.YMin = 0
             m_Trends.YMax = 10
@@ -254,10 +251,14 @@ Partial Public Class CLvlDistTrend
 
         Dim l_TimeStart As Date = Nothing
         Dim l_Data As CDeviceTrendStructures.SNumericalData
+        If m_TrendContainer.Count > 0 Then
+            Dim l_ConfigArray() As CDeviceTrendStructures.SConfiguration = m_TrendContainer.Configuration
+            m_LengthUnitCode = l_ConfigArray(l_ConfigArray.Length - 1).DisplayLengthUnit
+        End If
         For i As Int32 = 0 To m_TrendContainer.Count - 1
             l_Data = m_TrendContainer.GetNumericalData(i)
-            m_Trends.Trends(0).Values(i) = l_Data.valLevel
-            m_Trends.Trends(1).Values(i) = l_Data.valDistance
+            m_Trends.Trends(0).Values(i) = GetNewUnitValue(l_Data.valLevel, m_LengthUnitCode)
+            m_Trends.Trends(1).Values(i) = GetNewUnitValue(l_Data.valDistance, m_LengthUnitCode)
 
             m_Trends.TimeStamps(i) = m_TrendContainer.GetTimeStamp(i)
         Next
@@ -383,7 +384,7 @@ Partial Public Class CLvlDistTrend
 
     ''' <summary>Function to determin the maximum Y value of trends
     ''' and the tank height if it is higher.</summary>
-    ''' <returns>The max Y value in mm order or 0.0!!!</returns>
+    ''' <returns>The max Y value in display unit order or 0.0!!!</returns>
     Private Function GetMaxYValue() As Double
         Dim l_ActLvl As Double
         ' Because the search starts at Double.MinValue, an empty configuration list with no trend
@@ -393,7 +394,8 @@ Partial Public Class CLvlDistTrend
         'Check maximum tank height
         For Each l_ConfigData As CDeviceTrendStructures.SConfiguration In m_TrendContainer.Configuration
             ' A tank height in a unit without a case counts as 0.
-            l_ActLvl = GetLengthValueInMillimeters(l_ConfigData.TankHeight, l_ConfigData.LengthUnit)
+            l_ActLvl = GetTankHeightInDisplayUnit(GetLengthValueInMillimeters(l_ConfigData.TankHeight, l_ConfigData.LengthUnit), _
+                                                  l_ConfigData.LengthUnit, m_LengthUnitCode)
             If l_ActLvl > l_MaxVal Then
                 l_MaxVal = l_ActLvl
             End If
@@ -414,7 +416,7 @@ Partial Public Class CLvlDistTrend
     ''' and 0.0. The Y-min value (zero point) could only change with a 
     ''' config change (new tankheight) In any other case the y-value
     ''' is always zero!!!!</summary>
-    ''' <returns>The min Y value in mm order or 0.0!!!</returns>
+    ''' <returns>The min Y value in display unit order or 0.0!!!</returns>
     Private Function GetMinYValue() As Double
         ' The result is never above 0; only negative trend values lower it.
         Dim l_MinVal As Double = 0
