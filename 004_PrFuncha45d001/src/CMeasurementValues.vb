@@ -95,7 +95,7 @@ Imports JALDETO.TURBO
 
             Case 5
                 'Feet, inch 1/16
-                Dim h As Double = a_value * 0.0254
+                Dim h As Double = a_value / 25.4
                 Dim ft As Double = h Mod 12
                 Dim fraction As Double = ft Mod 1
                 Dim fractionNumerator As Double = ((fraction * 16) Mod 1)
@@ -107,7 +107,7 @@ Imports JALDETO.TURBO
 
             Case 6
                 'Feet, inch 1/32
-                Dim h As Double = a_value * 0.0254
+                Dim h As Double = a_value / 25.4
                 Dim ft As Double = h Mod 12
                 Dim fraction As Double = ft Mod 1
                 Dim fractionNumerator As Double = ((fraction * 32) Mod 1)
