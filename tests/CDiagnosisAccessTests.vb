@@ -20,7 +20,8 @@ Public Class CDiagnosisAccessTests
             Else
                 Dim key As Control = keypad.Controls("Label" & (i + 1))
                 CUserDriver.Raise(key, "MouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
-                CUserDriver.Raise(key, "MouseUp", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+                ' a key the press has disabled gets no mouse-up, as on screen
+                If key.Enabled Then CUserDriver.Raise(key, "MouseUp", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
             End If
         Next
         CUserDriver.Pump(100)
@@ -159,7 +160,7 @@ Public Class CDiagnosisAccessTests
             Assert.Equal(TTreeItemFlags.TIF_ENABLED Or TTreeItemFlags.TIF_FIRMWARE_DISABLED, frame.Dtm.Parameter("TI_SUPERVISOR").TreeItemFlags)
             Dim tree As TreeView = frame.DtmGUI.NavigationArea.TreeView
             Assert.Empty(tree.Nodes.Find("ChangePassword", True))
-            ' logged in again, change password shows
+            ' logged in again, change password shows; the code begins with the key the last code ended on
             EnterCode(frame, "txtEnterPassword", "231102")
             CUserDriver.PumpUntil(Function() driver.Messages.FindAll(Function(m) m = CUserDriver.Translated(frame, "msg_PasswordAccepted")).Count = 2)
             Assert.NotEmpty(tree.Nodes.Find("ChangePassword", True))

@@ -57,9 +57,9 @@ Friend Class CPanelButtons
 #Region "Public Methods"
 
   Public Sub UnPressAllButtons()
-    Dim eButton As TButtonInfo
-    For Each eButton In m_Buttons
-      SetButtonState(eButton, PrFunc_ha45d001.CPanelButtons.eButtonState.Active)
+    Dim i As Integer
+    For i = LBound(m_Buttons) To UBound(m_Buttons)
+      SetButtonState(m_Buttons(i), PrFunc_ha45d001.CPanelButtons.eButtonState.Active)
     Next
   End Sub
 
