@@ -510,11 +510,11 @@ Imports PrFunc_ha45d001.Functions
     Handles m_MenuItemDefault.Click, m_MenuItemLower.Click, m_MenuItemUpper.Click
 
         Try
-            ' Index is the item's position in ContextMenu1, not which item was clicked. Cases 0, 1
-            ' and 2 mean default, lower and upper only in the order UpdateParameter adds them.
-            Select Case CType(sender, MenuItem).Index
+            ' The clicked item is matched by reference, so each entry sets its own value whichever
+            ' of the items UpdateParameter added.
+            Select Case True
 
-                Case 0
+                Case sender Is m_MenuItemDefault
 
                     If m_ParameterType = LibTypesPublic.eParameterType.ComboBox Then
                         ' Rebuilds the list and selects the row whose stored value equals the
@@ -528,11 +528,11 @@ Imports PrFunc_ha45d001.Functions
                         Me.TextBox1.Text = m_DefaultValue
                     End If
 
-                Case 1
+                Case sender Is m_MenuItemLower
 
                     Me.TextBox1.Text = m_MinValue
 
-                Case 2
+                Case sender Is m_MenuItemUpper
 
                     Me.TextBox1.Text = m_MaxValue
 
