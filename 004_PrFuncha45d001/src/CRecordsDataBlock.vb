@@ -426,8 +426,8 @@ Friend Class CRecordsDataBlock
                             SetDataToArray(arr, BLOCK_HEADER_LENGTH + 8 + (8 * index), a_args(a_off + eConversionData.VolumeValues + (index)).DoubleValue)
                         Next
                 End Select
-                CreateBlock(arr, 0)
                 m_BlockInvalid = False
+                CreateBlock(arr, 0)
             End If
 
         Catch ex As Exception
@@ -913,9 +913,10 @@ Friend Class CRecordsDataBlock
                 str_len = a_Len
             End If
             For index = 0 To str_len - 1
-                ' A character above 255 makes CByte throw. The exception is swallowed and nothing
-                ' is written for the whole string.
-                buf(index) = CByte(AscW(a_str.Chars(index)))
+                ' A character above 255 is stored as "?" (63).
+                Dim code As Int32 = AscW(a_str.Chars(index))
+                If code > 255 Then code = 63
+                buf(index) = CByte(code)
             Next
             For index = str_len To a_Len - 1
                 buf(index) = 32
