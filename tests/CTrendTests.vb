@@ -113,6 +113,28 @@ Public Class CTrendTests
     End Sub
 
     <Fact>
+    Public Sub LoadingASecondFileShowsItsOwnTimeStamps()
+        Using frame As CFrame = StartTrend(), driver As New CUserDriver()
+            driver.AnswerFile(Path.Combine(m_Dir, "a.dat"))
+            Record(frame, 2)
+            Dim n As Integer = Blocks(frame)
+            ' after clearing, the second recording goes to a new file
+            CUserDriver.Find(Of Button)(frame, "btn_ClearAllData").PerformClick()
+            driver.AnswerFile(Path.Combine(m_Dir, "b.dat"))
+            Record(frame, n)
+            Assert.Equal(n, Blocks(frame))
+            Dim trend As PrFunc_ha45d001.IDeviceTrendContainer = CType(frame.Dtm.OpenPanel, PrFunc_ha45d001.IDeviceTrendContainer)
+            driver.AnswerFile(Path.Combine(m_Dir, "a.dat"))
+            CUserDriver.Find(Of Button)(frame, "btn_LoadFile").PerformClick()
+            Dim lastA As Date = trend.GetTimeStamp(n - 1)
+            driver.AnswerFile(Path.Combine(m_Dir, "b.dat"))
+            CUserDriver.Find(Of Button)(frame, "btn_LoadFile").PerformClick()
+            Assert.Equal(n, trend.Count)
+            Assert.True(trend.GetTimeStamp(0) > lastA)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub LevelTrendOpenedAfterRecordingShowsMetres()
         Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
             frame.Dtm.Parameter("TREND_LENGTH_DISPLAY").Value = "0"

@@ -127,7 +127,7 @@ Friend Class CRecordsFile
 
         End Sub
 
-        Private Sub ResetRecord(ByVal a_rec As T_RECORD_INFO)
+        Private Sub ResetRecord(ByRef a_rec As T_RECORD_INFO)
 
             a_rec.RecordsNum = 0
             a_rec.FirstIndex = 0
@@ -421,6 +421,7 @@ Friend Class CRecordsFile
         Catch ex As Exception
         End Try
 
+        m_RecMode = eRecorderMode.NotActive
         Return True
     End Function
 
@@ -433,9 +434,9 @@ Friend Class CRecordsFile
         ' Try, so a parse failure reaches the caller.
         m_TelDataLen = Byte.Parse(a_args(MAX_TEL_DATA_LEN).IntValue.ToString)
         ReDim Preserve a_FileHeaderInfo(2)
-        FileId = a_FileHeaderInfo(0)
-        FileComment = a_FileHeaderInfo(1)
-        DeviceDescription = a_FileHeaderInfo(2)
+        FileId = If(a_FileHeaderInfo(0), "")
+        FileComment = If(a_FileHeaderInfo(1), "")
+        DeviceDescription = If(a_FileHeaderInfo(2), "")
         Try
             m_BasicFileName = Path.GetFileName(a_FileName)
             ' Leaves the directory with its trailing separator, for example "D:\data\run.rec"
@@ -521,7 +522,6 @@ Friend Class CRecordsFile
                 ' Writes the header, then configuration, conversion and empty-spectrum blocks
                 ' built from a_args.
                 LoadInitialBlocks(True, True, True, dt, a_args)
-                LoadInitialBlocks(True, True, False, dt, a_args)
 
                 '.-------------------------------------------------------------------------------------------------
                 'initiate the input state machine
@@ -538,9 +538,11 @@ Friend Class CRecordsFile
             ' acts only for a running recording.
             m_RecMode = eRecorderMode.Recorder
             m_RestoreTransactions = True
+            Return True
 
         Catch ex As Exception
             m_RecMode = eRecorderMode.NotActive
+            If (Not m_FileInfo Is Nothing) AndAlso (Not m_FileInfo(m_FileInfo.Length - 1).Stream Is Nothing) Then m_FileInfo(m_FileInfo.Length - 1).Stream.Close()
             Return False
         End Try
     End Function
@@ -579,9 +581,15 @@ Friend Class CRecordsFile
 
             End With
             m_RecMode = eRecorderMode.NotActive
+            Return True
 
         Catch ex As Exception
-
+            m_RecMode = eRecorderMode.NotActive
+            Try
+                If (Not m_FileInfo(m_FileInfo.Length - 1).Stream Is Nothing) Then m_FileInfo(m_FileInfo.Length - 1).Stream.Close()
+            Catch
+            End Try
+            Return False
         End Try
 
     End Function
@@ -597,6 +605,8 @@ Friend Class CRecordsFile
         If m_SessionInvalid = True Then
             If ShowInfoAboutCorruptedFilesAndContinue(m_FileInfo, a_env) = False Then Return False
         End If
+
+        m_TimeStamps = Nothing
 
         With m_FileInfo(0)
 
@@ -634,7 +644,7 @@ Friend Class CRecordsFile
 
             Catch ex As Exception
                 a_env.ShowMessage(ex.Message, " ", MessageBoxButtons.OK, MessageBoxIcon.Stop, MessageBoxDefaultButton.Button1)
-                .Stream.Close()
+                If (Not .Stream Is Nothing) Then .Stream.Close()
             End Try
         End With
 
@@ -1101,7 +1111,7 @@ Friend Class CRecordsFile
 
         Catch ex As Exception
             fi.Invalid = True
-            fs.Close()
+            If (Not fs Is Nothing) Then fs.Close()
         End Try
         Return (fi)
     End Function
@@ -1246,7 +1256,7 @@ Friend Class CRecordsFile
             ReDim Preserve dba(dba.Length - 2)
 
         Catch ex As Exception
-            fs.Close()
+            If (Not fs Is Nothing) Then fs.Close()
             GetDataBlocks = Nothing
             Return GetDataBlocks
         End Try
@@ -1864,46 +1874,54 @@ Friend Class CRecordsFile
         ' Writes a single new file; an existing file of that name is truncated.
         OpenRecordingFile(0)
 
-        ' The counters are written to the header before the blocks and are not rewritten, so
-        ' the file holds these preset values.
-        m_HeaderSection.Counters.ConfigDataBlockNum = 1
-        m_HeaderSection.Counters.ConversionDataBlockNum = 1
-        If (a_args(PORT_128_ESDATA).Value <> "") Then m_HeaderSection.Counters.EmptySpectrumDataBlockNum = 1
-        If a_Comment <> "" Then m_HeaderSection.Counters.CommentDataBlockNum = 1
+        Try
+            ' The counters are written to the header before the blocks and are not rewritten, so
+            ' the file holds these preset values.
+            m_HeaderSection.Counters.ConfigDataBlockNum = 1
+            m_HeaderSection.Counters.ConversionDataBlockNum = 1
+            If (a_args(PORT_128_ESDATA).Value <> "") Then m_HeaderSection.Counters.EmptySpectrumDataBlockNum = 1
+            If a_Comment <> "" Then m_HeaderSection.Counters.CommentDataBlockNum = 1
 
-        FileHeader_UpdateFileInfo()
+            FileHeader_UpdateFileInfo()
 
-        WriteToFile(0, m_HeaderInfo)
+            WriteToFile(0, m_HeaderInfo)
 
-        FileHeader_UpdateDeviceID(a_args, 0)
-        WriteToFile(HEADER_INFO_SECTION_SIZE, m_HeaderDeviceID)
+            FileHeader_UpdateDeviceID(a_args, 0)
+            WriteToFile(HEADER_INFO_SECTION_SIZE, m_HeaderDeviceID)
 
-        FileHeader_UpdateHeaderCounters()
-        WriteToFile(160, m_HeaderCounters)
+            FileHeader_UpdateHeaderCounters()
+            WriteToFile(160, m_HeaderCounters)
 
-        Dim dt As DateTime = DateTime.Now
-        Dim cdb As New CRecordsDataBlock
-        Dim ldba(-1) As Byte
+            Dim dt As DateTime = DateTime.Now
+            Dim cdb As New CRecordsDataBlock
+            Dim ldba(-1) As Byte
 
-        AddBlockToFile(CRecordsDataBlock.eBlockID.ConfigurationData, dt, a_args)
-        AddBlockToFile(CRecordsDataBlock.eBlockID.ConversionData, dt, a_args)
+            AddBlockToFile(CRecordsDataBlock.eBlockID.ConfigurationData, dt, a_args)
+            AddBlockToFile(CRecordsDataBlock.eBlockID.ConversionData, dt, a_args)
 
-        ' The empty-spectrum block is built directly and written only when Init accepts the
-        ' string. It does not change the counters.
-        cdb.Init(CRecordsDataBlock.eBlockID.EmptySpectrumData, dt, a_args(PORT_128_ESDATA).Value)
-        If cdb.IsBlockInvalid = False Then
-            cdb.GetBlockData(m_EmptySpectrumDataBlock)
-            WriteToFile(Int32.MaxValue, m_EmptySpectrumDataBlock)
-        End If
+            ' The empty-spectrum block is built directly and written only when Init accepts the
+            ' string. It does not change the counters.
+            cdb.Init(CRecordsDataBlock.eBlockID.EmptySpectrumData, dt, a_args(PORT_128_ESDATA).Value)
+            If cdb.IsBlockInvalid = False Then
+                cdb.GetBlockData(m_EmptySpectrumDataBlock)
+                WriteToFile(Int32.MaxValue, m_EmptySpectrumDataBlock)
+            End If
 
-        If a_Comment <> "" Then
-            cdb.Init(CRecordsDataBlock.eBlockID.CommentData, a_Comment)
-            cdb.GetBlockData(ldba)
-            WriteToFile(Int32.MaxValue, ldba)
-        End If
+            If a_Comment <> "" Then
+                cdb.Init(CRecordsDataBlock.eBlockID.CommentData, a_Comment)
+                cdb.GetBlockData(ldba)
+                WriteToFile(Int32.MaxValue, ldba)
+            End If
 
-        'close the file
-        m_FileInfo(m_FileInfo.Length - 1).Stream.Close()
+            'close the file
+            m_FileInfo(m_FileInfo.Length - 1).Stream.Close()
+
+        Catch ex As Exception
+            If (Not m_FileInfo(m_FileInfo.Length - 1).Stream Is Nothing) Then m_FileInfo(m_FileInfo.Length - 1).Stream.Close()
+            Throw
+        End Try
+
+        Return True
 
     End Function
 
