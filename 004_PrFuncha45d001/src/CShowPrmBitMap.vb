@@ -56,7 +56,9 @@ Friend Class CShowPrmBitMap
         FileName = FileName.Replace("\", IO.Path.DirectorySeparatorChar)
         With PictureBox1
             Try
+                Dim oldImage As System.Drawing.Image = .Image
                 .Image = System.Drawing.Image.FromFile(FileName)
+                If oldImage IsNot Nothing Then oldImage.Dispose()
                 Me.Visible = True
                 result = True
             Catch ex As Exception
