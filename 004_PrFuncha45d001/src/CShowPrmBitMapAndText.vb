@@ -56,7 +56,9 @@ Friend Class CShowPrmBitMapAndText
                 If FileName <> "" Then
                     FileName = AppEnvironment.AppPath & "\Resources\PrivateImages\" & FileName
                     FileName = FileName.Replace("\", IO.Path.DirectorySeparatorChar)
+                    Dim oldImage As System.Drawing.Image = .Image
                     .Image = System.Drawing.Image.FromFile(FileName)
+                    If oldImage IsNot Nothing Then oldImage.Dispose()
                     .Visible = True
                 End If
             Catch ex As Exception
