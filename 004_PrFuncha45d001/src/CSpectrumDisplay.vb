@@ -762,9 +762,11 @@ Public Class CSpectrumDisplay
         points(6) = points(0)
         ' The clip cuts off the parts scrolled out of the plot area. ResetClip restores full
         ' drawing for the chart's own painting.
-        a_Graphics.Clip = New Region(New Rectangle(ax_minX, ax_maxY, ax_maxX - ax_minX, ax_minY - ax_maxY))
-        a_Graphics.FillPolygon(m_BrushBottom, points)
-        a_Graphics.ResetClip()
+        Using clipRegion As New Region(New Rectangle(ax_minX, ax_maxY, ax_maxX - ax_minX, ax_minY - ax_maxY))
+            a_Graphics.Clip = clipRegion
+            a_Graphics.FillPolygon(m_BrushBottom, points)
+            a_Graphics.ResetClip()
+        End Using
     End Sub
 
     ''' <summary>Draws the chart spectrum</summary>
@@ -864,7 +866,7 @@ Public Class CSpectrumDisplay
             For i = 0 To 5
                 ' - draw multi reflection indexes of corr. signal
                 If (m_SpectInternal.MreActive) And Not (m_SpectInternal.MreInd(i) = 0) Then
-                    reflLbl(i).AttachMethodData.SeriesIndex = 0
+                    reflLbl(i).AttachMethodData.SeriesIndex = 1
                     reflLbl(i).AttachMethodData.PointIndex = m_SpectInternal.MreInd(i)
                     reflLbl(i).Text = i.ToString
                     reflLbl(i).Visible = True
