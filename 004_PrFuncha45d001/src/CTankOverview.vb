@@ -263,7 +263,10 @@ Public Class CTankOverview
             l_AnalogSignal = m_TrendContainer.GetAnalogSignal(m_TrendContainer.Count - 1)
 
             'dimension data array
-            Dim l_ArrayLength As Integer = l_AnalogSignal.sigField.Length \ 2
+            Dim l_ArrayLength As Integer = 0
+            If Not l_AnalogSignal.sigField Is Nothing Then
+                l_ArrayLength = l_AnalogSignal.sigField.Length \ 2
+            End If
             ' Each spectrum line takes two bytes, read with BitConverter in the machine's byte
             ' order. An odd trailing byte is ignored.
             ReDim l_CorrectedSpectrum.espCmplx(l_ArrayLength - 1)
@@ -642,7 +645,7 @@ Public Class CTankOverview
 
     Private Sub C1Chart1_DrawDataSeries(ByVal sender As Object, ByVal e As C1.Win.C1Chart.DrawDataSeriesEventArgs) Handles C1Chart1.DrawDataSeries
         'this sub draws the steps in tank diagram
-        If Not m_TrendContainer Is Nothing Then
+        If Not m_TrendContainer Is Nothing AndAlso m_TrendContainer.Count > 0 Then
 
             'Update the display frame 
             If Not TankViewUpdated Then
