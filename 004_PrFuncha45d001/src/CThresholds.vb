@@ -174,8 +174,11 @@ Public Class CThresholds
         If a_WithUploadFromDB = True Then
             ' Returns only after UpdateDataFromExternalControl has set the flag, whether that
             ' happens inside the raised event or on another thread.
-            Do
-            Loop Until Me.m_DataFromExternalControlUpdated = True
+            Do Until Me.m_DataFromExternalControlUpdated = True
+                System.Windows.Forms.Application.DoEvents()
+                System.Threading.Thread.Sleep(1)
+                System.Threading.Thread.MemoryBarrier()
+            Loop
             Me.RaiseUpdateDataEvent()
         Else
             UpdateGUI()
