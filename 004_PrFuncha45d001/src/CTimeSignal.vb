@@ -210,7 +210,7 @@ Imports IXRIRIO.CommonTools2
 
             ' Each channel takes two bytes, so an odd trailing byte is dropped. Example: 1024
             ' bytes give 512 channels.
-            Dim spectrumLength As Integer = lastSignals.sigField.Length \ 2
+            Dim spectrumLength As Integer = If(lastSignals.sigField Is Nothing, 0, lastSignals.sigField.Length \ 2)
 
             ReDim newSpectSignals.espCmplx(spectrumLength - 1)
 
@@ -236,6 +236,7 @@ Imports IXRIRIO.CommonTools2
                 ' The header shows the last record's timestamp; the check below may append a
                 ' message to it.
                 .Text = Convert.ToString(m_TrendContainer.GetTimeStamp(m_TrendContainer.Count - 1))
+                Me.C1Chart1.ChartArea.Visible = True
                 ' The length check must come first because Substring(9, 3) throws
                 ' ArgumentOutOfRangeException on strings shorter than 12 characters.
                 If m_TrendContainer.GetDeviceConverterVersion().ToString().Length >= 12 Then
@@ -328,6 +329,7 @@ Imports IXRIRIO.CommonTools2
                 MaxAmplitude = Convert.ToInt32(m_MaxYScrollValueInCurrentRecordingFile)
             End If
             ' on ajoute la zone de plage d'amplitude courante
+            Me.C1Chart1.ChartArea.PlotArea.AlarmZones.Clear()
 
             '-------------------------------------
             'Search Window zone (start)
@@ -530,6 +532,7 @@ Imports IXRIRIO.CommonTools2
             lastData = m_TrendContainer.GetNumericalData(m_TrendContainer.Count - 1)
 
             ' ajoute le seuil de discrimination
+            Me.C1Chart1.ChartGroups.Group1.ChartData.SeriesList.Clear()
             Me.C1Chart1.ChartGroups.Group1.ChartData.SeriesList.AddNewSeries()
             Me.C1Chart1.ChartGroups.Group1.ChartData.SeriesList(0).LineStyle.Color = Color.Violet
             Me.C1Chart1.ChartGroups.Group1.ChartData.SeriesList(0).SymbolStyle.Shape = C1.Win.C1Chart.SymbolShapeEnum.None

@@ -504,6 +504,11 @@ Namespace Global.C1.Win.C1Chart
       m_List.Add(l_Z)
       Return l_Z
     End Function
+
+    ''' <summary>Removes every zone.</summary>
+    Public Sub Clear()
+      If m_List.Count > 0 Then m_List.Clear() : Changed()
+    End Sub
   End Class
 
   ''' <summary>A rectangle in data coordinates: X from NearExtent to FarExtent, Y from LowerExtent to UpperExtent.</summary>
