@@ -374,6 +374,7 @@ Public Class CTrendContainer
             If Not (trendType.GetInterface("IDeviceTrendControl") Is Nothing) Then
                 trendControlInstance = CType(trendType.InvokeMember("", BindingFlags.CreateInstance, Nothing, Nothing, args, Nothing, System.Globalization.CultureInfo.CurrentCulture, Nothing), IDeviceTrendControl)
                 m_TrendControlTypes.Add(trendType, trendControlInstance.ControlName)
+                CType(trendControlInstance, System.Windows.Forms.UserControl).Dispose()
             End If
 
         Next trendType
@@ -742,7 +743,7 @@ Public Class CTrendContainer
 
             If System.IO.File.Exists(OpenFileDlg.FileName) Then
 
-                m_selectedPath = OpenFileDlg.FileName
+                m_selectedPath = System.IO.Path.GetDirectoryName(OpenFileDlg.FileName)
                 m_RecordingFileName = OpenFileDlg.FileName
 
                 path = m_RecordingFileName.Split("\"c)
@@ -954,6 +955,15 @@ Public Class CTrendContainer
             lbl_RecFileName.Text = m_AcutalRecordingFilename + " " + path(path.Length - 1)
         Else
             m_env.ShowMessage(m_Translator.GetEntry("msg_PrivateDialogDisabled"), m_Translator.GetEntry("lbl_AnalysisValues"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+            m_RecordingRunning = False
+            lbl_StartCyclicUpdate.Visible = True
+            lbl_PbInterval.Enabled = True
+            nud_PlaybackInterval.Enabled = True
+            btn_LoadFile.Enabled = True
+            btn_SaveFile.Enabled = m_RecordDataAvailable
+            btn_ClearAllData.Enabled = True
+            CAuxRecordingPanel1.UnpressRecord()
+            SetRecordingBarEnabledState()
         End If
 
     End Sub
@@ -1110,7 +1120,7 @@ Public Class CTrendContainer
     ''' Setting Text here re-enters this handler, so every write must settle on text it keeps.
     ''' "-1" becomes "", which the nested call turns into "0", and that ends with cursor 0.
     ''' Non-numeric text also becomes "0". Numeric text that is not a whole number within Short
-    ''' range, such as "1.5" or "40000", makes Convert.ToInt16 throw.
+    ''' range, such as "1.5" or "40000", also becomes "0".
     ''' </summary>
     Private Sub tbx_ActualBlock_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tbx_ActualBlock.TextChanged
 
@@ -1124,7 +1134,12 @@ Public Class CTrendContainer
             tbx_ActualBlock.Text = "0"
         End If
 
-        blockNo = Convert.ToInt16(tbx_ActualBlock.Text)
+        Try
+            blockNo = Convert.ToInt16(tbx_ActualBlock.Text)
+        Catch ex As Exception
+            tbx_ActualBlock.Text = "0"
+            Exit Sub
+        End Try
 
         ' Blocks are numbered from 1, and values above the block count are clamped to it. For
         ' example, typing 99 with 10 blocks sets the cursor to 10. UpdateAllControls then
