@@ -320,7 +320,7 @@ Public Class CTrendControl
 
     ''' <summary>
     ''' Raised when the X scroll bar's scale or position differs from the last value set through
-    ''' XScale or XValue.
+    ''' XScale or XValue, or last reported by this event.
     ''' </summary>
     Public Event ScaleChanged(ByVal a_scale As Double, ByVal a_value As Double)
 
@@ -375,6 +375,8 @@ Public Class CTrendControl
         If (m_XScale <> C1Chart1.ChartArea.AxisX.ScrollBar.Scale) Or _
             (m_XValue <> C1Chart1.ChartArea.AxisX.ScrollBar.Value) Then
             With C1Chart1.ChartArea.AxisX.ScrollBar
+                m_XScale = .Scale
+                m_XValue = .Value
                 RaiseEvent ScaleChanged(.Scale, .Value)
             End With
 
