@@ -43,7 +43,7 @@ Public Class CTrendLabel
     Public Event SelectedColorChanged As SelectedColorChangedEventHandler
 
     Private Sub lbl_ColorSelection_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lbl_ColorSelection.Click
-        Dim l_ColorDialog As New ColorDialog
+        Using l_ColorDialog As New ColorDialog
 
         l_ColorDialog.Color = lbl_ColorSelection.BackColor
         l_ColorDialog.ShowDialog()
@@ -53,6 +53,7 @@ Public Class CTrendLabel
             lbl_ColorSelection.BackColor = l_ColorDialog.Color
             RaiseEvent SelectedColorChanged(Me, lbl_ColorSelection.BackColor)
         End If
+        End Using
     End Sub
 
 #End Region
