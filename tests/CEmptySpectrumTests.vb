@@ -68,6 +68,23 @@ Public Class CEmptySpectrumTests
     End Sub
 
     <Fact>
+    Public Sub DeclinedOrFailedUploadKeepsTheStoredSpectrumShown()
+        Using frame As CFrame = CDtmStartTests.StartOnline(m_Device), driver As New CUserDriver()
+            CUserDriver.Grant(frame, "TI_SERVICE_LEVEL")
+            frame.Dtm.Parameter("ES_DATA").Value = m_Device.Value("EMPTY_SPECTRUM")
+            frame.Dtm.OpenFunction("EmptySpectrum")
+            driver.Answer(DialogResult.No)
+            ClickAndWait(frame, "btnUpload", driver, 1)
+            Assert.Equal("The empty spectrum was uploaded from the device.", driver.Messages(0))
+            Assert.True(CUserDriver.Find(Of Control)(frame, "ctlSpectrumDisplay").Visible)
+            m_Device.Connected = False
+            ClickAndWait(frame, "btnUpload", driver, 2)
+            Assert.Equal("The empty spectrum transfer failed.", driver.Messages(1))
+            Assert.True(CUserDriver.Find(Of Control)(frame, "ctlSpectrumDisplay").Visible)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SetupRecordsTheSpectrumOfTheEmptyVessel()
         Using frame As CFrame = StartPanel("EmptySpectrumSetup"), driver As New CUserDriver()
             ' the store command is not read with the device's values

@@ -327,6 +327,10 @@ Imports MIDETRA.DTM.PrivateFunctions.Serialize
             Me.AppEnvironment.ShowMessage("Exception - " & ex.Message, "Read Empty Spectrum", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
         End Try
 
+        If m_ActualState = eState.NoAction Then
+            Me.ctlSpectrumDisplay.Visible = (m_ES_DTMRawData <> "")
+        End If
+
     End Sub
 
     Private Sub btnDownLoad_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDownload.Click
@@ -440,6 +444,7 @@ Imports MIDETRA.DTM.PrivateFunctions.Serialize
             Me.AppEnvironment.Communication.abortAllAsync()
         End If
 
+        Me.ctlSpectrumDisplay.Visible = (m_ES_DTMRawData <> "")
         SetButtonsState()
     End Sub
 
@@ -467,9 +472,9 @@ Imports MIDETRA.DTM.PrivateFunctions.Serialize
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub DataToExternalControlUpdated() Handles MyBase.UpdateDataToExternalControlFinished
-        ' The button state is computed from the raw data held before this refresh.
-        SetButtonsState()
+        ' The button state is computed from the raw data held after this refresh.
         Me.m_ES_DTMRawData = Me.FunctionArguments(28).Value
+        SetButtonsState()
 
     End Sub
     Private Sub DataFromExternalControlUpdated() Handles MyBase.UpdateDataFromExternalControlFinished
