@@ -217,7 +217,7 @@ Friend Module MFHT
         ' Applies the same correction to the mirrored bins. Peak distance there is measured as
         ' a_nDftVal - i.
         If (a_Cpl = True) Then
-            For i = a_nDftVal - a_Sta - 1 To a_nDftVal - a_Sto Step -1
+            For i = a_nDftVal - Math.Max(a_Sta, 1) To a_nDftVal - a_Sto Step -1
                 If (Math.Abs((a_nDftVal - i) - a_RealHeightIndex) <= 1) And a_RealHeightAmp > a_minPeakReq << 1 Then
                     j = 2
                 Else
