@@ -791,7 +791,9 @@ Partial Friend Class CMethodConversionSetup
     Private Sub LoadImage(ByVal a_FileName As String)
         Try
             Dim imagePath As String = Me.AppEnvironment.AppPath & "\Resources\PrivateImages\"
+            Dim oldImage As System.Drawing.Image = Me.PictureBox1.Image
             Me.PictureBox1.Image = Image.FromFile((imagePath & a_FileName).Replace("\", IO.Path.DirectorySeparatorChar))
+            If oldImage IsNot Nothing Then oldImage.Dispose()
             Me.PictureBox1.Visible = True
         Catch exc As Exception
             Me.PictureBox1.Visible = False

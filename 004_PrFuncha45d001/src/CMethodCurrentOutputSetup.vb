@@ -222,7 +222,9 @@ Friend Class CMethodCurrentOutputSetup
     Private Sub LoadImage(ByVal a_FileName As String)
         Try
             Dim ImagePath As String = AppEnvironment.AppPath & "\Resources\PrivateImages\"
+            Dim oldImage As System.Drawing.Image = PictureBox1.Image
             PictureBox1.Image = Image.FromFile((ImagePath & a_FileName).Replace("\", IO.Path.DirectorySeparatorChar))
+            If oldImage IsNot Nothing Then oldImage.Dispose()
             PictureBox1.Visible = True
         Catch ex As Exception
             ' A missing or unreadable image hides the picture box instead of failing the page.

@@ -186,7 +186,9 @@ Friend Class CMethodInstallationSetup
         Try
             Dim strImagePath As String
             strImagePath = Me.AppEnvironment.AppPath + "\Resources\PrivateImages\"
+            Dim oldImage As System.Drawing.Image = PictureBox1.Image
             PictureBox1.Image = System.Drawing.Image.FromFile((strImagePath + a_FileName).Replace("\", IO.Path.DirectorySeparatorChar))
+            If oldImage IsNot Nothing Then oldImage.Dispose()
             PictureBox1.Visible = True
         Catch ex As Exception
             ' A missing or unreadable image hides the picture instead of failing the page.
