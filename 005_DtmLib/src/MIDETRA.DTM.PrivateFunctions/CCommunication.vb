@@ -167,7 +167,7 @@ Namespace Global.MIDETRA.DTM.PrivateFunctions
             End If
             For i As Integer = 0 To a_Items.Length - 1
                 Dim value As String = Nothing
-                Dim code As Byte() = m_Transfer(a_Items(i), Convert.ToString(a_Values(i)), value)
+                Dim code As Byte() = m_Transfer(a_Items(i), a_Values(i), value)
                 Post(a_Items(i), a_Values(i), code, True)
             Next
         End Sub
