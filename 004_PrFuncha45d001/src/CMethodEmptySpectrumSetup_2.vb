@@ -41,7 +41,7 @@ Imports MIDETRA.DTM.PrivateFunctions
         InitializeComponent(a_args, a_env)
         Translator.AddDictionaryFile("PrFunc_ha45d001")
         HBT_1.Init(a_args, a_env, 0)
-        m_TelDataLen = Byte.Parse(a_args(C_MaxTelDataLength).IntValue.ToString)
+        m_TelDataLen = CByte(a_args(C_MaxTelDataLength).IntValue)
         SetLanguage(a_env.Language)
         If a_args(C_ES_DTMRawData).Value <> "" Then CUpDownEmptySpectrum.DisplaySpectrum(ctlSpectrumDisplay, a_args(C_ES_DTMRawData).Value)
         If a_args(0).CommunicationItem = "" Then
