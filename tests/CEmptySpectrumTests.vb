@@ -15,7 +15,7 @@ Public Class CEmptySpectrumTests
 
     ''' <summary>Clicks a button and pumps until the panel is idle again (its first button enabled) with a_Count messages shown.</summary>
     Private Shared Sub ClickAndWait(ByVal a_Frame As CFrame, ByVal a_Button As String, ByVal a_Driver As CUserDriver, ByVal a_Count As Integer, Optional ByVal a_Idle As String = "btnUpload")
-        CType(CUserDriver.Find(Of Control)(a_Frame, a_Button), Button).PerformClick()
+        CUserDriver.Find(Of Button)(a_Frame, a_Button).PerformClick()
         CUserDriver.PumpUntil(Function() a_Driver.Messages.Count >= a_Count AndAlso CUserDriver.Find(Of Control)(a_Frame, a_Idle).Enabled, 20000)
         CUserDriver.Pump(100)
     End Sub
@@ -41,8 +41,8 @@ Public Class CEmptySpectrumTests
             Assert.All({"btnUpload", "btnDownload", "btnCancel"}, Sub(name) Assert.True(CUserDriver.ShowsText(CUserDriver.Find(Of Control)(frame, name))))
             ' closing during a transfer asks (Cancel keeps the panel); Cancel ends the transfer without a
             ' message and leaves the device's port open, so the next upload must reset it (code 10)
-            CType(CUserDriver.Find(Of Control)(frame, "btnUpload"), Button).PerformClick()
-            CType(CUserDriver.Find(Of Control)(frame, "btnCancel"), Button).PerformClick()
+            CUserDriver.Find(Of Button)(frame, "btnUpload").PerformClick()
+            CUserDriver.Find(Of Button)(frame, "btnCancel").PerformClick()
             driver.Answer(DialogResult.Cancel)
             Assert.False(frame.Dtm.ClosePanel())
             CUserDriver.PumpUntil(Function() CUserDriver.Find(Of Control)(frame, "btnUpload").Enabled)

@@ -14,14 +14,14 @@ Public Class CErrorTests
     End Function
 
     Private Shared Sub Click(ByVal a_Frame As CFrame, ByVal a_Button As String, ByVal a_Driver As CUserDriver, ByVal a_Messages As Integer)
-        CType(CUserDriver.Find(Of Control)(a_Frame, a_Button), Button).PerformClick()
+        CUserDriver.Find(Of Button)(a_Frame, a_Button).PerformClick()
         CUserDriver.PumpUntil(Function() a_Driver.Messages.Count >= a_Messages AndAlso CUserDriver.Find(Of Control)(a_Frame, "btnUpdate").Enabled)
         CUserDriver.Pump(100)
     End Sub
 
     ''' <summary>The grid's rows below the header: type, event, state and temperature of each record.</summary>
     Private Shared Function Rows(ByVal a_Frame As CFrame) As String()
-        Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = CType(CUserDriver.Find(Of Control)(a_Frame, "FG"), C1.Win.C1FlexGrid.C1FlexGrid)
+        Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = CUserDriver.Find(Of C1.Win.C1FlexGrid.C1FlexGrid)(a_Frame, "FG")
         Dim result As New List(Of String)
         For r As Integer = 1 To grid.Rows.Count - 1
             result.Add(String.Join(";", grid(r, 1), grid(r, 2), grid(r, 3), grid(r, 6)))
@@ -37,7 +37,7 @@ Public Class CErrorTests
         Using frame As CFrame = StartPanel("ErrorRecords"), driver As New CUserDriver()
             Click(frame, "btnUpdate", driver, 0)
             Assert.Equal(all, Rows(frame))
-            CType(CUserDriver.Find(Of Control)(frame, "cbMaxNumber"), ComboBox).SelectedIndex = 1
+            CUserDriver.Find(Of ComboBox)(frame, "cbMaxNumber").SelectedIndex = 1
             Click(frame, "btnUpdate", driver, 0)
             Assert.Equal(all, Rows(frame))
             ' the last read shows again on reopening, without a read
@@ -60,7 +60,7 @@ Public Class CErrorTests
             m_Device.Value("DEVICE_ACCESS_LEVEL") = "2"
             frame.Dtm.ReadFromDevice()
             CUserDriver.PumpUntil(Function() frame.Dtm.Parameter("DEVICE_ACCESS_LEVEL").Value = "2")
-            CType(CUserDriver.Find(Of Control)(frame, "cbxSelector"), ComboBox).SelectedIndex = 1
+            CUserDriver.Find(Of ComboBox)(frame, "cbxSelector").SelectedIndex = 1
             ' a clear the device refuses (its level dropped since the read) is told once, as failed
             m_Device.Value("DEVICE_ACCESS_LEVEL") = "0"
             Click(frame, "btnClearErrors", driver, 2)
@@ -72,7 +72,7 @@ Public Class CErrorTests
             Assert.Equal("The errors were cleared.", driver.Messages(2))
             Assert.Equal(3, m_Device.ErrorRecordCount)
             ' write-protected, clearing all is refused: by the device, and once read by the DTM, each with its code
-            CType(CUserDriver.Find(Of Control)(frame, "cbxSelector"), ComboBox).SelectedIndex = 0
+            CUserDriver.Find(Of ComboBox)(frame, "cbxSelector").SelectedIndex = 0
             m_Device.Value("WRITE_PROTECTION") = "1"
             Click(frame, "btnClearErrors", driver, 4)
             Assert.EndsWith("Response code - 7", driver.Messages(3))
