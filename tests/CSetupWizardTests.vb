@@ -13,8 +13,7 @@ Public Class CSetupWizardTests
         For Each item As String In New String() {"SCALE_MAX", "SCALE_MAX_DIST", "SCALE_MAX_VOL", "SCALE_MAX_MASS", "SCALE_MAX_FLOW"}
             m_Device.Value(item) = "10"
         Next
-        Dim frame As CFrame = CDtmStartTests.StartOnline(m_Device)
-        Return frame
+        Return CDtmStartTests.StartOnline(m_Device)
     End Function
 
     ''' <summary>Presses Next, Back or Cancel of the wizard's progress bar.</summary>
