@@ -88,10 +88,10 @@ Public Class CExportImport_3
             ' with the source and type of the DTM's spectrum (without one 0 and 0: absolute, 2 bytes per point).
             Dim block() As Byte = Nothing
             If file.EmptySpectrum(block) Then
-                Dim data As Integer = block.Length - 16
+                Dim dataLength As Integer = block.Length - 16
                 Dim sourceType As String = If(FunctionArguments(ES_STRING).Value.Length >= 8, FunctionArguments(ES_STRING).Value.Substring(4, 4), "0000")
-                Dim es As New Text.StringBuilder(BitConverter.ToString(BitConverter.GetBytes(CUShort(data + 4))).Replace("-", "") & sourceType)
-                es.Append(BitConverter.ToString(block, 16, data).Replace("-", ""))
+                Dim es As New Text.StringBuilder(BitConverter.ToString(BitConverter.GetBytes(CUShort(dataLength + 4))).Replace("-", "") & sourceType)
+                es.Append(BitConverter.ToString(block, 16, dataLength).Replace("-", ""))
                 FunctionArguments(ES_STRING).Value = es.ToString()
             End If
         End Using
