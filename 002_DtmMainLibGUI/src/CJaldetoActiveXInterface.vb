@@ -202,24 +202,24 @@ Public Class CJaldetoActiveXInterface
         With Me.IdentificationArea
             ' This adds 30 pixels to the height, for example 60 to 90, leaving the width
             ' unchanged.
-            .Size = New System.Drawing.Size(CType(Me.IdentificationArea.Size.Width, Integer), CType(Me.IdentificationArea.Size.Height + m_increaseIdentificationAreaHight, Integer))
+            .Size = New System.Drawing.Size(Me.IdentificationArea.Size.Width, Me.IdentificationArea.Size.Height + m_increaseIdentificationAreaHight)
         End With
 
         ' The children of the identification area are taken by position, so a change in the
         ' base layout's control order breaks these casts.
-        Dim tempTransparentControl As Control = CType(Me.IdentificationArea.Controls.Item(0), Control)
+        Dim tempTransparentControl As Control = Me.IdentificationArea.Controls.Item(0)
         ' Clearing the background on the whole subtree lets the gradient image of the
         ' identification area show through.
         SetTransparent(tempTransparentControl)
         tempTransparentControl.ForeColor = Color.White
 
-        Dim tempTransparentControl2 As Control = CType(Me.IdentificationArea.Controls.Item(1), Control)
+        Dim tempTransparentControl2 As Control = Me.IdentificationArea.Controls.Item(1)
         SetTransparent(tempTransparentControl2)
 
-        Dim tempTransparentControl4 As Control = CType(Me.IdentificationArea.Controls.Item(2), Control)
+        Dim tempTransparentControl4 As Control = Me.IdentificationArea.Controls.Item(2)
         SetTransparent(tempTransparentControl4)
 
-        Dim tempTransparentControl3 As Control = CType(tempTransparentControl.Controls.Item(0), Control)
+        Dim tempTransparentControl3 As Control = tempTransparentControl.Controls.Item(0)
         MyControl000 = tempTransparentControl3.Controls.Item(0)
         Dim rightPanel As Panel = CType(MyControl000.Controls.Item(0), Panel)
         Dim middlePanel As Panel = CType(MyControl000.Controls.Item(1), Panel)
