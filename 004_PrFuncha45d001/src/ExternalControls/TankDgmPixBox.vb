@@ -391,18 +391,18 @@ Public Class TankDgmPixBox
             ' interface uses the same rule below.
             If Not (_LevelDistance = -1) Then
                 ' Rectangle de couleur noire entre _top et le level distance
-                myGraphics1.FillRectangle(New SolidBrush(System.Drawing.Color.FromArgb(CType(102, Integer), CType(102, Integer), CType(102, Integer))), 0, CInt(Math.Ceiling(_Top + ((_LevelDistance - _TankTop) * _Height) / TankHeight)), m_bmp2.Width, CInt(Math.Ceiling(((_TankBottom - _LevelDistance) * _Height) / TankHeight)))
+                myGraphics1.FillRectangle(New SolidBrush(System.Drawing.Color.FromArgb(102, 102, 102)), 0, CInt(Math.Ceiling(_Top + ((_LevelDistance - _TankTop) * _Height) / TankHeight)), m_bmp2.Width, CInt(Math.Ceiling(((_TankBottom - _LevelDistance) * _Height) / TankHeight)))
             End If
 
             ' Drawn after the level band, so the lighter interface band covers its lower part from
             ' the interface row down.
             If Not (_InterfaceDistance = -1) Then
                 ' Rectangle grise entre l'interface et le gun
-                myGraphics1.FillRectangle(New SolidBrush(System.Drawing.Color.FromArgb(CType(179, Integer), CType(179, Integer), CType(179, Integer))), 0, CInt(Math.Ceiling(_Top + ((_InterfaceDistance - _TankTop) * _Height) / TankHeight)), m_bmp2.Width, CInt(((_TankBottom - _InterfaceDistance) * _Height) / TankHeight))
+                myGraphics1.FillRectangle(New SolidBrush(System.Drawing.Color.FromArgb(179, 179, 179)), 0, CInt(Math.Ceiling(_Top + ((_InterfaceDistance - _TankTop) * _Height) / TankHeight)), m_bmp2.Width, CInt(((_TankBottom - _InterfaceDistance) * _Height) / TankHeight))
             End If
 
             'Bitmap(image de base)au dessus du Graphics2(Final)
-            myGraphics1.DrawImage(DirectCast(m_bmp3, Bitmap), 0, 0)
+            myGraphics1.DrawImage(m_bmp3, 0, 0)
             ' astuce pour rendre transparant
             myGraphics2.FillRectangle(New SolidBrush(Color.LightGray), 0, 0, m_bmp4.Width - SCALE_WIDTH, _BlockDistance)
             ' Fill in the level background with white
@@ -438,9 +438,9 @@ Public Class TankDgmPixBox
             ' Draw level indicators
             If Not (_LevelDistance = -1) Then
                 ' Tours bleu
-                myGraphics2.DrawLine(New Pen(Color.FromArgb(CType(146, Integer), CType(179, Integer), CType(252, Integer)), 1), 0, _LevelDistance, m_bmp4.Width - SCALE_WIDTH, _LevelDistance)
+                myGraphics2.DrawLine(New Pen(Color.FromArgb(146, 179, 252), 1), 0, _LevelDistance, m_bmp4.Width - SCALE_WIDTH, _LevelDistance)
                 ' Level Left
-                Dim levelPen As New Pen(Color.FromArgb(CType(153, Integer), CType(153, Integer), CType(153, Integer)), 7)
+                Dim levelPen As New Pen(Color.FromArgb(153, 153, 153), 7)
                 ' "L" line 31 39 41 
                 Dim themeSpace As Integer = _TankBottom - _LevelDistance
                 ' Above MIN_LENGTH the line is split by a 20-pixel gap around its midpoint, with
@@ -457,7 +457,7 @@ Public Class TankDgmPixBox
                     ' lines drawn.
                     '44 36 36
                     ' font size 8 + bold
-                    myGraphics2.DrawString("L", New Font("Arial", 8, FontStyle.Bold), New SolidBrush(System.Drawing.Color.FromArgb(CType(102, Integer), CType(102, Integer), CType(102, Integer))), 21, _LevelDistance + themeSpace / 2 - 5)
+                    myGraphics2.DrawString("L", New Font("Arial", 8, FontStyle.Bold), New SolidBrush(System.Drawing.Color.FromArgb(102, 102, 102)), 21, _LevelDistance + themeSpace / 2 - 5)
                 Else
                     ' 8pt font + 5 pixel margin each end
                     myGraphics2.DrawLine(levelPen, LEVEL_LEFT_MARGIN, _LevelDistance + 5, LEVEL_LEFT_MARGIN, _TankBottom - 4)
@@ -465,7 +465,7 @@ Public Class TankDgmPixBox
                     ' lines drawn.
                     '44 36 36
                     ' font size 8 + bold
-                    myGraphics2.DrawString("L", New Font("Arial", 8, FontStyle.Bold), New SolidBrush(System.Drawing.Color.FromArgb(CType(102, Integer), CType(102, Integer), CType(102, Integer))), 9, _LevelDistance + themeSpace / 2 - 5)
+                    myGraphics2.DrawString("L", New Font("Arial", 8, FontStyle.Bold), New SolidBrush(System.Drawing.Color.FromArgb(102, 102, 102)), 9, _LevelDistance + themeSpace / 2 - 5)
                 End If
                 ' Second span, from the tank top to the level, carries the "D" letter under the
                 ' same split rule.
@@ -479,7 +479,7 @@ Public Class TankDgmPixBox
                     ' Draw the letter and move it down so that it is centered over the last two
                     ' lines drawn.
                     ' font size 8 + bold
-                    myGraphics2.DrawString("D", New Font("Arial", 8, FontStyle.Bold), New SolidBrush(System.Drawing.Color.FromArgb(CType(102, Integer), CType(102, Integer), CType(102, Integer))), 21, _TankTop + themeSpace / 2 - 5)
+                    myGraphics2.DrawString("D", New Font("Arial", 8, FontStyle.Bold), New SolidBrush(System.Drawing.Color.FromArgb(102, 102, 102)), 21, _TankTop + themeSpace / 2 - 5)
                 Else
                     ' Draw Level Delta - 8pt font + 5 pixel margin each end
                     ' Draw the top section of the "D"
@@ -487,28 +487,28 @@ Public Class TankDgmPixBox
                     ' Draw the letter and move it down so that it is centered over the last two
                     ' lines drawn.
                     ' font size 8 + bold
-                    myGraphics2.DrawString("D", New Font("Arial", 8, FontStyle.Bold), New SolidBrush(System.Drawing.Color.FromArgb(CType(102, Integer), CType(102, Integer), CType(102, Integer))), 9, _TankTop + themeSpace / 2 - 5)
+                    myGraphics2.DrawString("D", New Font("Arial", 8, FontStyle.Bold), New SolidBrush(System.Drawing.Color.FromArgb(102, 102, 102)), 9, _TankTop + themeSpace / 2 - 5)
                 End If
                 ' Level Points Black and white until a nicer color scheme is chosen...
                 'fleche huaut
-                myGraphics2.FillPolygon(New SolidBrush(System.Drawing.Color.FromArgb(CType(102, Integer), CType(102, Integer), CType(102, Integer))), New Point() {New Point(LEVEL_LEFT_MARGIN, _TankBottom), New Point(21, _TankBottom - 4), New Point(28, _TankBottom - 4)})
+                myGraphics2.FillPolygon(New SolidBrush(System.Drawing.Color.FromArgb(102, 102, 102)), New Point() {New Point(LEVEL_LEFT_MARGIN, _TankBottom), New Point(21, _TankBottom - 4), New Point(28, _TankBottom - 4)})
                 ' TANK UP 
-                myGraphics2.FillPolygon(New SolidBrush(System.Drawing.Color.FromArgb(CType(102, Integer), CType(102, Integer), CType(102, Integer))), New Point() {New Point(LEVEL_LEFT_MARGIN, _LevelDistance), New Point(21, _LevelDistance + 5), New Point(28, _LevelDistance + 5)})
+                myGraphics2.FillPolygon(New SolidBrush(System.Drawing.Color.FromArgb(102, 102, 102)), New Point() {New Point(LEVEL_LEFT_MARGIN, _LevelDistance), New Point(21, _LevelDistance + 5), New Point(28, _LevelDistance + 5)})
                 ' TANK DWN  
-                myGraphics2.FillPolygon(New SolidBrush(System.Drawing.Color.FromArgb(CType(102, Integer), CType(102, Integer), CType(102, Integer))), New Point() {New Point(LEVEL_LEFT_MARGIN, _LevelDistance), New Point(21, _LevelDistance - 4), New Point(28 , _LevelDistance - 4)})
+                myGraphics2.FillPolygon(New SolidBrush(System.Drawing.Color.FromArgb(102, 102, 102)), New Point() {New Point(LEVEL_LEFT_MARGIN, _LevelDistance), New Point(21, _LevelDistance - 4), New Point(28 , _LevelDistance - 4)})
                 ' Arrowheads about 4 to 5 pixels tall at x 21 to 28: pointing down at the tank
                 ' bottom and at the level from above, pointing up at the level from below and at
                 ' the tank top, capping both ends of the two lines.
-                myGraphics2.FillPolygon(New SolidBrush(System.Drawing.Color.FromArgb(CType(102, Integer), CType(102, Integer), CType(102, Integer))), New Point() {New Point(LEVEL_LEFT_MARGIN, _TankTop), New Point(21, _TankTop + 5), New Point(28 , _TankTop + 5)})
+                myGraphics2.FillPolygon(New SolidBrush(System.Drawing.Color.FromArgb(102, 102, 102)), New Point() {New Point(LEVEL_LEFT_MARGIN, _TankTop), New Point(21, _TankTop + 5), New Point(28 , _TankTop + 5)})
             End If
             If Not (_InterfaceDistance = -1) Then
 
                 ' Interface marks repeat the level layout 4 pixels further left, with the line at
                 ' x 20 and letters IL and ID.
-                myGraphics2.DrawLine(New Pen(Color.FromArgb(CType(246, Integer), CType(195, Integer), CType(35, Integer)), 1), 0, _InterfaceDistance, m_bmp4.Width - SCALE_WIDTH, _InterfaceDistance)
+                myGraphics2.DrawLine(New Pen(Color.FromArgb(246, 195, 35), 1), 0, _InterfaceDistance, m_bmp4.Width - SCALE_WIDTH, _InterfaceDistance)
 
                 ' Level Left
-                Dim IpPen As New Pen(System.Drawing.Color.FromArgb(CType(153, Integer), CType(153, Integer), CType(153, Integer)), 7)
+                Dim IpPen As New Pen(System.Drawing.Color.FromArgb(153, 153, 153), 7)
                 Dim ThemeSpace As Integer = _TankBottom - _InterfaceDistance
                 ' Here a span of exactly MIN_LENGTH is already split.
                 If (ThemeSpace >= MIN_LENGTH) Then
@@ -519,14 +519,14 @@ Public Class TankDgmPixBox
                     myGraphics2.DrawLine(IpPen, 20, CSng(_InterfaceDistance + ThemeSpace / 2 + 10), 20, _TankBottom - 4)
                     ' Draw the letter and move it down so that it is centered over the last two
                     ' lines drawn.
-                    myGraphics2.DrawString("IL", New Font("Arial", 8, FontStyle.Bold), New SolidBrush(System.Drawing.Color.FromArgb(CType(102, Integer), CType(102, Integer), CType(102, Integer))), 17, _InterfaceDistance + ThemeSpace / 2 - 5)
+                    myGraphics2.DrawString("IL", New Font("Arial", 8, FontStyle.Bold), New SolidBrush(System.Drawing.Color.FromArgb(102, 102, 102)), 17, _InterfaceDistance + ThemeSpace / 2 - 5)
                 Else
                     ' IL 43 36 37
                     ' font size 8 + bold 
                     myGraphics2.DrawLine(IpPen, INTERFACE_LEFT_MARGIN, _InterfaceDistance + 5, INTERFACE_LEFT_MARGIN, _TankBottom - 4)
                     ' Draw the letter and move it down so that it is centered over the last two
                     ' lines drawn.
-                    myGraphics2.DrawString("IL", New Font("Arial", 8, FontStyle.Bold), New SolidBrush(System.Drawing.Color.FromArgb(CType(102, Integer), CType(102, Integer), CType(102, Integer))), 5, _InterfaceDistance + ThemeSpace / 2 - 5)
+                    myGraphics2.DrawString("IL", New Font("Arial", 8, FontStyle.Bold), New SolidBrush(System.Drawing.Color.FromArgb(102, 102, 102)), 5, _InterfaceDistance + ThemeSpace / 2 - 5)
                 End If
                 ThemeSpace = _InterfaceDistance - _TankTop
                 If (ThemeSpace >= MIN_LENGTH) Then
@@ -539,7 +539,7 @@ Public Class TankDgmPixBox
                     myGraphics2.DrawLine(IpPen, 20, CSng(_TankTop + ThemeSpace / 2 + 10), 20, _InterfaceDistance - 4)
                     ' Draw the letter and move it down so that it is centered over the last two
                     ' lines drawn.
-                    myGraphics2.DrawString("ID", New Font("Arial", 8, FontStyle.Bold), New SolidBrush(System.Drawing.Color.FromArgb(CType(102, Integer), CType(102, Integer), CType(102, Integer))), 17, _TankTop + ThemeSpace / 2 - 5)
+                    myGraphics2.DrawString("ID", New Font("Arial", 8, FontStyle.Bold), New SolidBrush(System.Drawing.Color.FromArgb(102, 102, 102)), 17, _TankTop + ThemeSpace / 2 - 5)
                 Else
                     ' Draw Level Delta - 8pt font + 5 pixel margin each end
                     ' Draw the top section of the "D"
@@ -548,21 +548,21 @@ Public Class TankDgmPixBox
                     myGraphics2.DrawLine(IpPen, INTERFACE_LEFT_MARGIN, _TankTop + 5, INTERFACE_LEFT_MARGIN, _InterfaceDistance - 4)
                     ' Draw the letter and move it down so that it is centered over the last two
                     ' lines drawn.
-                    myGraphics2.DrawString("ID", New Font("Arial", 8, FontStyle.Bold), New SolidBrush(System.Drawing.Color.FromArgb(CType(102, Integer), CType(102, Integer), CType(102, Integer))), 5, _TankTop + ThemeSpace / 2 - 5)
+                    myGraphics2.DrawString("ID", New Font("Arial", 8, FontStyle.Bold), New SolidBrush(System.Drawing.Color.FromArgb(102, 102, 102)), 5, _TankTop + ThemeSpace / 2 - 5)
                 End If
                 ' Fleche Level Points Black and white until a nicer color scheme is chosen...
-                myGraphics2.FillPolygon(New SolidBrush(System.Drawing.Color.FromArgb(CType(102, Integer), CType(102, Integer), CType(102, Integer))), New Point() {New Point(INTERFACE_LEFT_MARGIN, _TankBottom), New Point(17, _TankBottom - 4), New Point(LEVEL_LEFT_MARGIN, _TankBottom - 4)})
-                myGraphics2.FillPolygon(New SolidBrush(System.Drawing.Color.FromArgb(CType(102, Integer), CType(102, Integer), CType(102, Integer))), New Point() {New Point(INTERFACE_LEFT_MARGIN, _InterfaceDistance), New Point(17, _InterfaceDistance + 5), New Point(LEVEL_LEFT_MARGIN, _InterfaceDistance + 5)})
-                myGraphics2.FillPolygon(New SolidBrush(System.Drawing.Color.FromArgb(CType(102, Integer), CType(102, Integer), CType(102, Integer))), New Point() {New Point(INTERFACE_LEFT_MARGIN, _InterfaceDistance), New Point(17, _InterfaceDistance - 4), New Point(LEVEL_LEFT_MARGIN, _InterfaceDistance - 4)})
+                myGraphics2.FillPolygon(New SolidBrush(System.Drawing.Color.FromArgb(102, 102, 102)), New Point() {New Point(INTERFACE_LEFT_MARGIN, _TankBottom), New Point(17, _TankBottom - 4), New Point(LEVEL_LEFT_MARGIN, _TankBottom - 4)})
+                myGraphics2.FillPolygon(New SolidBrush(System.Drawing.Color.FromArgb(102, 102, 102)), New Point() {New Point(INTERFACE_LEFT_MARGIN, _InterfaceDistance), New Point(17, _InterfaceDistance + 5), New Point(LEVEL_LEFT_MARGIN, _InterfaceDistance + 5)})
+                myGraphics2.FillPolygon(New SolidBrush(System.Drawing.Color.FromArgb(102, 102, 102)), New Point() {New Point(INTERFACE_LEFT_MARGIN, _InterfaceDistance), New Point(17, _InterfaceDistance - 4), New Point(LEVEL_LEFT_MARGIN, _InterfaceDistance - 4)})
                 ' Same four arrowheads as for the level, at x 17 to 24.
-                myGraphics2.FillPolygon(New SolidBrush(System.Drawing.Color.FromArgb(CType(102, Integer), CType(102, Integer), CType(102, Integer))), New Point() {New Point(INTERFACE_LEFT_MARGIN, _TankTop), New Point(17, _TankTop + 5), New Point(LEVEL_LEFT_MARGIN, _TankTop + 5)})
+                myGraphics2.FillPolygon(New SolidBrush(System.Drawing.Color.FromArgb(102, 102, 102)), New Point() {New Point(INTERFACE_LEFT_MARGIN, _TankTop), New Point(17, _TankTop + 5), New Point(LEVEL_LEFT_MARGIN, _TankTop + 5)})
             End If
 
             ' Tours noir
-            myGraphics2.DrawLine(New Pen(Color.FromArgb(CType(102, Integer), CType(102, Integer), CType(102, Integer)), 1), 0, _TankBottom, m_bmp4.Width - SCALE_WIDTH, _TankBottom)
+            myGraphics2.DrawLine(New Pen(Color.FromArgb(102, 102, 102), 1), 0, _TankBottom, m_bmp4.Width - SCALE_WIDTH, _TankBottom)
             ' Tank bottom and block lines are drawn last so they stay on top of the bands and
             ' indicators.
-            myGraphics2.DrawLine(New Pen(Color.FromArgb(CType(102, Integer), CType(102, Integer), CType(102, Integer)), 1), 0, _BlockDistance, m_bmp4.Width - SCALE_WIDTH, _BlockDistance)
+            myGraphics2.DrawLine(New Pen(Color.FromArgb(102, 102, 102), 1), 0, _BlockDistance, m_bmp4.Width - SCALE_WIDTH, _BlockDistance)
             ' Repaints at once through OnPaint, which copies m_bmp4 to the screen.
             Me.Refresh()
         End If
