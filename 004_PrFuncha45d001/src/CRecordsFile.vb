@@ -570,11 +570,11 @@ Friend Class CRecordsFile
                 ' closing. 160 is the counters offset (64 + 96).
                 FileHeader_UpdateFileInfo()
                 .Stream.Position = 0
-                .Stream.Write(CType(m_HeaderInfo, System.Array), 0, m_HeaderInfo.Length)
+                .Stream.Write(m_HeaderInfo, 0, m_HeaderInfo.Length)
 
                 FileHeader_UpdateHeaderCounters()
                 .Stream.Position = 160
-                .Stream.Write(CType(m_HeaderCounters, System.Array), 0, m_HeaderCounters.Length)
+                .Stream.Write(m_HeaderCounters, 0, m_HeaderCounters.Length)
 
                 .Stream.Close()
                 .Stream = Nothing
@@ -616,8 +616,8 @@ Friend Class CRecordsFile
 
                 ' The two reads are consecutive, so they cover bytes 0 to 63 and 64 to 159 of
                 ' the first file. The headers of later files are not read.
-                .Stream.Read(CType(m_HeaderInfo, System.Array), 0, m_HeaderInfo.Length)
-                .Stream.Read(CType(m_HeaderDeviceID, System.Array), 0, m_HeaderDeviceID.Length)
+                .Stream.Read(m_HeaderInfo, 0, m_HeaderInfo.Length)
+                .Stream.Read(m_HeaderDeviceID, 0, m_HeaderDeviceID.Length)
 
                 Dim rdb As New CRecordsDataBlock
                 With rdb
@@ -1379,7 +1379,7 @@ Friend Class CRecordsFile
                         .Stream = New FileStream(m_FileDir + .FileName, FileMode.Create, FileAccess.ReadWrite, FileShare.Read)
                         .Stream.SetLength(FILE_HEADER_LENGTH)
                         .Stream.Position = HEADER_INFO_SECTION_SIZE
-                        .Stream.Write(CType(m_HeaderDeviceID, System.Array), 0, m_HeaderDeviceID.Length)
+                        .Stream.Write(m_HeaderDeviceID, 0, m_HeaderDeviceID.Length)
 
                         '.--------------------------------------------------------------------------
                         ' writing a LINK DATA BLOCK to the file ( to the end of the file)
@@ -1387,11 +1387,11 @@ Friend Class CRecordsFile
                         .Stream.Position = 186
                         dbi.Init(CRecordsDataBlock.eBlockID.LinkData, .PreviousFileName)
                         dbi.GetBlockData(ldba)
-                        .Stream.Write(CType(ldba, System.Array), 0, ldba.Length)
+                        .Stream.Write(ldba, 0, ldba.Length)
 
-                        .Stream.Write(CType(m_ConfigDataBlock, System.Array), 0, m_ConfigDataBlock.Length)
-                        .Stream.Write(CType(m_ConversionDataBlock, System.Array), 0, m_ConversionDataBlock.Length)
-                        .Stream.Write(CType(m_EmptySpectrumDataBlock, System.Array), 0, m_EmptySpectrumDataBlock.Length)
+                        .Stream.Write(m_ConfigDataBlock, 0, m_ConfigDataBlock.Length)
+                        .Stream.Write(m_ConversionDataBlock, 0, m_ConversionDataBlock.Length)
+                        .Stream.Write(m_EmptySpectrumDataBlock, 0, m_EmptySpectrumDataBlock.Length)
 
                     End If
                 End With
@@ -1420,7 +1420,7 @@ Friend Class CRecordsFile
                 Else
                     .Stream.Position = a_FileOff
                 End If
-                .Stream.Write(CType(a_arr, System.Array), 0, a_arr.Length)
+                .Stream.Write(a_arr, 0, a_arr.Length)
                 ' Flushing after each write keeps the data visible to other handles opened
                 ' with FileShare while recording continues.
                 .Stream.Flush()
@@ -1435,15 +1435,15 @@ Friend Class CRecordsFile
                     ReDim a_LinkInfo(-1)
                     dbo.Init(CRecordsDataBlock.eBlockID.LinkData, .NextFileName)
                     dbo.GetBlockData(a_LinkInfo)
-                    .Stream.Write(CType(a_LinkInfo, System.Array), 0, a_LinkInfo.Length)
+                    .Stream.Write(a_LinkInfo, 0, a_LinkInfo.Length)
 
                     FileHeader_UpdateFileInfo()
                     .Stream.Position = 0
-                    .Stream.Write(CType(m_HeaderInfo, System.Array), 0, m_HeaderInfo.Length)
+                    .Stream.Write(m_HeaderInfo, 0, m_HeaderInfo.Length)
 
                     FileHeader_UpdateHeaderCounters()
                     .Stream.Position = 160
-                    .Stream.Write(CType(m_HeaderCounters, System.Array), 0, m_HeaderCounters.Length)
+                    .Stream.Write(m_HeaderCounters, 0, m_HeaderCounters.Length)
 
                     .Stream.Close()
                     .Stream = Nothing
