@@ -1384,7 +1384,7 @@ Friend Class CRecordsFile
                         '.--------------------------------------------------------------------------
                         ' writing a LINK DATA BLOCK to the file ( to the end of the file)
                         '.--------------------------------------------------------------------------
-                        .Stream.Position = 186
+                        .Stream.Position = FILE_HEADER_LENGTH
                         dbi.Init(CRecordsDataBlock.eBlockID.LinkData, .PreviousFileName)
                         dbi.GetBlockData(ldba)
                         .Stream.Write(ldba, 0, ldba.Length)
