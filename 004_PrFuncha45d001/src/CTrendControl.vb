@@ -188,7 +188,7 @@ Public Class CTrendControl
             Next
         Next
 
-        Return CType(l_Min, Double)
+        Return l_Min
 
     End Function
 
