@@ -797,7 +797,7 @@ Friend Class CHartBlockTransfer
                 ' segment of data.
                 m_Req_Val(0) = .ToHex(m_JobDef.PortNo) _
                             & .ToHex(CType(a_fct, Byte)) _
-                            & .ToHex(CType(m_JobDef.TelDataLen, Byte)) _
+                            & .ToHex(m_JobDef.TelDataLen) _
                             & .ToHex(.IntToUInt16(a_Offset), 1) _
                             & .ToHex(.IntToUInt16(a_Offset), 1) _
                             & l_ExtraData
