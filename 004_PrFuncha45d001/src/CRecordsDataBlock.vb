@@ -448,15 +448,15 @@ Friend Class CRecordsDataBlock
             ' This rebuilds the raw block from the stored header fields. Unused is written back
             ' unchanged, so a read-then-write round trip keeps it.
             ReDim a_arr(BLOCK_HEADER_LENGTH + m_DataPortion.Length - 1)
-            arr = BitConverter.GetBytes(CShort(m_BlockHeader.BlockIdentification))
+            arr = BitConverter.GetBytes(m_BlockHeader.BlockIdentification)
             Array.Copy(arr, 0, a_arr, CInt(eHeader_BLOCK.BlockIdentification), 2)
-            arr = BitConverter.GetBytes(CInt(m_BlockHeader.TimeStamp_ms))
+            arr = BitConverter.GetBytes(m_BlockHeader.TimeStamp_ms)
             Array.Copy(arr, 0, a_arr, CInt(eHeader_BLOCK.TimeStamp_ms), 4)
-            arr = BitConverter.GetBytes(CInt(m_BlockHeader.TimeStamp_days))
+            arr = BitConverter.GetBytes(m_BlockHeader.TimeStamp_days)
             Array.Copy(arr, 0, a_arr, CInt(eHeader_BLOCK.TimeStamp_Date), 4)
-            arr = BitConverter.GetBytes(CShort(m_BlockHeader.DataLength))
+            arr = BitConverter.GetBytes(m_BlockHeader.DataLength)
             Array.Copy(arr, 0, a_arr, CInt(eHeader_BLOCK.DataLength), 2)
-            arr = BitConverter.GetBytes(CInt(m_BlockHeader.Unused))
+            arr = BitConverter.GetBytes(m_BlockHeader.Unused)
             Array.Copy(arr, 0, a_arr, CInt(eHeader_BLOCK.Unused), 4)
             Array.Copy(m_DataPortion, 0, a_arr, BLOCK_HEADER_LENGTH, m_DataPortion.Length)
             Return True
