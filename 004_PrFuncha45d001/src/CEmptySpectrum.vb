@@ -160,7 +160,7 @@ Imports IXRIRIO.CommonTools2
             End With
 
             l_Max = 0
-            For cnt As Integer = 0 To CInt(l_SpectrAreaData.espCmplx.Length) - 1
+            For cnt As Integer = 0 To l_SpectrAreaData.espCmplx.Length - 1
                 ' The X value must equal the position, because the tooltip looks the point up by X
                 ' value.
                 C1Chart1.ChartGroups.Group0.ChartData.SeriesList(0).X.Add(cnt)
@@ -426,7 +426,7 @@ Imports IXRIRIO.CommonTools2
                     "-------------------------------------------- " + Chr(13) + _
                     tt_Amplitude + l_Amplitude.ToString + ChrW(13) + _
                     tt_Index + String.Format(New CAnsiCFormatProvider, ("{0:" + l_Format + "}"), CDbl(l_Index)) + ChrW(13) + _
-                    tt_Distance + String.Format(New CAnsiCFormatProvider, ("{0:" + l_Format_mm + "}"), CDbl(l_SpecPowerCorrected)) + " mm"
+                    tt_Distance + String.Format(New CAnsiCFormatProvider, ("{0:" + l_Format_mm + "}"), l_SpecPowerCorrected) + " mm"
 
             End If
         End If
