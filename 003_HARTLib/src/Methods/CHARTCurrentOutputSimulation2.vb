@@ -238,7 +238,7 @@ Public Class CHARTCurrentOutputSimulation2
         Get
             ' The slider works in tenths of a milliampere: 4.0 mA is stored as 40 and 20.0 mA as
             ' 200, and a slider value of 123 reads back as 12.3 mA.
-            Return CDbl(tbr_CurrentValue.Value * 0.1)
+            Return tbr_CurrentValue.Value * 0.1
         End Get
         Set(ByVal a_Value As Double)
             ' CInt rounds to the nearest tenth. A value outside the slider's Minimum to Maximum
