@@ -258,9 +258,9 @@ Friend Class CMethodCurrentOutputSetup_2
 
     Private Sub LoadImage(ByVal a_FileName As String)
         Try
-            Dim s As String = AppEnvironment.AppPath & "\Resources\PrivateImages\"
+            Dim imagePath As String = AppEnvironment.AppPath & "\Resources\PrivateImages\"
             Dim oldImage As System.Drawing.Image = PictureBox1.Image
-            PictureBox1.Image = System.Drawing.Image.FromFile((s & a_FileName).Replace("\", IO.Path.DirectorySeparatorChar))
+            PictureBox1.Image = System.Drawing.Image.FromFile((imagePath & a_FileName).Replace("\", IO.Path.DirectorySeparatorChar))
             If oldImage IsNot Nothing Then oldImage.Dispose()
             PictureBox1.Visible = True
         Catch ex As Exception
