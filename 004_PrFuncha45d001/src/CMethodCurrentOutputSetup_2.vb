@@ -542,14 +542,14 @@ Friend Class CMethodCurrentOutputSetup_2
             m_DoNotExecuteSetupAnyMore = True
             If strTag = "Cancel" Then
                 ' restore all values to the start value
-                Dim s As Integer
-                For s = STATE_OUTPUT_FUNCTION To (m_ActualStateInfo.Length - 2)
+                Dim stateIdx As Integer
+                For stateIdx = STATE_OUTPUT_FUNCTION To (m_ActualStateInfo.Length - 2)
                     ' Every argument is set back to what the upload read (before it, the value its
                     ' control held when created), before the cancel is reported.
-                    For Each param As CParameter In m_ActualStateInfo(s).Prm
+                    For Each param As CParameter In m_ActualStateInfo(stateIdx).Prm
                         FunctionArguments(param.ArgIndex).Value = If(m_UploadedValues Is Nothing, param.InitialValue, m_UploadedValues(param.ArgIndex))
                     Next param
-                Next s
+                Next stateIdx
                 m_ActualState = STATE_INITIAL
 
                 UpdateDB(False, eMethodUpdateInfo.TerminateCancel)
