@@ -1051,22 +1051,22 @@ Friend Class CRecordsFile
                     fs = New FileStream(a_FileName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                     .Length = fs.Length
 
-                    Dim s As Int32 = 0
+                    Dim blockCount As Int32 = 0
                     ' Blocks start right after the 186-byte file header.
-                    Dim [of] As Int32 = FILE_HEADER_LENGTH
+                    Dim blockOffset As Int32 = FILE_HEADER_LENGTH
                     Do
-                        ReDim Preserve dba(s)
-                        dba(s) = New CRecordsDataBlock
+                        ReDim Preserve dba(blockCount)
+                        dba(blockCount) = New CRecordsDataBlock
 
-                        dba(s).Init(fs, [of])
+                        dba(blockCount).Init(fs, blockOffset)
 
-                        If dba(s).IsBlockInvalid = False Then
+                        If dba(blockCount).IsBlockInvalid = False Then
                             ' Link blocks are not counted. Every other known type raises its
                             ' own count and timestamps.
-                            .UpdateRecordsInfo(dba(s))
-                            dba(s).OffsetInFile = [of]
-                            [of] += dba(s).BlockLength
-                            s += 1
+                            .UpdateRecordsInfo(dba(blockCount))
+                            dba(blockCount).OffsetInFile = blockOffset
+                            blockOffset += dba(blockCount).BlockLength
+                            blockCount += 1
                         Else
                             Exit Do
                         End If
@@ -1075,9 +1075,9 @@ Friend Class CRecordsFile
                     ' A file counts as valid only when the parsed blocks end exactly at the
                     ' file length and at least three blocks parse. Trailing bytes that do not
                     ' form a block mark the whole file invalid.
-                    If ([of] = fs.Length) Then
-                        If (s >= 3) Then
-                            ' Drops the invalid entry that ended the walk, leaving the s valid
+                    If (blockOffset = fs.Length) Then
+                        If (blockCount >= 3) Then
+                            ' Drops the invalid entry that ended the walk, leaving the blockCount valid
                             ' blocks. When the first of them is a link block, it names the
                             ' previous file; when the last one is, it names the next file.
                             ReDim Preserve dba(dba.Length - 2)
@@ -1226,24 +1226,24 @@ Friend Class CRecordsFile
 
         Dim dba() As CRecordsDataBlock
         Dim fs As FileStream = Nothing
-        Dim [of] As Int32 = FILE_HEADER_LENGTH
+        Dim blockOffset As Int32 = FILE_HEADER_LENGTH
 
-        Dim s As Int32 = 0
+        Dim blockCount As Int32 = 0
 
         Try
 
             fs = New FileStream(a_FullFileName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
 
             Do
-                ReDim Preserve dba(s)
-                dba(s) = New CRecordsDataBlock
+                ReDim Preserve dba(blockCount)
+                dba(blockCount) = New CRecordsDataBlock
 
-                dba(s).Init(fs, [of])
+                dba(blockCount).Init(fs, blockOffset)
 
-                If dba(s).IsBlockInvalid = False Then
-                    dba(s).OffsetInFile = [of]
-                    [of] += dba(s).BlockLength
-                    s += 1
+                If dba(blockCount).IsBlockInvalid = False Then
+                    dba(blockCount).OffsetInFile = blockOffset
+                    blockOffset += dba(blockCount).BlockLength
+                    blockCount += 1
                 Else
                     Exit Do
                 End If
