@@ -976,13 +976,13 @@ Friend Class CRecordsFile
 
     ' _________________________________________________________________
     Public Function AnalogSignal(ByVal a_idx As Integer) As CDeviceTrendStructures.SAnalogSignal
-        Dim tmp() As CDeviceTrendStructures.SAnalogSignal
+        Dim allSignals() As CDeviceTrendStructures.SAnalogSignal
         Dim an_sgnl As CDeviceTrendStructures.SAnalogSignal
 
         ' Decodes every analysis block on each call, because no cache is kept.
-        tmp = AnalogSignal()
-        If ((tmp Is Nothing) = False) AndAlso tmp.Length >= (a_idx + 1) Then
-            an_sgnl = tmp(a_idx)
+        allSignals = AnalogSignal()
+        If ((allSignals Is Nothing) = False) AndAlso allSignals.Length >= (a_idx + 1) Then
+            an_sgnl = allSignals(a_idx)
         Else
             an_sgnl = Nothing
         End If
@@ -1293,7 +1293,7 @@ Friend Class CRecordsFile
         Dim RetDBA() As CRecordsDataBlock
         Dim i, j, k As Integer
 
-        Dim tmp() As CRecordsDataBlock
+        Dim fileBlocks() As CRecordsDataBlock
 
         ' Starts as an empty array, so callers get an empty array and never Nothing.
         ReDim RetDBA(-1)
@@ -1304,12 +1304,12 @@ Friend Class CRecordsFile
         ' Joins the matching blocks of every file in chain order, so the result indexes are
         ' global across the chain. Every call rereads and reparses all files.
         For i = 0 To m_FileInfo.Length - 1
-            tmp = GetDataBlocks(m_FileDir + m_FileInfo(i).FileName, a_type)
-            If (tmp Is Nothing) = False Then
-                For j = 0 To tmp.Length - 1
-                    If tmp(j).BlockId = a_type Then
+            fileBlocks = GetDataBlocks(m_FileDir + m_FileInfo(i).FileName, a_type)
+            If (fileBlocks Is Nothing) = False Then
+                For j = 0 To fileBlocks.Length - 1
+                    If fileBlocks(j).BlockId = a_type Then
                         ReDim Preserve RetDBA(k)
-                        RetDBA(k) = tmp(j)
+                        RetDBA(k) = fileBlocks(j)
                         k += 1
                     End If
                 Next
@@ -1406,7 +1406,7 @@ Friend Class CRecordsFile
     ' _________________________________________________________________
     Private Sub WriteToFile(ByVal a_FileOff As Int32, ByVal a_arr() As Byte)
         Dim dbo As New CRecordsDataBlock
-        Dim a_LinkInfo(-1) As Byte
+        Dim linkBlock(-1) As Byte
         ' Any exception ends the write quietly, so callers cannot tell whether the data
         ' reached the file.
         Try
@@ -1432,10 +1432,10 @@ Friend Class CRecordsFile
                 If .AnalysisData.RecordsNum >= MaxBlocks Then '<--- Here you determine if the file is big enough
                     .NextFileName = GetNextFileName(.FileName)
 
-                    ReDim a_LinkInfo(-1)
+                    ReDim linkBlock(-1)
                     dbo.Init(CRecordsDataBlock.eBlockID.LinkData, .NextFileName)
-                    dbo.GetBlockData(a_LinkInfo)
-                    .Stream.Write(a_LinkInfo, 0, a_LinkInfo.Length)
+                    dbo.GetBlockData(linkBlock)
+                    .Stream.Write(linkBlock, 0, linkBlock.Length)
 
                     FileHeader_UpdateFileInfo()
                     .Stream.Position = 0
