@@ -29,8 +29,8 @@ Public Class CDtmGUIControl
 
     Public ReadOnly Property AssemblyName() As String
         Get
-            Dim ass As [Assembly] = [Assembly].GetExecutingAssembly
-            Return ass.ToString()
+            Dim executingAssembly As [Assembly] = [Assembly].GetExecutingAssembly
+            Return executingAssembly.ToString()
         End Get
     End Property
 

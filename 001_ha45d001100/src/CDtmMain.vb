@@ -31,8 +31,8 @@ Public Class CDtmMain
 
     ''  Returns the installation path (like "C:\Program Files\IKS_DTM\")
     Private Shared Function GetInstallationPath() As String
-        Dim u As New Uri(MethodBase.GetCurrentMethod.DeclaringType.Assembly.CodeBase)
-        Return System.IO.Path.GetDirectoryName(u.LocalPath)
+        Dim codeBaseUri As New Uri(MethodBase.GetCurrentMethod.DeclaringType.Assembly.CodeBase)
+        Return System.IO.Path.GetDirectoryName(codeBaseUri.LocalPath)
     End Function
 
     Public Overrides Sub AboutDialog()
