@@ -578,7 +578,7 @@ Friend Class CHBT_2
       With m_RC
         Str_Fct = .ToHex(m_JobDef.PortNo)
         Str_ExtraDataLen = .ToHex(CByte(a_fct))
-        str_RequestedDataLen = .ToHex(CByte(m_JobDef.TelDataLen))
+        str_RequestedDataLen = .ToHex(m_JobDef.TelDataLen)
         Str_Offset = .ToHex(.IntToUInt16(a_Offset), 1)
         ' The offset field is sent twice in this request.
         m_Req_Val(0) = Str_Fct & Str_ExtraDataLen & _
