@@ -202,24 +202,24 @@ Public Class CJaldetoActiveXInterface
         With Me.IdentificationArea
             ' This adds 30 pixels to the height, for example 60 to 90, leaving the width
             ' unchanged.
-            .Size = New System.Drawing.Size(CType(Me.IdentificationArea.Size.Width, Integer), CType(Me.IdentificationArea.Size.Height + m_increaseIdentificationAreaHight, Integer))
+            .Size = New System.Drawing.Size(Me.IdentificationArea.Size.Width, Me.IdentificationArea.Size.Height + m_increaseIdentificationAreaHight)
         End With
 
         ' The children of the identification area are taken by position, so a change in the
         ' base layout's control order breaks these casts.
-        Dim tempTransparentControl As Control = CType(Me.IdentificationArea.Controls.Item(0), Control)
+        Dim tempTransparentControl As Control = Me.IdentificationArea.Controls.Item(0)
         ' Clearing the background on the whole subtree lets the gradient image of the
         ' identification area show through.
         SetTransparent(tempTransparentControl)
         tempTransparentControl.ForeColor = Color.White
 
-        Dim tempTransparentControl2 As Control = CType(Me.IdentificationArea.Controls.Item(1), Control)
+        Dim tempTransparentControl2 As Control = Me.IdentificationArea.Controls.Item(1)
         SetTransparent(tempTransparentControl2)
 
-        Dim tempTransparentControl4 As Control = CType(Me.IdentificationArea.Controls.Item(2), Control)
+        Dim tempTransparentControl4 As Control = Me.IdentificationArea.Controls.Item(2)
         SetTransparent(tempTransparentControl4)
 
-        Dim tempTransparentControl3 As Control = CType(tempTransparentControl.Controls.Item(0), Control)
+        Dim tempTransparentControl3 As Control = tempTransparentControl.Controls.Item(0)
         MyControl000 = tempTransparentControl3.Controls.Item(0)
         Dim rightPanel As Panel = CType(MyControl000.Controls.Item(0), Panel)
         Dim middlePanel As Panel = CType(MyControl000.Controls.Item(1), Panel)
@@ -371,10 +371,10 @@ Public Class CJaldetoActiveXInterface
     End Function
 
     Private Function calculateLevelSize(ByVal node As TreeNode) As Integer
-        ' The indent per level is estimated as the right edge of the top visible node minus
-        ' the text width of the first root node. Both depend on the current scroll position
-        ' and font. An empty tree throws here, and MaximumTreeViewWide catches it.
-        Dim tempMyLevelSize As Integer = Me.m_Tree.TopNode.Bounds.Right - (System.Windows.Forms.TextRenderer.MeasureText(m_Tree.Nodes.Item(0).Text, m_Tree.Font).Width)
+        ' The indent per level is estimated as the right edge of the first root node minus
+        ' its text width. This depends on the font. An empty tree throws here, and
+        ' MaximumTreeViewWide catches it.
+        Dim tempMyLevelSize As Integer = Me.m_Tree.Nodes.Item(0).Bounds.Right - (System.Windows.Forms.TextRenderer.MeasureText(m_Tree.Nodes.Item(0).Text, m_Tree.Font).Width)
         Return tempMyLevelSize
 
     End Function
@@ -469,7 +469,7 @@ Public Class CJaldetoActiveXInterface
             ' A left click expands a collapsed node that has children, and never collapses
             ' one. When automatic sizing is on, the expansion raises AfterExpand and triggers
             ' a width recalculation.
-            If e.Node.Nodes.Count > 0 And Not e.Node.IsExpanded Then
+            If e.Node.Nodes.Count > 0 And Not e.Node.IsExpanded And m_Tree.HitTest(e.Location).Location <> TreeViewHitTestLocations.PlusMinus Then
                 e.Node.Expand()
             End If
         End If

@@ -426,8 +426,8 @@ Friend Class CRecordsDataBlock
                             SetDataToArray(arr, BLOCK_HEADER_LENGTH + 8 + (8 * index), a_args(a_off + eConversionData.VolumeValues + (index)).DoubleValue)
                         Next
                 End Select
-                CreateBlock(arr, 0)
                 m_BlockInvalid = False
+                CreateBlock(arr, 0)
             End If
 
         Catch ex As Exception
@@ -448,15 +448,15 @@ Friend Class CRecordsDataBlock
             ' This rebuilds the raw block from the stored header fields. Unused is written back
             ' unchanged, so a read-then-write round trip keeps it.
             ReDim a_arr(BLOCK_HEADER_LENGTH + m_DataPortion.Length - 1)
-            arr = BitConverter.GetBytes(CShort(m_BlockHeader.BlockIdentification))
+            arr = BitConverter.GetBytes(m_BlockHeader.BlockIdentification)
             Array.Copy(arr, 0, a_arr, CInt(eHeader_BLOCK.BlockIdentification), 2)
-            arr = BitConverter.GetBytes(CInt(m_BlockHeader.TimeStamp_ms))
+            arr = BitConverter.GetBytes(m_BlockHeader.TimeStamp_ms)
             Array.Copy(arr, 0, a_arr, CInt(eHeader_BLOCK.TimeStamp_ms), 4)
-            arr = BitConverter.GetBytes(CInt(m_BlockHeader.TimeStamp_days))
+            arr = BitConverter.GetBytes(m_BlockHeader.TimeStamp_days)
             Array.Copy(arr, 0, a_arr, CInt(eHeader_BLOCK.TimeStamp_Date), 4)
-            arr = BitConverter.GetBytes(CShort(m_BlockHeader.DataLength))
+            arr = BitConverter.GetBytes(m_BlockHeader.DataLength)
             Array.Copy(arr, 0, a_arr, CInt(eHeader_BLOCK.DataLength), 2)
-            arr = BitConverter.GetBytes(CInt(m_BlockHeader.Unused))
+            arr = BitConverter.GetBytes(m_BlockHeader.Unused)
             Array.Copy(arr, 0, a_arr, CInt(eHeader_BLOCK.Unused), 4)
             Array.Copy(m_DataPortion, 0, a_arr, BLOCK_HEADER_LENGTH, m_DataPortion.Length)
             Return True
@@ -913,9 +913,10 @@ Friend Class CRecordsDataBlock
                 str_len = a_Len
             End If
             For index = 0 To str_len - 1
-                ' A character above 255 makes CByte throw. The exception is swallowed and nothing
-                ' is written for the whole string.
-                buf(index) = CByte(AscW(a_str.Chars(index)))
+                ' A character above 255 is stored as "?" (63).
+                Dim code As Int32 = AscW(a_str.Chars(index))
+                If code > 255 Then code = 63
+                buf(index) = CByte(code)
             Next
             For index = str_len To a_Len - 1
                 buf(index) = 32

@@ -127,7 +127,7 @@ Friend Class CRecordsFile
 
         End Sub
 
-        Private Sub ResetRecord(ByVal a_rec As T_RECORD_INFO)
+        Private Sub ResetRecord(ByRef a_rec As T_RECORD_INFO)
 
             a_rec.RecordsNum = 0
             a_rec.FirstIndex = 0
@@ -421,6 +421,7 @@ Friend Class CRecordsFile
         Catch ex As Exception
         End Try
 
+        m_RecMode = eRecorderMode.NotActive
         Return True
     End Function
 
@@ -433,9 +434,9 @@ Friend Class CRecordsFile
         ' Try, so a parse failure reaches the caller.
         m_TelDataLen = Byte.Parse(a_args(MAX_TEL_DATA_LEN).IntValue.ToString)
         ReDim Preserve a_FileHeaderInfo(2)
-        FileId = a_FileHeaderInfo(0)
-        FileComment = a_FileHeaderInfo(1)
-        DeviceDescription = a_FileHeaderInfo(2)
+        FileId = If(a_FileHeaderInfo(0), "")
+        FileComment = If(a_FileHeaderInfo(1), "")
+        DeviceDescription = If(a_FileHeaderInfo(2), "")
         Try
             m_BasicFileName = Path.GetFileName(a_FileName)
             ' Leaves the directory with its trailing separator, for example "D:\data\run.rec"
@@ -521,7 +522,6 @@ Friend Class CRecordsFile
                 ' Writes the header, then configuration, conversion and empty-spectrum blocks
                 ' built from a_args.
                 LoadInitialBlocks(True, True, True, dt, a_args)
-                LoadInitialBlocks(True, True, False, dt, a_args)
 
                 '.-------------------------------------------------------------------------------------------------
                 'initiate the input state machine
@@ -538,9 +538,11 @@ Friend Class CRecordsFile
             ' acts only for a running recording.
             m_RecMode = eRecorderMode.Recorder
             m_RestoreTransactions = True
+            Return True
 
         Catch ex As Exception
             m_RecMode = eRecorderMode.NotActive
+            If (Not m_FileInfo Is Nothing) AndAlso (Not m_FileInfo(m_FileInfo.Length - 1).Stream Is Nothing) Then m_FileInfo(m_FileInfo.Length - 1).Stream.Close()
             Return False
         End Try
     End Function
@@ -568,20 +570,26 @@ Friend Class CRecordsFile
                 ' closing. 160 is the counters offset (64 + 96).
                 FileHeader_UpdateFileInfo()
                 .Stream.Position = 0
-                .Stream.Write(CType(m_HeaderInfo, System.Array), 0, m_HeaderInfo.Length)
+                .Stream.Write(m_HeaderInfo, 0, m_HeaderInfo.Length)
 
                 FileHeader_UpdateHeaderCounters()
                 .Stream.Position = 160
-                .Stream.Write(CType(m_HeaderCounters, System.Array), 0, m_HeaderCounters.Length)
+                .Stream.Write(m_HeaderCounters, 0, m_HeaderCounters.Length)
 
                 .Stream.Close()
                 .Stream = Nothing
 
             End With
             m_RecMode = eRecorderMode.NotActive
+            Return True
 
         Catch ex As Exception
-
+            m_RecMode = eRecorderMode.NotActive
+            Try
+                If (Not m_FileInfo(m_FileInfo.Length - 1).Stream Is Nothing) Then m_FileInfo(m_FileInfo.Length - 1).Stream.Close()
+            Catch
+            End Try
+            Return False
         End Try
 
     End Function
@@ -598,6 +606,8 @@ Friend Class CRecordsFile
             If ShowInfoAboutCorruptedFilesAndContinue(m_FileInfo, a_env) = False Then Return False
         End If
 
+        m_TimeStamps = Nothing
+
         With m_FileInfo(0)
 
             Try
@@ -606,8 +616,8 @@ Friend Class CRecordsFile
 
                 ' The two reads are consecutive, so they cover bytes 0 to 63 and 64 to 159 of
                 ' the first file. The headers of later files are not read.
-                .Stream.Read(CType(m_HeaderInfo, System.Array), 0, m_HeaderInfo.Length)
-                .Stream.Read(CType(m_HeaderDeviceID, System.Array), 0, m_HeaderDeviceID.Length)
+                .Stream.Read(m_HeaderInfo, 0, m_HeaderInfo.Length)
+                .Stream.Read(m_HeaderDeviceID, 0, m_HeaderDeviceID.Length)
 
                 Dim rdb As New CRecordsDataBlock
                 With rdb
@@ -634,7 +644,7 @@ Friend Class CRecordsFile
 
             Catch ex As Exception
                 a_env.ShowMessage(ex.Message, " ", MessageBoxButtons.OK, MessageBoxIcon.Stop, MessageBoxDefaultButton.Button1)
-                .Stream.Close()
+                If (Not .Stream Is Nothing) Then .Stream.Close()
             End Try
         End With
 
@@ -966,13 +976,13 @@ Friend Class CRecordsFile
 
     ' _________________________________________________________________
     Public Function AnalogSignal(ByVal a_idx As Integer) As CDeviceTrendStructures.SAnalogSignal
-        Dim tmp() As CDeviceTrendStructures.SAnalogSignal
+        Dim allSignals() As CDeviceTrendStructures.SAnalogSignal
         Dim an_sgnl As CDeviceTrendStructures.SAnalogSignal
 
         ' Decodes every analysis block on each call, because no cache is kept.
-        tmp = AnalogSignal()
-        If ((tmp Is Nothing) = False) AndAlso tmp.Length >= (a_idx + 1) Then
-            an_sgnl = tmp(a_idx)
+        allSignals = AnalogSignal()
+        If ((allSignals Is Nothing) = False) AndAlso allSignals.Length >= (a_idx + 1) Then
+            an_sgnl = allSignals(a_idx)
         Else
             an_sgnl = Nothing
         End If
@@ -1041,22 +1051,22 @@ Friend Class CRecordsFile
                     fs = New FileStream(a_FileName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                     .Length = fs.Length
 
-                    Dim s As Int32 = 0
+                    Dim blockCount As Int32 = 0
                     ' Blocks start right after the 186-byte file header.
-                    Dim [of] As Int32 = FILE_HEADER_LENGTH
+                    Dim blockOffset As Int32 = FILE_HEADER_LENGTH
                     Do
-                        ReDim Preserve dba(s)
-                        dba(s) = New CRecordsDataBlock
+                        ReDim Preserve dba(blockCount)
+                        dba(blockCount) = New CRecordsDataBlock
 
-                        dba(s).Init(fs, [of])
+                        dba(blockCount).Init(fs, blockOffset)
 
-                        If dba(s).IsBlockInvalid = False Then
+                        If dba(blockCount).IsBlockInvalid = False Then
                             ' Link blocks are not counted. Every other known type raises its
                             ' own count and timestamps.
-                            .UpdateRecordsInfo(dba(s))
-                            dba(s).OffsetInFile = [of]
-                            [of] += dba(s).BlockLength
-                            s += 1
+                            .UpdateRecordsInfo(dba(blockCount))
+                            dba(blockCount).OffsetInFile = blockOffset
+                            blockOffset += dba(blockCount).BlockLength
+                            blockCount += 1
                         Else
                             Exit Do
                         End If
@@ -1065,9 +1075,9 @@ Friend Class CRecordsFile
                     ' A file counts as valid only when the parsed blocks end exactly at the
                     ' file length and at least three blocks parse. Trailing bytes that do not
                     ' form a block mark the whole file invalid.
-                    If ([of] = fs.Length) Then
-                        If (s >= 3) Then
-                            ' Drops the invalid entry that ended the walk, leaving the s valid
+                    If (blockOffset = fs.Length) Then
+                        If (blockCount >= 3) Then
+                            ' Drops the invalid entry that ended the walk, leaving the blockCount valid
                             ' blocks. When the first of them is a link block, it names the
                             ' previous file; when the last one is, it names the next file.
                             ReDim Preserve dba(dba.Length - 2)
@@ -1101,7 +1111,7 @@ Friend Class CRecordsFile
 
         Catch ex As Exception
             fi.Invalid = True
-            fs.Close()
+            If (Not fs Is Nothing) Then fs.Close()
         End Try
         Return (fi)
     End Function
@@ -1216,24 +1226,24 @@ Friend Class CRecordsFile
 
         Dim dba() As CRecordsDataBlock
         Dim fs As FileStream = Nothing
-        Dim [of] As Int32 = FILE_HEADER_LENGTH
+        Dim blockOffset As Int32 = FILE_HEADER_LENGTH
 
-        Dim s As Int32 = 0
+        Dim blockCount As Int32 = 0
 
         Try
 
             fs = New FileStream(a_FullFileName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
 
             Do
-                ReDim Preserve dba(s)
-                dba(s) = New CRecordsDataBlock
+                ReDim Preserve dba(blockCount)
+                dba(blockCount) = New CRecordsDataBlock
 
-                dba(s).Init(fs, [of])
+                dba(blockCount).Init(fs, blockOffset)
 
-                If dba(s).IsBlockInvalid = False Then
-                    dba(s).OffsetInFile = [of]
-                    [of] += dba(s).BlockLength
-                    s += 1
+                If dba(blockCount).IsBlockInvalid = False Then
+                    dba(blockCount).OffsetInFile = blockOffset
+                    blockOffset += dba(blockCount).BlockLength
+                    blockCount += 1
                 Else
                     Exit Do
                 End If
@@ -1246,7 +1256,7 @@ Friend Class CRecordsFile
             ReDim Preserve dba(dba.Length - 2)
 
         Catch ex As Exception
-            fs.Close()
+            If (Not fs Is Nothing) Then fs.Close()
             GetDataBlocks = Nothing
             Return GetDataBlocks
         End Try
@@ -1283,7 +1293,7 @@ Friend Class CRecordsFile
         Dim RetDBA() As CRecordsDataBlock
         Dim i, j, k As Integer
 
-        Dim tmp() As CRecordsDataBlock
+        Dim fileBlocks() As CRecordsDataBlock
 
         ' Starts as an empty array, so callers get an empty array and never Nothing.
         ReDim RetDBA(-1)
@@ -1294,12 +1304,12 @@ Friend Class CRecordsFile
         ' Joins the matching blocks of every file in chain order, so the result indexes are
         ' global across the chain. Every call rereads and reparses all files.
         For i = 0 To m_FileInfo.Length - 1
-            tmp = GetDataBlocks(m_FileDir + m_FileInfo(i).FileName, a_type)
-            If (tmp Is Nothing) = False Then
-                For j = 0 To tmp.Length - 1
-                    If tmp(j).BlockId = a_type Then
+            fileBlocks = GetDataBlocks(m_FileDir + m_FileInfo(i).FileName, a_type)
+            If (fileBlocks Is Nothing) = False Then
+                For j = 0 To fileBlocks.Length - 1
+                    If fileBlocks(j).BlockId = a_type Then
                         ReDim Preserve RetDBA(k)
-                        RetDBA(k) = tmp(j)
+                        RetDBA(k) = fileBlocks(j)
                         k += 1
                     End If
                 Next
@@ -1369,19 +1379,19 @@ Friend Class CRecordsFile
                         .Stream = New FileStream(m_FileDir + .FileName, FileMode.Create, FileAccess.ReadWrite, FileShare.Read)
                         .Stream.SetLength(FILE_HEADER_LENGTH)
                         .Stream.Position = HEADER_INFO_SECTION_SIZE
-                        .Stream.Write(CType(m_HeaderDeviceID, System.Array), 0, m_HeaderDeviceID.Length)
+                        .Stream.Write(m_HeaderDeviceID, 0, m_HeaderDeviceID.Length)
 
                         '.--------------------------------------------------------------------------
                         ' writing a LINK DATA BLOCK to the file ( to the end of the file)
                         '.--------------------------------------------------------------------------
-                        .Stream.Position = 186
+                        .Stream.Position = FILE_HEADER_LENGTH
                         dbi.Init(CRecordsDataBlock.eBlockID.LinkData, .PreviousFileName)
                         dbi.GetBlockData(ldba)
-                        .Stream.Write(CType(ldba, System.Array), 0, ldba.Length)
+                        .Stream.Write(ldba, 0, ldba.Length)
 
-                        .Stream.Write(CType(m_ConfigDataBlock, System.Array), 0, m_ConfigDataBlock.Length)
-                        .Stream.Write(CType(m_ConversionDataBlock, System.Array), 0, m_ConversionDataBlock.Length)
-                        .Stream.Write(CType(m_EmptySpectrumDataBlock, System.Array), 0, m_EmptySpectrumDataBlock.Length)
+                        .Stream.Write(m_ConfigDataBlock, 0, m_ConfigDataBlock.Length)
+                        .Stream.Write(m_ConversionDataBlock, 0, m_ConversionDataBlock.Length)
+                        .Stream.Write(m_EmptySpectrumDataBlock, 0, m_EmptySpectrumDataBlock.Length)
 
                     End If
                 End With
@@ -1396,7 +1406,7 @@ Friend Class CRecordsFile
     ' _________________________________________________________________
     Private Sub WriteToFile(ByVal a_FileOff As Int32, ByVal a_arr() As Byte)
         Dim dbo As New CRecordsDataBlock
-        Dim a_LinkInfo(-1) As Byte
+        Dim linkBlock(-1) As Byte
         ' Any exception ends the write quietly, so callers cannot tell whether the data
         ' reached the file.
         Try
@@ -1410,7 +1420,7 @@ Friend Class CRecordsFile
                 Else
                     .Stream.Position = a_FileOff
                 End If
-                .Stream.Write(CType(a_arr, System.Array), 0, a_arr.Length)
+                .Stream.Write(a_arr, 0, a_arr.Length)
                 ' Flushing after each write keeps the data visible to other handles opened
                 ' with FileShare while recording continues.
                 .Stream.Flush()
@@ -1422,18 +1432,18 @@ Friend Class CRecordsFile
                 If .AnalysisData.RecordsNum >= MaxBlocks Then '<--- Here you determine if the file is big enough
                     .NextFileName = GetNextFileName(.FileName)
 
-                    ReDim a_LinkInfo(-1)
+                    ReDim linkBlock(-1)
                     dbo.Init(CRecordsDataBlock.eBlockID.LinkData, .NextFileName)
-                    dbo.GetBlockData(a_LinkInfo)
-                    .Stream.Write(CType(a_LinkInfo, System.Array), 0, a_LinkInfo.Length)
+                    dbo.GetBlockData(linkBlock)
+                    .Stream.Write(linkBlock, 0, linkBlock.Length)
 
                     FileHeader_UpdateFileInfo()
                     .Stream.Position = 0
-                    .Stream.Write(CType(m_HeaderInfo, System.Array), 0, m_HeaderInfo.Length)
+                    .Stream.Write(m_HeaderInfo, 0, m_HeaderInfo.Length)
 
                     FileHeader_UpdateHeaderCounters()
                     .Stream.Position = 160
-                    .Stream.Write(CType(m_HeaderCounters, System.Array), 0, m_HeaderCounters.Length)
+                    .Stream.Write(m_HeaderCounters, 0, m_HeaderCounters.Length)
 
                     .Stream.Close()
                     .Stream = Nothing
@@ -1864,46 +1874,54 @@ Friend Class CRecordsFile
         ' Writes a single new file; an existing file of that name is truncated.
         OpenRecordingFile(0)
 
-        ' The counters are written to the header before the blocks and are not rewritten, so
-        ' the file holds these preset values.
-        m_HeaderSection.Counters.ConfigDataBlockNum = 1
-        m_HeaderSection.Counters.ConversionDataBlockNum = 1
-        If (a_args(PORT_128_ESDATA).Value <> "") Then m_HeaderSection.Counters.EmptySpectrumDataBlockNum = 1
-        If a_Comment <> "" Then m_HeaderSection.Counters.CommentDataBlockNum = 1
+        Try
+            ' The counters are written to the header before the blocks and are not rewritten, so
+            ' the file holds these preset values.
+            m_HeaderSection.Counters.ConfigDataBlockNum = 1
+            m_HeaderSection.Counters.ConversionDataBlockNum = 1
+            If (a_args(PORT_128_ESDATA).Value <> "") Then m_HeaderSection.Counters.EmptySpectrumDataBlockNum = 1
+            If a_Comment <> "" Then m_HeaderSection.Counters.CommentDataBlockNum = 1
 
-        FileHeader_UpdateFileInfo()
+            FileHeader_UpdateFileInfo()
 
-        WriteToFile(0, m_HeaderInfo)
+            WriteToFile(0, m_HeaderInfo)
 
-        FileHeader_UpdateDeviceID(a_args, 0)
-        WriteToFile(HEADER_INFO_SECTION_SIZE, m_HeaderDeviceID)
+            FileHeader_UpdateDeviceID(a_args, 0)
+            WriteToFile(HEADER_INFO_SECTION_SIZE, m_HeaderDeviceID)
 
-        FileHeader_UpdateHeaderCounters()
-        WriteToFile(160, m_HeaderCounters)
+            FileHeader_UpdateHeaderCounters()
+            WriteToFile(160, m_HeaderCounters)
 
-        Dim dt As DateTime = DateTime.Now
-        Dim cdb As New CRecordsDataBlock
-        Dim ldba(-1) As Byte
+            Dim dt As DateTime = DateTime.Now
+            Dim cdb As New CRecordsDataBlock
+            Dim ldba(-1) As Byte
 
-        AddBlockToFile(CRecordsDataBlock.eBlockID.ConfigurationData, dt, a_args)
-        AddBlockToFile(CRecordsDataBlock.eBlockID.ConversionData, dt, a_args)
+            AddBlockToFile(CRecordsDataBlock.eBlockID.ConfigurationData, dt, a_args)
+            AddBlockToFile(CRecordsDataBlock.eBlockID.ConversionData, dt, a_args)
 
-        ' The empty-spectrum block is built directly and written only when Init accepts the
-        ' string. It does not change the counters.
-        cdb.Init(CRecordsDataBlock.eBlockID.EmptySpectrumData, dt, a_args(PORT_128_ESDATA).Value)
-        If cdb.IsBlockInvalid = False Then
-            cdb.GetBlockData(m_EmptySpectrumDataBlock)
-            WriteToFile(Int32.MaxValue, m_EmptySpectrumDataBlock)
-        End If
+            ' The empty-spectrum block is built directly and written only when Init accepts the
+            ' string. It does not change the counters.
+            cdb.Init(CRecordsDataBlock.eBlockID.EmptySpectrumData, dt, a_args(PORT_128_ESDATA).Value)
+            If cdb.IsBlockInvalid = False Then
+                cdb.GetBlockData(m_EmptySpectrumDataBlock)
+                WriteToFile(Int32.MaxValue, m_EmptySpectrumDataBlock)
+            End If
 
-        If a_Comment <> "" Then
-            cdb.Init(CRecordsDataBlock.eBlockID.CommentData, a_Comment)
-            cdb.GetBlockData(ldba)
-            WriteToFile(Int32.MaxValue, ldba)
-        End If
+            If a_Comment <> "" Then
+                cdb.Init(CRecordsDataBlock.eBlockID.CommentData, a_Comment)
+                cdb.GetBlockData(ldba)
+                WriteToFile(Int32.MaxValue, ldba)
+            End If
 
-        'close the file
-        m_FileInfo(m_FileInfo.Length - 1).Stream.Close()
+            'close the file
+            m_FileInfo(m_FileInfo.Length - 1).Stream.Close()
+
+        Catch ex As Exception
+            If (Not m_FileInfo(m_FileInfo.Length - 1).Stream Is Nothing) Then m_FileInfo(m_FileInfo.Length - 1).Stream.Close()
+            Throw
+        End Try
+
+        Return True
 
     End Function
 
