@@ -1,4 +1,4 @@
-Imports HartDevice
+﻿Imports HartDevice
 Imports Frame
 
 ''' <summary>The setup wizards.</summary>
@@ -150,6 +150,34 @@ Public Class CSetupWizardTests
             Assert.Equal("5", m_Device.Value("OUTPUT_FUNCTION"))
             Assert.Equal("5", m_Device.Value("SCALE_MIN_FLOW"))
             Assert.Equal("2", m_Device.Value("ERROR_OUTPUT"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OfflineStayingOnTheSummaryLeavesTheWizardGoingOn()
+        Using frame As CFrame = CDtmStartTests.StartFrame(), driver As New CUserDriver()
+            For Each id As String In New String() {"InstallationSetup", "CurrentOutputSetup"}
+                Dim panel As Control = CUserDriver.Open(frame, id)
+                Press(panel, "Next")
+                If id = "InstallationSetup" Then
+                    Type(CUserDriver.Prm(panel, "Tank height"), "14")
+                    For i As Integer = 1 To 6
+                        Press(panel, "Next")
+                    Next
+                Else
+                    StepThroughOutputSetup(panel, "Volume")
+                End If
+                ' offline the values can only stay in the database: Yes stays on the summary
+                driver.Answer(DialogResult.Yes)
+                Press(panel, "Next")
+                Assert.Equal(CUserDriver.Translated(frame, "msg_DataStoredInDBOnly"), driver.Messages(driver.Messages.Count - 1))
+                Assert.NotEmpty(Summary(panel))
+                While CUserDriver.WizardButton(panel, "Back").Enabled
+                    Press(panel, "Back")
+                End While
+                Assert.True(CUserDriver.WizardButton(panel, "Next").Enabled)
+                Assert.True(frame.Dtm.ClosePanel())
+            Next
         End Using
     End Sub
 

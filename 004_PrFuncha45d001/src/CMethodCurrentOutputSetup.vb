@@ -363,7 +363,8 @@ Friend Class CMethodCurrentOutputSetup
                     CJaldetoProgressBar1.CancelButtonEnabled = True
                 End If
                 ' Once Finish has been pressed on the summary, the initial page disables every
-                ' button. WriteOperationFinishedWithError clears the flag again.
+                ' button. WriteOperationFinishedWithError, or staying on the summary, clears the
+                ' flag again.
                 If (Me.m_DoNotExecuteSetupAnyMore = True) Then
                     CJaldetoProgressBar1.CancelButtonEnabled = False
                     CJaldetoProgressBar1.BackButtonEnabled = False
@@ -525,8 +526,8 @@ Friend Class CMethodCurrentOutputSetup
                         Case "Back", "Cancel"
                             'do nothing
                         Case "Next"
-                            ' Set before the prompts, so the flag is already in place whichever
-                            ' way the user answers.
+                            ' Set before the prompts, so the flag is already in place when the
+                            ' user finishes. Staying on the summary clears it again.
                             m_DoNotExecuteSetupAnyMore = True
                             ' m_ParameterFromSummaryChanged is set by AddToSummaryInfo only when a
                             ' summarised parameter has PrmModified. Without a change, Finish ends
@@ -559,6 +560,7 @@ Friend Class CMethodCurrentOutputSetup
                                         ' only.
                                         a_NewState = STATE_SUMMARY_INFO 'do not finish
                                         Me.State = a_NewState
+                                        m_DoNotExecuteSetupAnyMore = False
                                     Else
                                         UpdateDB(False, CLibTypes.eMethodUpdateInfo.TerminateFinish)
                                     End If

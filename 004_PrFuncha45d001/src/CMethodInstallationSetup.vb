@@ -486,7 +486,8 @@ Friend Class CMethodInstallationSetup
 
                             Case "Next"
                                 ' Once set, the initial page disables Next, Back and Cancel. Only
-                                ' a failed device write clears it again.
+                                ' a failed device write, or staying on the summary, clears it
+                                ' again.
                                 m_DoNotExecuteSetupAnyMore = True
 
                                 If m_ParameterFromSummaryChanged Then
@@ -511,6 +512,7 @@ Friend Class CMethodInstallationSetup
                                             ' instead of finishing.
                                             a_NewState = STATE_SUMMARY_INFO
                                             Me.State = a_NewState
+                                            m_DoNotExecuteSetupAnyMore = False
                                         Else
                                             UpdateDB(False, CLibTypes.eMethodUpdateInfo.TerminateFinish)
                                         End If
