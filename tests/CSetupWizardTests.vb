@@ -214,6 +214,11 @@ Public Class CSetupWizardTests
             Press(panel, "Next")
             upload = CUserDriver.Find(Of PrFunc_ha45d001.CProgressBar)(panel, "UploadProgressBar")
             CUserDriver.PumpUntil(Function() upload.Value = 100)
+            ' back on the start page, the wizard goes on
+            Press(panel, "Back")
+            Assert.True(CUserDriver.WizardButton(panel, "Next").Enabled)
+            Press(panel, "Next")
+            CUserDriver.PumpUntil(Function() upload.Value = 100)
             Press(panel, "Next")
             Press(panel, "Next")
             Type(CUserDriver.Prm(panel, "Level at 4 mA"), "3")

@@ -390,8 +390,6 @@ Friend Class CMethodCurrentOutputSetup_2
                 'INFO:::
                 'TO SET FALSE THE CAPABILITY TO RE-SET-UP THE DEVICE. IF 'SetDotNotExecuteSetupAnyMore' SET TO 'TRUE' WHEN PRESSED THE CANCEL BUTTON, THE DEVICE SET-UP CAN NOT BE CONFIGURED MORE... UNLESS RE-OPEN THE 'PROCESS CHANGING WIZARD AGAIN'.
                 If m_DoNotExecuteSetupAnyMore = True Then
-                    ' StateChanged sets the flag on every button press, not only Cancel. Any
-                    ' return to this step after navigating therefore leaves every button disabled.
                     CJaldetoProgressBar1.CancelButtonEnabled = False
                     CJaldetoProgressBar1.BackButtonEnabled = False
                     CJaldetoProgressBar1.NextButtonEnabled = False
@@ -539,8 +537,8 @@ Friend Class CMethodCurrentOutputSetup_2
 
             'INFO:::
             'IT SETS 'TRUE' THE CAPABILITY TO RE-SET-UP THE DEVICE. SO, WHEN PRESSED THE CANCEL BUTTON, THE DEVICE SET-UP CAN NOT BE CONFIGURED MORE... UNLESS RE-OPEN THE 'PROCESS CHANGING WIZARD AGAIN'.
-            m_DoNotExecuteSetupAnyMore = True
             If strTag = "Cancel" Then
+                m_DoNotExecuteSetupAnyMore = True
                 ' restore all values to the start value
                 Dim stateIdx As Integer
                 For stateIdx = STATE_OUTPUT_FUNCTION To (m_ActualStateInfo.Length - 2)
