@@ -687,7 +687,7 @@ Friend Class CRecordsDataBlock
         GetDataFromArr(a_nd.fSNR, numData, 124)
         GetDataFromArr(a_nd.fSpectraLinesScale, numData, 128)
         GetDataFromArr(a_nd.TimeStampLastSuccessfulMeasure, numData, 132)
-        GetDataFromArr(a_nd.OperationRequestStatus, numData, 136)
+        GetDataFromArr(a_nd.OperationStatusSensor, numData, 136)
         Return True
     End Function
 
