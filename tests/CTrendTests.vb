@@ -1,4 +1,4 @@
-Imports System.IO
+﻿Imports System.IO
 Imports System.Linq
 Imports System.Reflection
 Imports HartDevice
@@ -53,7 +53,7 @@ Public Class CTrendTests
             m_Device.Connected = False
             frame.Dtm.ReadFromDevice()
             CUserDriver.Pump(500)
-            Assert.Empty(driver.Messages)
+            Assert.Equal(New String() {}, driver.Messages.ToArray())
             Assert.True(frame.Dtm.ClosePanel())
             Assert.Equal("0", frame.Dtm.Parameter("SUPPRESS_FRAME_MESSAGES").Value)
             frame.Dtm.ReadFromDevice()
@@ -109,6 +109,21 @@ Public Class CTrendTests
             CUserDriver.Pump(100)
             Assert.Equal(New Object() {"ServicePassword", "CServicePassword"}, New Object() {tree.SelectedNode.Name, TypeName(frame.Dtm.OpenPanel)})
             Assert.Equal(4, driver.Messages.Count)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AFileThatCannotBeWrittenIsToldAndCountsNoBlock()
+        ' a name that a folder already holds
+        Dim file As String = Path.Combine(m_Dir, "taken.dat")
+        Directory.CreateDirectory(file)
+        Using frame As CFrame = StartTrend(), driver As New CUserDriver()
+            driver.AnswerFile(file)
+            CUserDriver.Find(Of CheckBox)(frame, "chk_Record").Checked = True
+            CUserDriver.PumpUntil(Function() driver.Messages.Count = 1)
+            CUserDriver.Pump(5000)
+            Assert.Equal(0, Blocks(frame))
+            CUserDriver.Find(Of Button)(frame, "btn_Stop").PerformClick()
         End Using
     End Sub
 
@@ -206,7 +221,7 @@ Public Class CTrendTests
                 checkedViews.Add(name)
             Next
             Assert.Equal(8, checkedViews.Distinct().Count())
-            Assert.Empty(driver.Messages)
+            Assert.Equal(New String() {}, driver.Messages.ToArray())
         End Using
     End Sub
 

@@ -1407,8 +1407,7 @@ Friend Class CRecordsFile
     Private Sub WriteToFile(ByVal a_FileOff As Int32, ByVal a_arr() As Byte)
         Dim dbo As New CRecordsDataBlock
         Dim linkBlock(-1) As Byte
-        ' Any exception ends the write quietly, so callers cannot tell whether the data
-        ' reached the file.
+        ' Any exception is passed on to the caller, so a write that fails is not lost quietly.
         Try
             If a_arr Is Nothing Then Exit Sub
             With m_FileInfo(m_FileInfo.Length - 1)
@@ -1453,6 +1452,7 @@ Friend Class CRecordsFile
                 End If
             End With
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
