@@ -1,4 +1,4 @@
-﻿Imports HartDevice
+Imports HartDevice
 Imports Frame
 
 ''' <summary>The setup wizards.</summary>

@@ -1,4 +1,4 @@
-﻿Imports System.IO
+Imports System.IO
 Imports System.Linq
 Imports System.Reflection
 Imports HartDevice
@@ -53,7 +53,7 @@ Public Class CTrendTests
             m_Device.Connected = False
             frame.Dtm.ReadFromDevice()
             CUserDriver.Pump(500)
-            Assert.Equal(New String() {}, driver.Messages.ToArray())
+            Assert.Empty(driver.Messages)
             Assert.True(frame.Dtm.ClosePanel())
             Assert.Equal("0", frame.Dtm.Parameter("SUPPRESS_FRAME_MESSAGES").Value)
             frame.Dtm.ReadFromDevice()
@@ -221,7 +221,7 @@ Public Class CTrendTests
                 checkedViews.Add(name)
             Next
             Assert.Equal(8, checkedViews.Distinct().Count())
-            Assert.Equal(New String() {}, driver.Messages.ToArray())
+            Assert.Empty(driver.Messages)
         End Using
     End Sub
 
